@@ -1,0 +1,4 @@
+Partial Class frmAP_Menu
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,283 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmEF_BalGral
+    Inherits System.Windows.Forms.Form
+
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Requerido por el Diseñador de Windows Forms
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
+    'Se puede modificar usando el Diseñador de Windows Forms.  
+    'No lo modifique con el editor de código.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmEF_BalGral))
+        Me.ts1 = New System.Windows.Forms.ToolStrip()
+        Me.cmdMov_Primero = New System.Windows.Forms.ToolStripButton()
+        Me.cmdMov_Anterior = New System.Windows.Forms.ToolStripButton()
+        Me.cmdMov_Siguiente = New System.Windows.Forms.ToolStripButton()
+        Me.cmdMov_Ultimo = New System.Windows.Forms.ToolStripButton()
+        Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
+        Me.cmdPDF = New System.Windows.Forms.ToolStripButton()
+        Me.cmdExpExcel = New System.Windows.Forms.ToolStripButton()
+        Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
+        Me.cmdSalir = New System.Windows.Forms.ToolStripButton()
+        Me.Panel2 = New System.Windows.Forms.Panel()
+        Me.cbPeriodo = New System.Windows.Forms.ComboBox()
+        Me.cmdCambioFecha = New System.Windows.Forms.Button()
+        Me.grdEF = New System.Windows.Forms.DataGridView()
+        Me.colCta1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.colAcum1 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.colSepara = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.colCta2 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.colAcum2 = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.dtPeriodo = New System.Windows.Forms.DateTimePicker()
+        Me.lbPeriodo = New System.Windows.Forms.Label()
+        Me.ts1.SuspendLayout
+        Me.Panel2.SuspendLayout
+        CType(Me.grdEF,System.ComponentModel.ISupportInitialize).BeginInit
+        Me.SuspendLayout
+        '
+        'ts1
+        '
+        Me.ts1.ImageScalingSize = New System.Drawing.Size(24, 24)
+        Me.ts1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cmdMov_Primero, Me.cmdMov_Anterior, Me.cmdMov_Siguiente, Me.cmdMov_Ultimo, Me.ToolStripSeparator2, Me.cmdPDF, Me.cmdExpExcel, Me.ToolStripSeparator1, Me.cmdSalir})
+        Me.ts1.Location = New System.Drawing.Point(0, 0)
+        Me.ts1.Name = "ts1"
+        Me.ts1.Size = New System.Drawing.Size(1039, 46)
+        Me.ts1.TabIndex = 2
+        Me.ts1.Text = "ToolStrip1"
+        '
+        'cmdMov_Primero
+        '
+        Me.cmdMov_Primero.Image = My.Resources.Resources.Primero
+        Me.cmdMov_Primero.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdMov_Primero.Name = "cmdMov_Primero"
+        Me.cmdMov_Primero.Size = New System.Drawing.Size(55, 43)
+        Me.cmdMov_Primero.Text = " Primera"
+        Me.cmdMov_Primero.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        '
+        'cmdMov_Anterior
+        '
+        Me.cmdMov_Anterior.Image = My.Resources.Resources.Anterior
+        Me.cmdMov_Anterior.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdMov_Anterior.Name = "cmdMov_Anterior"
+        Me.cmdMov_Anterior.Size = New System.Drawing.Size(60, 43)
+        Me.cmdMov_Anterior.Text = " Anterior "
+        Me.cmdMov_Anterior.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        '
+        'cmdMov_Siguiente
+        '
+        Me.cmdMov_Siguiente.Image = My.Resources.Resources.Siguiente
+        Me.cmdMov_Siguiente.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdMov_Siguiente.Name = "cmdMov_Siguiente"
+        Me.cmdMov_Siguiente.Size = New System.Drawing.Size(60, 43)
+        Me.cmdMov_Siguiente.Text = "Siguiente"
+        Me.cmdMov_Siguiente.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        '
+        'cmdMov_Ultimo
+        '
+        Me.cmdMov_Ultimo.Image = My.Resources.Resources.Ultimo
+        Me.cmdMov_Ultimo.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdMov_Ultimo.Name = "cmdMov_Ultimo"
+        Me.cmdMov_Ultimo.Size = New System.Drawing.Size(58, 43)
+        Me.cmdMov_Ultimo.Text = "  Ultima  "
+        Me.cmdMov_Ultimo.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        '
+        'ToolStripSeparator2
+        '
+        Me.ToolStripSeparator2.Name = "ToolStripSeparator2"
+        Me.ToolStripSeparator2.Size = New System.Drawing.Size(6, 46)
+        '
+        'cmdPDF
+        '
+        Me.cmdPDF.Image = My.Resources.Resources.pdf_24
+        Me.cmdPDF.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdPDF.Name = "cmdPDF"
+        Me.cmdPDF.Size = New System.Drawing.Size(76, 43)
+        Me.cmdPDF.Text = "Generar PDF"
+        Me.cmdPDF.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        Me.cmdPDF.Visible = false
+        '
+        'cmdExpExcel
+        '
+        Me.cmdExpExcel.Image = My.Resources.Resources.excel_16
+        Me.cmdExpExcel.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdExpExcel.Name = "cmdExpExcel"
+        Me.cmdExpExcel.Size = New System.Drawing.Size(94, 43)
+        Me.cmdExpExcel.Text = "Exportar a Excel"
+        Me.cmdExpExcel.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        '
+        'ToolStripSeparator1
+        '
+        Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
+        Me.ToolStripSeparator1.Size = New System.Drawing.Size(6, 46)
+        '
+        'cmdSalir
+        '
+        Me.cmdSalir.Image = My.Resources.Resources.Salir
+        Me.cmdSalir.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.cmdSalir.Name = "cmdSalir"
+        Me.cmdSalir.Size = New System.Drawing.Size(51, 43)
+        Me.cmdSalir.Text = "   Salir   "
+        Me.cmdSalir.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
+        '
+        'Panel2
+        '
+        Me.Panel2.AutoSize = true
+        Me.Panel2.Controls.Add(Me.cbPeriodo)
+        Me.Panel2.Controls.Add(Me.cmdCambioFecha)
+        Me.Panel2.Controls.Add(Me.grdEF)
+        Me.Panel2.Controls.Add(Me.dtPeriodo)
+        Me.Panel2.Controls.Add(Me.lbPeriodo)
+        Me.Panel2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel2.Location = New System.Drawing.Point(0, 46)
+        Me.Panel2.Name = "Panel2"
+        Me.Panel2.Size = New System.Drawing.Size(1039, 521)
+        Me.Panel2.TabIndex = 0
+        '
+        'cbPeriodo
+        '
+        Me.cbPeriodo.FormattingEnabled = true
+        Me.cbPeriodo.Location = New System.Drawing.Point(127, 8)
+        Me.cbPeriodo.Name = "cbPeriodo"
+        Me.cbPeriodo.Size = New System.Drawing.Size(156, 22)
+        Me.cbPeriodo.TabIndex = 14
+        '
+        'cmdCambioFecha
+        '
+        Me.cmdCambioFecha.Image = My.Resources.Resources.Refresh_16
+        Me.cmdCambioFecha.Location = New System.Drawing.Point(289, 9)
+        Me.cmdCambioFecha.Name = "cmdCambioFecha"
+        Me.cmdCambioFecha.Size = New System.Drawing.Size(21, 21)
+        Me.cmdCambioFecha.TabIndex = 13
+        Me.cmdCambioFecha.TabStop = false
+        Me.cmdCambioFecha.UseVisualStyleBackColor = true
+        '
+        'grdEF
+        '
+        Me.grdEF.AllowUserToAddRows = false
+        Me.grdEF.AllowUserToDeleteRows = false
+        Me.grdEF.AllowUserToOrderColumns = true
+        Me.grdEF.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.grdEF.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.grdEF.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colCta1, Me.colAcum1, Me.colSepara, Me.colCta2, Me.colAcum2})
+        Me.grdEF.Location = New System.Drawing.Point(10, 38)
+        Me.grdEF.MultiSelect = false
+        Me.grdEF.Name = "grdEF"
+        Me.grdEF.Size = New System.Drawing.Size(1019, 474)
+        Me.grdEF.TabIndex = 9
+        '
+        'colCta1
+        '
+        Me.colCta1.HeaderText = ""
+        Me.colCta1.MinimumWidth = 100
+        Me.colCta1.Name = "colCta1"
+        Me.colCta1.ReadOnly = true
+        Me.colCta1.Width = 300
+        '
+        'colAcum1
+        '
+        Me.colAcum1.HeaderText = ""
+        Me.colAcum1.MinimumWidth = 80
+        Me.colAcum1.Name = "colAcum1"
+        Me.colAcum1.ReadOnly = true
+        Me.colAcum1.Width = 110
+        '
+        'colSepara
+        '
+        Me.colSepara.HeaderText = ""
+        Me.colSepara.Name = "colSepara"
+        Me.colSepara.ReadOnly = true
+        Me.colSepara.Width = 50
+        '
+        'colCta2
+        '
+        Me.colCta2.HeaderText = ""
+        Me.colCta2.MinimumWidth = 100
+        Me.colCta2.Name = "colCta2"
+        Me.colCta2.ReadOnly = true
+        Me.colCta2.Width = 300
+        '
+        'colAcum2
+        '
+        Me.colAcum2.HeaderText = ""
+        Me.colAcum2.MinimumWidth = 80
+        Me.colAcum2.Name = "colAcum2"
+        Me.colAcum2.ReadOnly = true
+        Me.colAcum2.Width = 110
+        '
+        'dtPeriodo
+        '
+        Me.dtPeriodo.CustomFormat = "MMMM' de 'yyyy"
+        Me.dtPeriodo.Font = New System.Drawing.Font("Arial", 9!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
+        Me.dtPeriodo.Format = System.Windows.Forms.DateTimePickerFormat.Custom
+        Me.dtPeriodo.Location = New System.Drawing.Point(127, 9)
+        Me.dtPeriodo.Name = "dtPeriodo"
+        Me.dtPeriodo.Size = New System.Drawing.Size(156, 21)
+        Me.dtPeriodo.TabIndex = 3
+        Me.dtPeriodo.Value = New Date(2014, 9, 28, 0, 0, 0, 0)
+        '
+        'lbPeriodo
+        '
+        Me.lbPeriodo.AutoSize = true
+        Me.lbPeriodo.Font = New System.Drawing.Font("Arial", 9!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
+        Me.lbPeriodo.Location = New System.Drawing.Point(12, 11)
+        Me.lbPeriodo.Name = "lbPeriodo"
+        Me.lbPeriodo.Size = New System.Drawing.Size(109, 15)
+        Me.lbPeriodo.TabIndex = 2
+        Me.lbPeriodo.Text = "Período de datos :"
+        '
+        'frmEF_BalGral
+        '
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
+        Me.BackColor = System.Drawing.Color.White
+        Me.ClientSize = New System.Drawing.Size(1039, 567)
+        Me.Controls.Add(Me.Panel2)
+        Me.Controls.Add(Me.ts1)
+        Me.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
+        Me.Icon = CType(resources.GetObject("$this.Icon"),System.Drawing.Icon)
+        Me.Name = "frmEF_BalGral"
+        Me.Text = "Balance General"
+        Me.ts1.ResumeLayout(false)
+        Me.ts1.PerformLayout
+        Me.Panel2.ResumeLayout(false)
+        Me.Panel2.PerformLayout
+        CType(Me.grdEF,System.ComponentModel.ISupportInitialize).EndInit
+        Me.ResumeLayout(false)
+        Me.PerformLayout
+
+End Sub
+    Friend WithEvents ts1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents cmdMov_Primero As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdMov_Anterior As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdMov_Siguiente As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdMov_Ultimo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmdSalir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents dtPeriodo As System.Windows.Forms.DateTimePicker
+    Friend WithEvents lbPeriodo As System.Windows.Forms.Label
+    Friend WithEvents cmdPDF As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdExpExcel As System.Windows.Forms.ToolStripButton
+    Friend WithEvents grdEF As System.Windows.Forms.DataGridView
+    Friend WithEvents colCta1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents colAcum1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents colSepara As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents colCta2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents colAcum2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents cbPeriodo As System.Windows.Forms.ComboBox
+    Friend WithEvents cmdCambioFecha As System.Windows.Forms.Button
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class frmEM_Consulta
+    Inherits System.Windows.Forms.Form
+
+End Class

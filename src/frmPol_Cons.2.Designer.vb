@@ -1,0 +1,50 @@
+Partial Public Class frmPol_Cons
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ts1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents cmdCopiar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdPegar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdCortar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsss2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmdSalir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents panPol_Grd As System.Windows.Forms.Panel
+    Friend WithEvents grdPoliza As System.Windows.Forms.DataGridView
+    Friend WithEvents panPol_Totales As System.Windows.Forms.Panel
+    Friend WithEvents txDiferencia2 As System.Windows.Forms.TextBox
+    Friend WithEvents txDiferencia1 As System.Windows.Forms.TextBox
+    Friend WithEvents lbDiferencia As System.Windows.Forms.Label
+    Friend WithEvents txTot_Poliza2 As System.Windows.Forms.TextBox
+    Friend WithEvents txTot_Poliza1 As System.Windows.Forms.TextBox
+    Friend WithEvents lbTot_Poliza As System.Windows.Forms.Label
+    Friend WithEvents chkTipoMoneda As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdFlujo_Efectivo2 As System.Windows.Forms.Button
+    Friend WithEvents panFlujo_Efectivo As System.Windows.Forms.Panel
+    Friend WithEvents cbFlujo As System.Windows.Forms.ComboBox
+    Friend WithEvents cmdFlujo_Efectivo1 As System.Windows.Forms.Button
+    Friend WithEvents panPol_Opc As System.Windows.Forms.Panel
+    Friend WithEvents cmdGuardar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsss1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ts2 As System.Windows.Forms.ToolStrip
+    Friend WithEvents cmdMov_Primero As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdMov_Anterior As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdMov_Siguiente As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdMov_Ultimo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdMov_Elim As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdMov_Nuevo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsss3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents Timer2 As System.Windows.Forms.Timer
+    Friend WithEvents Timer3 As System.Windows.Forms.Timer
+    Friend WithEvents Timer4 As System.Windows.Forms.Timer
+    Friend WithEvents cmdPol_Primera As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdPol_Anterior As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdPol_Siguiente As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdPol_Ultima As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdPol_Eliminar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdPol_Nuevo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsssss2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmdModificar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbElab As System.Windows.Forms.Label
+    Friend WithEvents cmdPDF As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsss4 As System.Windows.Forms.ToolStripSeparator
+End Class

@@ -1,0 +1,49 @@
+Partial Class frmREG_Alta
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents tbar1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents cmdValidar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbSapara1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmdTexto As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdPDF As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdCorreo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbSapara2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmdSalir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents panelInicial As System.Windows.Forms.Panel
+    Friend WithEvents lbTipoInst As System.Windows.Forms.Label
+    Friend WithEvents txTipoInst As System.Windows.Forms.TextBox
+    Friend WithEvents cmdDesp1 As System.Windows.Forms.Button
+    Friend WithEvents cmdDesp0 As System.Windows.Forms.Button
+    Friend WithEvents panelUbica As System.Windows.Forms.Panel
+    Friend WithEvents txAP_Ubic As System.Windows.Forms.TextBox
+    Friend WithEvents lbAP_Ubic As System.Windows.Forms.Label
+    Friend WithEvents txAP_UbicEM As System.Windows.Forms.TextBox
+    Friend WithEvents lbAP_UbicEM As System.Windows.Forms.Label
+    Friend WithEvents panelCliente As System.Windows.Forms.Panel
+    Friend WithEvents txSol_Nom As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_Nom As System.Windows.Forms.Label
+    Friend WithEvents lbDatosSol As System.Windows.Forms.Label
+    Friend WithEvents txSol_RFC As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_RFC As System.Windows.Forms.Label
+    Friend WithEvents txSol_Col As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_Col As System.Windows.Forms.Label
+    Friend WithEvents txSol_Calle As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_Calle As System.Windows.Forms.Label
+    Friend WithEvents txSol_Edo As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_Edo As System.Windows.Forms.Label
+    Friend WithEvents txSol_Cd As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_Cd As System.Windows.Forms.Label
+    Friend WithEvents txSol_EMail As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_EMail As System.Windows.Forms.Label
+    Friend WithEvents txSol_Tel As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_Tel As System.Windows.Forms.Label
+    Friend WithEvents txSol_CP As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_CP As System.Windows.Forms.Label
+    Friend WithEvents txSol_Contacto As System.Windows.Forms.TextBox
+    Friend WithEvents lbSol_Contacto As System.Windows.Forms.Label
+    Friend WithEvents panelCompra As System.Windows.Forms.Panel
+    Friend WithEvents lbDatosFact As System.Windows.Forms.Label
+    Friend WithEvents txFA_Dist As System.Windows.Forms.TextBox
+    Friend WithEvents lbFA_Dist As System.Windows.Forms.Label
+    Friend WithEvents cbFA_Dist As System.Windows.Forms.ComboBox
+End Class
