@@ -114,31 +114,30 @@ Partial Public Class frmAP_Menu
 
     End Sub
     ''' <summary>
-    ''' Process.Start with a URL opens it in the default browser, which .NET Framework does through
-    ''' the shell.
+    ''' pfw_Archivo_Abrir hands a URL to the system's opener, which shows it in the default browser.
     ''' </summary>
     Private Sub tsmi_SAT_ConsCFDI_Click(sender As System.Object, e As System.EventArgs) Handles tsmi_SAT_ConsCFDI.Click, tsmi_SAT_ConsCFDI2.Click
 
         Dim wsURL As String = "https://portalcfdi.facturaelectronica.sat.gob.mx/"
-        System.Diagnostics.Process.Start(wsURL)
+        pfw_Archivo_Abrir(wsURL)
 
     End Sub
     Private Sub tsmi_SAT_DescargaCSD_Click(sender As System.Object, e As System.EventArgs) Handles tsmi_SAT_DescargaCSD.Click, tsmi_SAT_DescargaCSD2.Click
 
         Dim wsURL As String = "https://portalsat.plataforma.sat.gob.mx/RecuperacionDeCertificados"
-        System.Diagnostics.Process.Start(wsURL)
+        pfw_Archivo_Abrir(wsURL)
 
     End Sub
     Private Sub tsmi_SAT_ValidaCFDI_Click(sender As System.Object, e As System.EventArgs) Handles tsmi_SAT_ValidaCFDI.Click, tsmi_SAT_ValidaCFDI2.Click
 
         Dim wsURL As String = "https://www.consulta.sat.gob.mx/sicofi_web/moduloECFD_plus/ValidadorCFDI/Validador%20cfdi.html"
-        System.Diagnostics.Process.Start(wsURL)
+        pfw_Archivo_Abrir(wsURL)
 
     End Sub
     Private Sub tsmi_SAT_VerifCFDI_Click(sender As System.Object, e As System.EventArgs) Handles tsmi_SAT_VerifCFDI.Click, tsmi_SAT_VerifCFDI2.Click
 
         Dim wsURL As String = "https://verificacfdi.facturaelectronica.sat.gob.mx/"
-        System.Diagnostics.Process.Start(wsURL)
+        pfw_Archivo_Abrir(wsURL)
 
     End Sub
     Private Sub tsmi_US_Act_Click(sender As System.Object, e As System.EventArgs) Handles tsmi_US_Act.Click
@@ -539,7 +538,7 @@ L1:     If Err.Number <> 0 Then wsMsg = wsMsg & vbNewLine & "Error # " & Err.Num
         Dim wsURL As String = "http://www.producto.example/zenrorel.html"
         ' The wait cursor covers the time Process.Start takes to launch the browser.
         Me.Cursor = Cursors.WaitCursor : LinkLabel1.Cursor = Cursors.WaitCursor
-        System.Diagnostics.Process.Start(wsURL)
+        pfw_Archivo_Abrir(wsURL)
         Me.Cursor = Cursors.Default : LinkLabel1.Cursor = Cursors.Default
 
     End Sub

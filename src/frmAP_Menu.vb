@@ -49,7 +49,7 @@ Partial Public Class frmAP_Menu
     ''' Takes CancelEventArgs so it can veto closing. Closing is cancelled while AP_DBg_EMA stays
     ''' non-empty.
     ''' </summary>
-    Private Sub frmAP_Menu_Close(sender As Object, e As CancelEventArgs)
+    Private Sub frmAP_Menu_Close(sender As Object, e As CancelEventArgs) Handles Me.Closing
         If AP_DBg_EMA <> "" Then
             pfrEMA_Cerrar(True, "-")
             ' pfrEMA_Cerrar gives no return value here. A non-empty AP_DBg_EMA after the call is

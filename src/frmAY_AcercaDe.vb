@@ -130,7 +130,7 @@ Public Class frmAY_AcercaDe
 
         Me.Cursor = Cursors.WaitCursor
         pobjLinkL.Cursor = Cursors.WaitCursor
-        Process.Start(pstrNavega)
+        pfw_Archivo_Abrir(pstrNavega)
         Me.Cursor = Cursors.Default
         pobjLinkL.Cursor = Cursors.Default
 

@@ -717,7 +717,7 @@ Public Class frmBal_Balanza
                 ' These columns are hidden rather than removed because CellFormatting still reads
                 ' TipoCta from every row.
                 Case "IdMovBalanza", "IdCta", "IdBalanza", "TipoCta"
-                    grdBal.Columns(iCols).Width = 0
+                    grdBal.Columns(iCols).Width = grdBal.Columns(iCols).MinimumWidth
                     grdBal.Columns(iCols).Visible = False
                 Case "NumCta"
                     grdBal.Columns(iCols).Width = 120

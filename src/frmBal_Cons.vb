@@ -353,7 +353,7 @@ L2:
             If tx.Name = Choose(iItem, txSdoIni.Name, txDebe.Name, txHaber.Name) Then
                 sAux = sAux.Replace("$", "")
                 sAux = sAux.Replace(",", "")
-                dbSdoFin = EvalCM(sAux)
+                dbSdoFin = EvalCM(sAux, 0)
                 tx.Text = pffNum(dbSdoFin, "M")
             Else
                 dbSdoFin = CS_Numero(sAux)
@@ -564,7 +564,7 @@ L2:
         Dim cDatosComp() As DataRow
         Dim iBal As Long, iBalCta As Long
         If iEstado = eTabla.Nuevo Then
-            iBal = pfrBal_Verif(dtPeriodo.Value)
+            iBal = pfrBal_Verif(dtPeriodo.Value, 0)
             ' Single quotes are doubled so an account number containing one does not break the
             ' DataTable.Select filter.
             cDatosComp = dsEMA_CC.Tables("Catalogo_Cuentas").Select("NumCta = '" & cbCC_Num.Text.Replace("'", "''") & "'")
@@ -646,7 +646,7 @@ L2:
             Me.Close()
             Return False
         Else
-            Call pfaActualiza("Balanza_Cueta", Me.Name)
+            Call pfaActualiza("Balanza_Cuenta", Me.Name)
 
             Return subCtrIni()
         End If

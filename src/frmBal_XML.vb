@@ -732,7 +732,7 @@ Public Class frmBal_XML
         For i As Integer = 0 To grdXML.ColumnCount - 1
             Select Case grdXML.Columns(i).Name
                 Case "IdCta"
-                    grdXML.Columns(i).Width = 0
+                    grdXML.Columns(i).Width = grdXML.Columns(i).MinimumWidth
                     grdXML.Columns(i).Visible = False
                 Case "Exportar"
                     grdXML.Columns(i).Width = 70

@@ -318,6 +318,12 @@ Partial Public Class frmCFDI_CargarDatos_Poliza
         Call frm_Resize(sender, e)
     End Sub
 
+    Private Sub frm_Resize(sender As Object, e As EventArgs) Handles Me.Resize
+        ' Keeps the grid's left margin on both sides and at the bottom of Panel2, below panPoliza.
+        grdCFDIs.Width = Math.Max(100, Panel2.ClientSize.Width - grdCFDIs.Left * 2)
+        grdCFDIs.Height = Math.Max(100, Panel2.ClientSize.Height - grdCFDIs.Top - grdCFDIs.Left)
+    End Sub
+
     Private Sub grd_cb_SelectedIndexChanged(sender As Object, e As EventArgs)
 
         If boEnProceso Then Exit Sub

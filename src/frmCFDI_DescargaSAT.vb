@@ -252,7 +252,7 @@ Public Class frmCFDI_DescargaSAT
     End Sub
 
     Private Sub tx_KeyDown(sender As Object, e As KeyEventArgs) _
-        Handles txLog.KeyDown, txUbicDescarga.KeyDown, txRFC.KeyDown, txInicio.KeyDown, txInicio.KeyDown, txFinal.KeyDown, txFinal.KeyDown
+        Handles txLog.KeyDown, txUbicDescarga.KeyDown, txRFC.KeyDown, txInicio.KeyDown, txFinal.KeyDown
         If e.KeyCode <> Keys.Enter Then Exit Sub
 
         Dim bShiftEsPresionado As Boolean

@@ -224,7 +224,7 @@ Public Class frmCFDIs_Listado
             ' iCantCFDI.
             ReDim Preserve aCFDI(14, iCantCFDI)
             pfrCFDI_DatosXML2(asArchivos(iCont), aCFDI, iCantCFDI)
-            pfrCFDI_GuardarXML(aCFDI, iCantCFDI, "", True)
+            pfrCFDI_GuardarXML(aCFDI, iCantCFDI, "", True, New String() {})
 
             ' asArchivos is reused to hold quoted UUIDs. iCantCFDI never exceeds iCont, so this
             ' only overwrites names that were already read.
@@ -256,7 +256,7 @@ Errores:
     End Sub
     Private Sub cmdExpExcel_Click(sender As Object, e As EventArgs) Handles cmdExpExcel.Click
         Dim sPeriodo As String = lbPeriodo.Text & " " & If(boCB_Periodo, cbPeriodo.Text, dtPeriodo.Text)
-        pfcEX_Excel({Me.Text, sPeriodo}, grdCFDIs)
+        pfcEX_Excel({Me.Text, sPeriodo}, grdCFDIs, New String() {}, 0)
     End Sub
 
     Private Sub cmdMov_Anterior_Click(sender As Object, e As EventArgs) Handles cmdMov_Anterior.Click
@@ -312,7 +312,7 @@ Errores:
     Private Sub cmdXML_Click(sender As Object, e As EventArgs) Handles cmdXML.Click
         Dim asCFDI(13, 0) As String
 
-        If pfrCFDI_ImportarXML("", iPeriodo, 0, asCFDI, grdCFDIs, False, Me.Name) Then
+        If pfrCFDI_ImportarXML("", iPeriodo, 0, asCFDI, grdCFDIs, False, Me.Name, 0, True) Then
             boEnProceso = False : Exit Sub
         End If
 
@@ -775,7 +775,7 @@ Errores:
             sEs.Append("")
         End If
 
-        If pfrCFDIs_Datos(aCFDI, aEstadoCFDI, iCantCargaCFDI, dtFecIni, dtFecFin, -1, iCFDI_Dh, oTipo, 0, sRFC, CS_QuitarGuiones(sMostrarRFC), sEs.ToString) Then
+        If pfrCFDIs_Datos(aCFDI, aEstadoCFDI, iCantCargaCFDI, dtFecIni, dtFecFin, -1, iCFDI_Dh, oTipo, 0, sRFC, CS_QuitarGuiones(sMostrarRFC), sEs.ToString, False) Then
             subQuitarActualizar(True)
             Return True
         End If

@@ -410,7 +410,7 @@ Public Class frmEF_AnalisisCtas
         Next
 
         Dim dsDatos As New DataSet
-        If pfrEF_DataSet2(dsDatos, iPeriodo, iPeriodoF) Then Return True
+        If pfrEF_DataSet2(dsDatos, iPeriodo, iPeriodoF, "") Then Return True
         ' This count feeds the total box and the Next/Last enabling in subVerificarEstado.
         iCantCtas = dsDatos.Tables("Catalogo_Saldo").Rows.Count
         grdEF.DataSource = dsDatos.Tables("Catalogo_Saldo")
@@ -436,7 +436,7 @@ Public Class frmEF_AnalisisCtas
                 Case "IdMov", "IdCta", "IdSubCtaDe", "SubCtaDe",
                     "Afectable", "TipoCuenta",
                     "Periodo", "UltimaAct"
-                    grdEF.Columns(c).Width = 0
+                    grdEF.Columns(c).Width = grdEF.Columns(c).MinimumWidth
                     grdEF.Columns(c).Visible = False
                 Case "NumCta"
                     grdEF.Columns(c).Width = 120

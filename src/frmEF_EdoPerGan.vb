@@ -365,8 +365,8 @@ Public Class frmEF_EdoPerGan
         dsCC = New DataSet
         dsTCD = New DataSet
 
-        If pfrCC_DataSet3(dsCC) = True Then Return True
-        If pfrCC_TipoCtaDiff_DataSet(dsTCD) = True Then Return True
+        If pfrCC_DataSet3(dsCC, "") = True Then Return True
+        If pfrCC_TipoCtaDiff_DataSet(dsTCD, "") = True Then Return True
 
         grdEF.DefaultCellStyle.NullValue = ""
         grdEF.AllowUserToAddRows = False                'para que no me permita añadir filas el usuario

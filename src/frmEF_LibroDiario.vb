@@ -711,7 +711,7 @@ Public Class frmEF_LibroDiario
             Select Case grdEF.Columns(iContador).Name
 
                 Case "IdCta", "IdPoliza", "IdMovPoliza", "TipoMov"
-                    grdEF.Columns(iContador).Width = 0
+                    grdEF.Columns(iContador).Width = grdEF.Columns(iContador).MinimumWidth
                     grdEF.Columns(iContador).Visible = False
 
                 Case "FechaPoliza"

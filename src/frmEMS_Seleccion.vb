@@ -822,13 +822,13 @@ L_ErrCargar:
                 Case "IdEmp", "Ubicacion", "GUID_EMS"            ' No visibles
                     grdEMS.Columns(iCol).Visible = False
                 Case "EmpSelect", "Estado", "ManejoEsp"          ' Estas columnas son de servicio
-                    grdEMS.Columns(iCol).Width = 0
+                    grdEMS.Columns(iCol).Width = grdEMS.Columns(iCol).MinimumWidth
                     grdEMS.Columns(iCol).Visible = False
                 Case "Materia"
                     grdEMS.Columns(iCol).Width = 280
 
                 Case "Alumno"
-                    grdEMS.Columns(iCol).Width = If(tipoUsuario > 100, 0, 250)
+                    grdEMS.Columns(iCol).Width = If(tipoUsuario > 100, grdEMS.Columns(iCol).MinimumWidth, 250)
 
 
                 Case "NomEmpresa"

@@ -239,7 +239,7 @@ Salir:
                                txCSD_Verif_Pass.Text,
                                txCSD_Verif_key.Text,
                                txCSD_Verif_RFC.Text,
-                               txCSD_RFC.Text, True, Nothing)
+                               txCSD_RFC.Text, True, Now)
         Else
             pfCSD_Verif(txCSD_Cer.Text,
                                txCSD_Key.Text,
@@ -253,7 +253,7 @@ Salir:
                                txCSD_Verif_Pass.Text,
                                txCSD_Verif_key.Text,
                                txCSD_Verif_RFC.Text,
-                               txCSD_RFC.Text, True, Nothing)
+                               txCSD_RFC.Text, True, Now)
         End If
 
         cmdGuardar.Enabled = (txCSD_Tipo.Text = "CSD") Or (txCSD_Tipo.Text = "Fiel")
@@ -363,7 +363,7 @@ Salir:
             Dim Ruta As String = My.Computer.FileSystem.GetParentPath(Ctrl.Text)
             Ruta = "\EXPLORER.EXE /n,/e," & Ruta
             Ruta = System.Environment.GetEnvironmentVariable("WinDir") + Ruta
-            Shell(Ruta, AppWinStyle.NormalFocus)
+            pfw_Archivo_Abrir(My.Computer.FileSystem.GetParentPath(Ctrl.Text))
         End If
     End Sub
     Private Sub tx_GotFocus(sender As Object, e As EventArgs) Handles txCSD_Cer.GotFocus,

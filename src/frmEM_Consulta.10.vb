@@ -198,7 +198,7 @@ Partial Public Class frmEM_Consulta
                 '---Revisa si hay alguna forma del catálogo de cuentas
                 If System.Windows.Forms.Application.OpenForms.Count > 2 Then
                     For Each FrmRef In System.Windows.Forms.Application.OpenForms
-                        If FrmRef Is m_frmCC_Consulta Then
+                        If FrmRef Is My.Forms.m_frmCC_Consulta Then
                             MsgBox("No es posible modificar la configuración del Catálogo de Cuentas mientras se encuentre abierta la pantalla de la ""Consulta del Catálogo de Cuentas"", favor de cerrar la pantalla e intentar nuevamente", MsgBoxStyle.Critical, Me.Text)
                             dtrEMA_EM.CancelEdit()
                             dtrSEM_EM.CancelEdit()

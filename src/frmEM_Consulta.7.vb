@@ -432,7 +432,7 @@ SalidaErrorValidate:
         If boModificar Then Exit Sub
         Dim suPath As String = modACE_Comun.pfwPath_Dir(txEM_Ubic.Text)
         If suPath = "" Then Exit Sub
-        Process.Start("Explorer.exe", suPath)
+        pfw_Archivo_Abrir(suPath)
     End Sub
     '============================================================================================
     Private Sub txEM_RFC_Validating(sender As Object, e As CancelEventArgs) Handles txEM_RFC.Validating

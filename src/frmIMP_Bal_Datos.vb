@@ -406,6 +406,13 @@ vbError:
                     drSelect = dsEMP.Tables("Catalogo_Cuentas").Select("NumCta='" & aDatos(0) & "'")
                     If drSelect.Count > 0 Then iCta = drSelect(0)("IdCta")
                 End If
+                ' The text importers drop the separators ("10201000" for "102-01-000"), so the
+                ' catalog is also matched on the code without them.
+                If iCta = 0 Then
+                    For Each drCta As DataRow In dsEMP.Tables("Catalogo_Cuentas").Rows
+                        If CStr(drCta("NumCta")).Replace("-", "") = sNumCta.Replace("-", "") Then iCta = drCta("IdCta") : aDatos(0) = sNumCta.Replace("-", "") : Exit For
+                    Next
+                End If
                 For iPos As Integer = 2 To 5
                     aDatos(iPos) = CS_Numero(aDatos(iPos))
                     If aDatos(iPos) = "" Or Not IsNumeric(aDatos(iPos)) Then aDatos(iPos) = "0"

@@ -498,7 +498,7 @@ Termina:
 
         For nCol = 0 To grdIMP.ColumnCount - 1
             Select Case grdIMP.Columns(nCol).Name
-                Case "id" : grdIMP.Columns(nCol).Width = 0 : grdIMP.Columns(nCol).Visible = False
+                Case "id" : grdIMP.Columns(nCol).Width = grdIMP.Columns(nCol).MinimumWidth : grdIMP.Columns(nCol).Visible = False
                 Case "importar"
                     grdIMP.Columns(nCol).Width = 60
                     grdIMP.Columns(nCol).HeaderText = "Importar"
@@ -519,9 +519,9 @@ Termina:
                     If boCodAgrup Then
                         grdIMP.Columns(nCol).Width = 120 : grdIMP.Columns(nCol).HeaderText = "Códgo Agrupador del SAT"
                     Else
-                        grdIMP.Columns(nCol).Width = 0 : grdIMP.Columns(nCol).Visible = False
+                        grdIMP.Columns(nCol).Width = grdIMP.Columns(nCol).MinimumWidth : grdIMP.Columns(nCol).Visible = False
                     End If
-                Case Else : grdIMP.Columns(nCol).Width = 0 : grdIMP.Columns(nCol).Visible = False
+                Case Else : grdIMP.Columns(nCol).Width = grdIMP.Columns(nCol).MinimumWidth : grdIMP.Columns(nCol).Visible = False
             End Select
             ' Only "importar" starts editable. For every other column the first term is already
             ' True, so it is read-only whatever chkMod says. The chkMod handler later opens

@@ -403,7 +403,7 @@ Public Class frmIMP_PolizasDatos
         For n = 0 To grdIMP.ColumnCount - 1
             Select Case grdIMP.Columns(n).Name
                 Case "id"
-                    grdIMP.Columns(n).Width = 0
+                    grdIMP.Columns(n).Width = grdIMP.Columns(n).MinimumWidth
                     grdIMP.Columns(n).Visible = False
                 Case "importar"
                     grdIMP.Columns(n).Width = 60
@@ -421,13 +421,13 @@ Public Class frmIMP_PolizasDatos
                     grdIMP.Columns(n).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
                     grdIMP.Columns(n).DefaultCellStyle.Format = "dd-MMM-yyyy"
                 Case "Periodo"
-                    grdIMP.Columns(n).Width = 0
+                    grdIMP.Columns(n).Width = grdIMP.Columns(n).MinimumWidth
                     grdIMP.Columns(n).Visible = False
                 Case "Concepto"
                     grdIMP.Columns(n).Width = 200
                     grdIMP.Columns(n).HeaderText = "Concepto"
                 Case "IdCta"
-                    grdIMP.Columns(n).Width = 0
+                    grdIMP.Columns(n).Width = grdIMP.Columns(n).MinimumWidth
                     grdIMP.Columns(n).Visible = False
                 Case "NumCta"
                     grdIMP.Columns(n).Width = 120
@@ -451,7 +451,7 @@ Public Class frmIMP_PolizasDatos
                 ' Any property not listed here stays hidden, so a new field of IMP_Poliza needs
                 ' its own case to appear.
                 Case Else
-                    grdIMP.Columns(n).Width = 0
+                    grdIMP.Columns(n).Width = grdIMP.Columns(n).MinimumWidth
                     grdIMP.Columns(n).Visible = False
             End Select
             ' The expression reduces to "ReadOnly unless the column is importar", so at load only

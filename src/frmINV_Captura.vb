@@ -350,7 +350,7 @@ Partial Public Class frmINV_Captura
         pfcTx_Foco(Lb, "Az2", True, tx, False, Nothing, 0, 0)
     End Sub
     Private Sub tx_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txConcepto.KeyDown, txValorCompra.KeyDown, txFechaCompra.KeyDown, txDepreciacionAnual.KeyDown,
-        txCtaAct1.KeyDown, txCtaAct1.KeyDown, txCtaAct2.KeyDown, txCtaAct2.KeyDown, txCtaGas1.KeyDown, txCtaGas2.KeyDown, txINV_ID.KeyDown
+        txCtaAct1.KeyDown, txCtaAct2.KeyDown, txCtaGas1.KeyDown, txCtaGas2.KeyDown, txINV_ID.KeyDown
         Dim Backwards As Boolean
 
         If e.KeyCode <> Keys.Enter Then Exit Sub

@@ -146,7 +146,7 @@ hWeb_Resize_Err:
             ' the text cannot end the argument early.
             sParam = "\EXPLORER.EXE /n,/e,""" & sParam.Replace("""", "") & """"
             sParam = Environment.GetEnvironmentVariable("WinDir") & sParam
-            Shell(sParam, AppWinStyle.NormalFocus, False, -1)
+            pfw_Archivo_Abrir(txArchivoDeposito.Text)
         End If
 
     End Sub

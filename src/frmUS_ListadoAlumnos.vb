@@ -2,6 +2,7 @@ Public Class frmUS_ListadoAlumnos
 
     Private boEnProceso As Boolean = True ' Para evitar otros eventos cuando estas en formLoad
     Private boCerrarForm As Boolean = False
+    Private sVerMateria As String = "", sVerAlumno As String = ""
 
     Private Sub cmdAgregar_Click(sender As Object, e As EventArgs) Handles cmdAgregar.Click
         Me.Visible = False
@@ -45,6 +46,27 @@ Public Class frmUS_ListadoAlumnos
 
     Private Sub cmdEnviarValidacion_Click(sender As Object, e As EventArgs) Handles cmdEnviarValidacion.Click
         MsgBox("No fue posible enviar el correo de validación del Alumno seleccionado", MsgBoxStyle.Critical, Text)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the company selection filtered to the subject and student of the current row, once
+    ''' the selection has loaded its combos.
+    ''' </summary>
+    Private Sub cmdVerEmpresas_Click(sender As Object, e As EventArgs) Handles cmdVerEmpresas.Click
+        If grdAlumnos.CurrentRow Is Nothing Then Exit Sub
+        sVerMateria = CStr(grdAlumnos.CurrentRow.Cells("colMateria").Value)
+        sVerAlumno = CStr(grdAlumnos.CurrentRow.Cells("colAlumno").Value)
+        AddHandler frmEMS_Seleccion.VisibleChanged, AddressOf frmEMS_Seleccion_Filtrar
+        frmEMS_Seleccion.ShowDialog(Me)
+        RemoveHandler frmEMS_Seleccion.VisibleChanged, AddressOf frmEMS_Seleccion_Filtrar
+    End Sub
+
+    Private Sub frmEMS_Seleccion_Filtrar(sender As Object, e As EventArgs)
+        With frmEMS_Seleccion
+            If Not .Visible Then Exit Sub
+            .cbMateria.SelectedIndex = .cbMateria.FindStringExact(sVerMateria)
+            .cbAlumno.SelectedIndex = .cbAlumno.FindStringExact(sVerAlumno)
+        End With
     End Sub
 
     Private Sub cmdSalir_Click(sender As Object, e As EventArgs) Handles cmdSalir.Click
@@ -92,11 +114,11 @@ Public Class frmUS_ListadoAlumnos
         grdAlumnos.Height = Panel2.Height - grdAlumnos.Top - grdAlumnos.Left
     End Sub
 
-    Private Sub grdAlumnos_SelectionChanged(sender As Object, e As EventArgs)
+    Private Sub grdAlumnos_SelectionChanged(sender As Object, e As EventArgs) Handles grdAlumnos.SelectionChanged
         subVerificarEstado()
     End Sub
 
-    Private Sub grdAlumnos_GotFocus(sender As Object, e As EventArgs)
+    Private Sub grdAlumnos_GotFocus(sender As Object, e As EventArgs) Handles grdAlumnos.GotFocus
         subVerificarEstado()
     End Sub
 

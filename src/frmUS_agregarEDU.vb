@@ -84,8 +84,14 @@ Public Class frmUS_agregarEDU
             MsgBox("Es necesario que se llene correctamente el campo del nombre del " & cbTipoUsuario.Text, MsgBoxStyle.Critical, Me.Text)
         Else
             Dim iMaterias As Long = If(iTipoUsuario = 1, -100, -1000)
+            ' A student is registered in the subject chosen in cbMateria.
+            Dim lIdMateria As Long = 0
+            If iTipoUsuario = 2 Then
+                If cbMateria.SelectedIndex < 0 Then MsgBox("Es necesario que se seleccione la materia del Alumno", MsgBoxStyle.Critical, Me.Text) : Exit Sub
+                lIdMateria = CLng(cbMateria.SelectedValue)
+            End If
             ' When pfrUS_Alta returns True, the dialog stays open and keeps its entries.
-            If pfrUS_Alta(txUsuario.Text, "", "", False, False, iMaterias, txCorreoUsuario.Text) Then Exit Sub
+            If pfrUS_Alta(txUsuario.Text, "", "", False, False, iMaterias, txCorreoUsuario.Text, lIdMateria) Then Exit Sub
 
             ' With no active user, this dialog is hidden before the user selection screen opens.
             If IdUsuarioAct = 0 Then
@@ -132,6 +138,12 @@ Public Class frmUS_agregarEDU
             txUsuario.Text = ""
             txCorreoUsuario.Text = ""
             pfrUS_TipoEdu(cbTipoUsuario)
+            ' The subjects of the current teacher, for the student's registration.
+            Dim daMat As New System.Data.OleDb.OleDbDataAdapter, dsMat As New DataSet
+            If pfrUS_MateriaDataSet(IdUsuarioAct, daMat, dsMat, True) Then Return True
+            cbMateria.DisplayMember = "Nombre"
+            cbMateria.ValueMember = "IdMateria"
+            cbMateria.DataSource = dsMat.Tables("Materias")
 
             If AP_TipoAuto = "EDUCACION" Or AP_TipoAuto = "ALUMNO-EDUCACION" Or AP_TipoAuto = "MAESTRO-EDUCACION" Then
                 iTipoUsuario = 1

@@ -171,6 +171,8 @@ Partial Module modACE_Comun
         'Recibe:    sNomYUbicArch = Ruta y nombre completo del archivo del que se desea conocer el programa que lo abre predeterminadamente.
         'Devuelve:  Ruta y nombre del programa que abre el archivo en mención.
         On Error Resume Next
+        ' En Linux (Mono) no hay FindExecutable: archivos y direcciones los abre el programa del sistema.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Return pfw_Abridor()
         Dim lResult As Long
         Dim sNombre As String
         Dim sUbicacion As String
@@ -197,6 +199,13 @@ Partial Module modACE_Comun
             End If
         End If
         pfw_Archivo_Exe = sRutaExe
+    End Function
+
+    ''' <summary>Programa del sistema que abre archivos y direcciones en Linux: xdg-open, o el indicado en la variable ZENROREL_ABRIR.</summary>
+    Public Function pfw_Abridor() As String
+        Dim sAbridor As String = Environment.GetEnvironmentVariable("ZENROREL_ABRIR")
+        If String.IsNullOrEmpty(sAbridor) Then sAbridor = "xdg-open"
+        Return sAbridor
     End Function
 
     Public Function pfw_Archivo_Abrir(ByVal sArchivo As String) As Boolean
@@ -252,6 +261,7 @@ Partial Module modACE_Comun
             slugar = "htmlfile\shell\open\command"
             key = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(slugar, False)
         End If
+        If key Is Nothing Then Return pfw_Archivo_Abrir(sArchivo)
         ' The key's default value is a command line that starts with a quoted program path. The
         ' text between the first pair of double quotes is that path.
         sCmd = DirectCast(key.GetValue(Nothing, Nothing), String).Split(New Char() {""""c})(1)
@@ -381,7 +391,7 @@ Partial Module modACE_Comun
         End Try
     End Function
 
-    Public Sub pfw_Web_ACE(ByVal sPath As String, sExe As String, boAbrir As Boolean)
+    Public Sub pfw_Web_ACE(ByVal sPath As String, ByRef sExe As String, boAbrir As Boolean)
         'Propósito: Crear y abrir la página de internet de ACE (localmente).
         'Llamado:   Script interno de ACE.
         'Recibe:    sPath = Ruta a utilizar

@@ -61,7 +61,8 @@ Partial Module modACE_Comun
         'Función que devuelve la ruta en donde se encuentra un archivo
         Dim lPos As Long  'Posición del "\"
 
-        lPos = InStrRev(sPath, "\", , vbTextCompare)
+        ' A file dialog under Mono returns "/" paths, so either separator counts.
+        lPos = Math.Max(InStrRev(sPath, "\", , vbTextCompare), InStrRev(sPath, "/", , vbTextCompare))
         If lPos > 0 Then
             pfwPath_Dir = Mid(sPath, 1, lPos)
 
@@ -80,11 +81,11 @@ Partial Module modACE_Comun
 
         Dim lPos, lPos1 As Long  'Posición del "\"
 
-        lPos = InStrRev(sPath, "\", , vbTextCompare)
+        lPos = Math.Max(InStrRev(sPath, "\", , vbTextCompare), InStrRev(sPath, "/", , vbTextCompare))
 
         If lPos > 0 Then
 
-            lPos1 = InStrRev(sPath, "\", lPos - 1, vbTextCompare)
+            lPos1 = Math.Max(InStrRev(sPath, "\", lPos - 1, vbTextCompare), InStrRev(sPath, "/", lPos - 1, vbTextCompare))
             If lPos1 > 0 Then
 
                 pfwPath_DirFuente = Mid(sPath, 1, lPos1)
@@ -170,7 +171,7 @@ Partial Module modACE_Comun
         'Función que devuelve el nombre de un archivo sin incluir la carpeta ni la extención
         Dim lPos, lPos1 As Long  'Posición del "\"
 
-        lPos = InStrRev(sPath, "\", , vbTextCompare)
+        lPos = Math.Max(InStrRev(sPath, "\", , vbTextCompare), InStrRev(sPath, "/", , vbTextCompare))
 
         If lPos > 0 Then
 

@@ -6,8 +6,83 @@ Partial Module modACE_Comun
 
     ''---------------------------------------------------------------------------------------------------------
     ''Win API ---
-    Private Declare Unicode Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringW" (lpApplicationName As String, lpKeyName As String, lpString As String, lpFileName As String) As Integer
-    Private Declare Unicode Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringW" (lpApplicationName As String, lpKeyName As String, lpDefault As String, lpReturnedString As String, nSize As Integer, lpFileName As String) As Integer
+    ' kernel32 no existe en Linux (Mono): lectura y escritura de archivos INI con las mismas reglas que
+    ' GetPrivateProfileString/WritePrivateProfileString. Grupo y clave sin distinguir mayúsculas; el valor
+    ' sin espacios a los lados ni comillas que lo encierren; clave Nothing borra el grupo, valor Nothing
+    ' borra la clave. Un nombre sin carpeta (como "ACExpress.ini") va a la carpeta de Windows en Windows;
+    ' aquí a la carpeta de configuración del usuario (~/.config).
+    Private Function pfwIni_Ruta(lpFileName As String) As String
+        If lpFileName.IndexOfAny(New Char() {"\"c, "/"c}) >= 0 Then Return lpFileName
+        Dim sCarpeta As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+        If Environment.OSVersion.Platform <> PlatformID.Unix Then sCarpeta = Environment.GetFolderPath(Environment.SpecialFolder.Windows)
+        System.IO.Directory.CreateDirectory(sCarpeta)
+        Return System.IO.Path.Combine(sCarpeta, lpFileName)
+    End Function
+    Private Function pfwIni_Lineas(lpFileName As String, lpApplicationName As String, ByRef iGrupo As Integer, ByRef iFin As Integer) As List(Of String)
+        Dim sRuta As String = pfwIni_Ruta(lpFileName)
+        Dim aLineas As New List(Of String)
+        If System.IO.File.Exists(sRuta) Then aLineas.AddRange(System.IO.File.ReadAllLines(sRuta))
+        iGrupo = -1 : iFin = aLineas.Count
+        For i As Integer = 0 To aLineas.Count - 1
+            Dim sLinea As String = aLineas(i).Trim()
+            If sLinea.StartsWith("[") AndAlso sLinea.Contains("]") Then
+                If iGrupo >= 0 Then iFin = i : Exit For
+                If String.Compare(sLinea.Substring(1, sLinea.IndexOf("]") - 1).Trim(), lpApplicationName, True) = 0 Then iGrupo = i
+            End If
+        Next
+        Return aLineas
+    End Function
+    Private Function pfwIni_Clave(aLineas As List(Of String), iGrupo As Integer, iFin As Integer, lpKeyName As String) As Integer
+        If iGrupo < 0 Then Return -1
+        For i As Integer = iGrupo + 1 To iFin - 1
+            Dim iIgual As Integer = aLineas(i).IndexOf("=")
+            If iIgual > 0 AndAlso String.Compare(aLineas(i).Substring(0, iIgual).Trim(), lpKeyName, True) = 0 Then Return i
+        Next
+        Return -1
+    End Function
+    Private Function WritePrivateProfileString(lpApplicationName As String, lpKeyName As String, lpString As String, lpFileName As String) As Integer
+        Try
+            Dim iGrupo, iFin As Integer
+            Dim aLineas As List(Of String) = pfwIni_Lineas(lpFileName, lpApplicationName, iGrupo, iFin)
+            If lpKeyName Is Nothing Then
+                If iGrupo >= 0 Then aLineas.RemoveRange(iGrupo, iFin - iGrupo)
+            Else
+                Dim iClave As Integer = pfwIni_Clave(aLineas, iGrupo, iFin, lpKeyName)
+                If lpString Is Nothing Then
+                    If iClave >= 0 Then aLineas.RemoveAt(iClave)
+                ElseIf iClave >= 0 Then
+                    aLineas(iClave) = lpKeyName & "=" & lpString
+                ElseIf iGrupo >= 0 Then
+                    ' Después de la última línea con contenido del grupo
+                    While iFin - 1 > iGrupo AndAlso aLineas(iFin - 1).Trim() = "" : iFin -= 1 : End While
+                    aLineas.Insert(iFin, lpKeyName & "=" & lpString)
+                Else
+                    aLineas.Add("[" & lpApplicationName & "]")
+                    aLineas.Add(lpKeyName & "=" & lpString)
+                End If
+            End If
+            System.IO.File.WriteAllLines(pfwIni_Ruta(lpFileName), aLineas)
+            Return 1
+        Catch
+            Return 0
+        End Try
+    End Function
+    Private Function GetPrivateProfileString(lpApplicationName As String, lpKeyName As String, lpDefault As String, ByRef lpReturnedString As String, nSize As Integer, lpFileName As String) As Integer
+        Dim sValor As String = If(lpDefault, "").TrimEnd()
+        Try
+            Dim iGrupo, iFin As Integer
+            Dim aLineas As List(Of String) = pfwIni_Lineas(lpFileName, lpApplicationName, iGrupo, iFin)
+            Dim iClave As Integer = pfwIni_Clave(aLineas, iGrupo, iFin, lpKeyName)
+            If iClave >= 0 Then
+                sValor = aLineas(iClave).Substring(aLineas(iClave).IndexOf("=") + 1).Trim()
+                If sValor.Length > 1 AndAlso (sValor(0) = """"c Or sValor(0) = "'"c) AndAlso sValor(sValor.Length - 1) = sValor(0) Then sValor = sValor.Substring(1, sValor.Length - 2)
+            End If
+        Catch
+        End Try
+        If sValor.Length > nSize - 1 Then sValor = sValor.Substring(0, nSize - 1)
+        lpReturnedString = sValor
+        Return sValor.Length
+    End Function
 
     Private Declare Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (lpFile As String, lpDirectory As String, lpResult As String) As Long
 

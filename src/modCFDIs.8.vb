@@ -216,6 +216,7 @@ Partial Module modCFDIs
         EnProceso
         Rechazada
         Terminado
+        NoDescargados = SinSolicitues
     End Enum
 
     ''' <summary>

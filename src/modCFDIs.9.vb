@@ -215,10 +215,4 @@ fin:
         Public año As Integer
     End Class
 
-    Public Enum EstadoMesDescarga
-        SinSolicitues
-        EnProceso
-        Terminado
-        Rechazada
-    End Enum
 End Module

@@ -67,9 +67,8 @@ Module modCSD
         'Obtener el número de certificado
 229:    sError = "Error al verificar el archivo CSD, Número de Certificado"
 
-230:    Dim Certificado As New X509Certificate2
-231:    Dim RawData As Byte() = IO.File.ReadAllBytes(sArchivoCer)
-232:    Certificado.Import(RawData)
+230:    Dim RawData As Byte() = IO.File.ReadAllBytes(sArchivoCer)
+231:    Dim Certificado As New X509Certificate2(RawData)
 
 233:    sFileCer = Certificado.SerialNumber
 234:    sNoCertificado = ""
@@ -145,6 +144,9 @@ Module modCSD
 
 297:            sError = "Error al verificar la llave pública del certificado, paso # 1"
 298:            If AP_OpenSSL Then
+                Else
+                    If Not pfCFD_Verif_CSD_Chilkat(sArchivoCer, sArchivoKey_PEM, AP_Ubicacion & "CSD\", sCSD_CP_Corr, sError) _
+                       And sCSD_CP_Corr = "Existe correspondencia entre el Certificado y la Clave Privada" Then Return False
 299:            End If
         End If
         End If
@@ -203,8 +205,7 @@ L1:
         sCSD_Val_Fin = ""
 161:    sError = "Error al verificar el archivo CSD, Número de Certificado"
 
-        Dim Certificado As New X509Certificate2
-        Certificado.Import(aCert)
+        Dim Certificado As New X509Certificate2(aCert)
 
         Dim sFileCer As String = Certificado.SerialNumber
         sNoCertificado = ""
@@ -296,9 +297,8 @@ L0:
                            sOpenSSL As String, ByRef sError As String) As Boolean
         sError = "Error al cargar los datos del CSD"
 
-        Dim Certificado As New X509Certificate2
         Dim RawData As Byte() = IO.File.ReadAllBytes(sArchivo_Certificado)
-        Certificado.Import(RawData)
+        Dim Certificado As New X509Certificate2(RawData)
 
         Dim sFileCer As String = Certificado.SerialNumber
         sNoCertificado = ""
@@ -342,6 +342,8 @@ L0:
         End If
 
         If AP_OpenSSL Then
+        Else
+            If pfCFD_ArchivoKey_Chilkat(sArchivoKey, sClave, sArchivoKey_PEM, sUbic_CSD, sNomArchivo, "", sError) Then Return True
         End If
 
 
@@ -361,6 +363,8 @@ L0:
                               ByRef sError As String) As Boolean
 
         If AP_OpenSSL Then
+        Else
+            pfCFD_ArchivoCer_Chilkat(sArchivoCer, sArchivoCer_PEM)
         End If
 
         If Not FileIO.FileSystem.FileExists(sArchivoCer_PEM) Then
@@ -408,7 +412,7 @@ L0:
             ' Oid.FriendlyName follows the Windows display language, so both the English and the
             ' Spanish names are tested. On a system in any other language neither extension is
             ' recognised, and both outputs stay empty.
-            If Extension.Oid.FriendlyName = "Key Usage" Or Extension.Oid.FriendlyName = "Uso de la clave" Then
+            If Extension.Oid.Value = "2.5.29.15" Then
                 Dim Key_Usage_Extension = DirectCast(Extension, X509KeyUsageExtension)
                 If (Key_Usage_Extension.KeyUsages And X509KeyUsageFlags.DigitalSignature) = X509KeyUsageFlags.DigitalSignature Then sCSD_UsoLlave &= "Digital Signature, "
                 If (Key_Usage_Extension.KeyUsages And X509KeyUsageFlags.NonRepudiation) = X509KeyUsageFlags.NonRepudiation Then sCSD_UsoLlave &= "Non Repudiation, "
@@ -422,13 +426,13 @@ L0:
                 ' " becomes "Digital Signature, Non Repudiation".
                 If sCSD_UsoLlave <> "" Then sCSD_UsoLlave = Mid(sCSD_UsoLlave, 1, sCSD_UsoLlave.Length - 2)
 
-            ElseIf Extension.Oid.FriendlyName = "Enhanced Key Usage" Or Extension.Oid.FriendlyName = "Uso mejorado de claves" Then
+            ElseIf Extension.Oid.Value = "2.5.29.37" Then
                 Dim ext = DirectCast(Extension, X509EnhancedKeyUsageExtension)
 
                 Dim oids As System.Security.Cryptography.OidCollection = ext.EnhancedKeyUsages
                 Dim oidUso As Oid
                 For Each oidUso In oids
-                    sCSD_UsoExtLlave &= oidUso.FriendlyName & ", "
+                    sCSD_UsoExtLlave &= If(oidUso.FriendlyName <> "", oidUso.FriendlyName, oidUso.Value) & ", "
 
                 Next
                 If sCSD_UsoExtLlave <> "" Then sCSD_UsoExtLlave = Mid(sCSD_UsoExtLlave, 1, sCSD_UsoExtLlave.Length - 2)

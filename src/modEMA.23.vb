@@ -258,7 +258,8 @@ Partial Module modEMA
                 If Not mpol(i).IdMovCFDI = 0 Then lIdMovCFDI = mpol(i).IdMovCFDI
                 cbd = New OleDbCommandBuilder(datsM)
                 drM.BeginEdit()
-                If bNuevo Or bNR Then drM("IdPoliza") = dr("IdPoliza")
+                ' A free slot (IdPoliza 0) taken while editing must be given the póliza too.
+                If bNuevo Or bNR Or drM("IdPoliza") <> dr("IdPoliza") Then drM("IdPoliza") = dr("IdPoliza")
                 drM("IdCta") = lIdCta
                 drM("Concepto") = mpol(i).Concepto
                 drM("Debe") = mpol(i).Debe

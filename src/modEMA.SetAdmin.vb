@@ -169,7 +169,7 @@ ErrUbic:
                         frmAP_Menu.ts2.Text = "CFDI : " & sFiles(iCfdi_Tmp)
                         ReDim Preserve aCFDI(14, iNumCFDIs)
                         pfrCFDI_DatosXML2(sFiles(iCfdi_Tmp), aCFDI, iNumCFDIs)
-                        pfrCFDI_GuardarXML(aCFDI, iNumCFDIs, "", True)
+                        pfrCFDI_GuardarXML(aCFDI, iNumCFDIs, "", True, New String() {})
                         sFiles(iNumCFDIs) = "'" & aCFDI(1, iNumCFDIs) & "'"
 
                         iNumCFDIs += 1
@@ -327,11 +327,127 @@ ErrUbic:
         Resume CloseErr
     End Function
 
+    ''' <summary>
+    ''' Turns the CFDIs chosen in frmCFDI_CargarDatos_Poliza (aCFDI, iNumCFDIs; layout of
+    ''' pfrCFDI_DatosXML2) into póliza lines appended to grdPoliza and appends them to aCFDIs
+    ''' (iCFDI = last index). Each line's colIdXML is -(CFDI index + 1). Issued by the company
+    ''' (sale): debit customer/bank for the total (+ withholdings), credit income for the subtotal
+    ''' and VAT; received (purchase): the mirror image. Income/expense account = aIdClie(i) when
+    ''' chosen; bank = IdCtaBanco on Ingreso/Egreso pólizas; customer/supplier = account with the
+    ''' RFC; otherwise by SAT grouping code. True = failure.
+    ''' </summary>
+    Public Function pfrCFDI_CargarDatos(ByVal sTipoPoliza As String,
+                                        ByRef iCFDI As Integer,
+                                        ByRef aCFDIs(,) As String,
+                                        ByRef grdPoliza As DataGridView,
+                                        ByRef boDiarioVentas As Boolean,
+                                        ByVal sForm As String,
+                                        ByVal aCFDI(,) As String,
+                                        ByVal iNumCFDIs As Integer,
+                                        ByVal aIdClie() As Long,
+                                        ByVal IdCtaBanco As Integer,
+                                        ByVal boPolizas_Sustit As Boolean,
+                                        ByVal boUpdXML As Boolean,
+                                        ByVal boSoloLibresUpd As Boolean) As Boolean
+        Dim sMsg As String = "Error al cargar los datos de los CFDIs a la póliza"
+        Try
+            Dim dsCC1 As New DataSet
+            Dim adCC As New OleDbDataAdapter("SELECT IdCta, NumCta, NomCta, CodAgrup, RFC FROM Catalogo_Cuentas WHERE (Afectable = -1) ORDER BY NumCta", cnnEMA)
+            adCC.Fill(dsCC1, "Catalogo_Cuentas")
+            adCC.Dispose()
+            Dim sTipo As String = pfrEM_TipoPolizaStr2(sTipoPoliza)
+            Dim sRFC_EM As String = CS_QuitarGuiones(pfrEM_Campo("RFC"))
+
+            For i As Integer = 0 To iNumCFDIs - 1
+                iCFDI += 1
+                If iCFDI = 0 Then ReDim aCFDIs(14, 0) Else ReDim Preserve aCFDIs(14, iCFDI)
+                For iCol As Integer = 0 To 14
+                    aCFDIs(iCol, iCFDI) = aCFDI(iCol, i)
+                Next
+                Dim boVenta As Boolean = String.Equals(aCFDI(2, i), sRFC_EM, StringComparison.OrdinalIgnoreCase)
+                Dim boBanco As Boolean = IdCtaBanco > 0 And (sTipo = "ING" Or sTipo = "EGR")
+                Dim dTotal As Double = CVDoble(aCFDI(6, i)), dIVA As Double = 0, dRet As Double = 0
+                For Each sImp As String In Split("" & aCFDI(10, i), "||")
+                    Dim a() As String = Split(sImp, "|")
+                    If a.Length = 3 AndAlso a(0) = "IVA" Then dIVA += CVDoble(a(2))
+                Next
+                For Each sImp As String In Split("" & aCFDI(11, i), "||")
+                    Dim a() As String = Split(sImp, "|")
+                    If a.Length = 2 Then dRet += CVDoble(a(1))
+                Next
+                Dim sConcepto As String = aCFDI(0, i) & " " & aCFDI(If(boVenta, 5, 3), i) & " " & aCFDI(1, i)
+                ' Rows: 0 contraparte (cliente/proveedor/banco), 1 ingreso/gasto, 2 IVA, 3 retenciones.
+                Dim aGrd(4, 3) As String
+                Dim aCta(2, 0) As String
+                If boBanco Then
+                    pfrCFDI_CargarDatos_Cuenta("IdCta=" & IdCtaBanco, "", dsCC1, aCta)
+                Else
+                    pfrCFDI_CargarDatos_Cuenta("RFC=" & aCFDI(If(boVenta, 4, 2), i), "", dsCC1, aCta)
+                    If aCta(0, 0) = "" Then pfrCFDI_CargarDatos_Cuenta(If(boVenta, "105", "201"), If(boVenta, "Clientes", "Proveedores"), dsCC1, aCta)
+                End If
+                For k As Integer = 0 To 2 : aGrd(k, 0) = aCta(k, 0) : aCta(k, 0) = "" : Next
+                If aIdClie IsNot Nothing AndAlso i <= aIdClie.GetUpperBound(0) AndAlso aIdClie(i) > 0 Then pfrCFDI_CargarDatos_Cuenta("IdCta=" & aIdClie(i), "", dsCC1, aCta)
+                If aCta(0, 0) = "" Then pfrCFDI_CargarDatos_Cuenta(If(boVenta, "401", "601"), If(boVenta, "Ventas", "Gastos"), dsCC1, aCta)
+                For k As Integer = 0 To 2 : aGrd(k, 1) = aCta(k, 0) : aCta(k, 0) = "" : Next
+                pfrCFDI_CargarDatos_Cuenta(If(boVenta, If(boBanco, "208", "209"), If(boBanco, "118", "119")), "IVA", dsCC1, aCta)
+                For k As Integer = 0 To 2 : aGrd(k, 2) = aCta(k, 0) : aCta(k, 0) = "" : Next
+                pfrCFDI_CargarDatos_Cuenta(If(boVenta, "113", "216"), "Retenido", dsCC1, aCta)
+                For k As Integer = 0 To 2 : aGrd(k, 3) = aCta(k, 0) : Next
+                ' Amounts: (3) Debe, (4) Haber, sale side first; a purchase swaps them.
+                Dim aImp() As Double = {dTotal, dTotal - dIVA + dRet, dIVA, dRet}
+                Dim aDebe() As Boolean = {True, False, False, True}
+                For iRen As Integer = 0 To 3
+                    If aImp(iRen) = 0 And iRen > 1 Then Continue For
+                    Dim iFila As Integer = grdPoliza.Rows.Add()
+                    With grdPoliza.Rows(iFila)
+                        .Cells("colIdMovPol").Value = 0
+                        .Cells("colIdXML").Value = -(iCFDI + 1)
+                        If grdPoliza.Columns.Contains("colIdCta") And aGrd(0, iRen) <> "" Then .Cells("colIdCta").Value = aGrd(0, iRen)
+                        If aGrd(1, iRen) <> "" Then
+                            .Cells("colNumCuenta").Value = aGrd(1, iRen)
+                            .Cells("colNomCuenta").Value = aGrd(2, iRen)
+                        End If
+                        .Cells("colConcepto").Value = sConcepto
+                        Dim sImporte As String = Format(aImp(iRen), "0.00")
+                        .Cells("colDebe").Value = If(aDebe(iRen) = boVenta, sImporte, "")
+                        .Cells("colHaber").Value = If(aDebe(iRen) = boVenta, "", sImporte)
+                    End With
+                Next
+            Next
+            dsCC1.Dispose()
+            Return False
+        Catch ex As Exception
+            MsgBox(sMsg & vbNewLine & ex.Message, MsgBoxStyle.Critical, "Importar archivos CFDIs a las Pólizas")
+            Return True
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Finds an afectable account in dsCC1 and writes IdCta, NumCta, NomCta into aGrd(0..2, 0)
+    ''' ("" when none). sFuente: "IdCta=n", "RFC=xxx" or a SAT grouping code prefix ("401"); when
+    ''' the code finds nothing, the first account whose name contains sNomCta.
+    ''' </summary>
     Private Sub pfrCFDI_CargarDatos_Cuenta(ByVal sFuente As String,
                                            ByVal sNomCta As String,
                                            ByVal dsCC1 As DataSet,
                                            ByVal aGrd(,) As String)
-
+        Dim rowCC As DataRow = Nothing
+        For Each r As DataRow In dsCC1.Tables("Catalogo_Cuentas").Rows
+            If sFuente.StartsWith("IdCta=") Then
+                If r("IdCta").ToString = sFuente.Substring(6) Then rowCC = r
+            ElseIf sFuente.StartsWith("RFC=") Then
+                If CS_QuitarGuiones("" & r("RFC").ToString) <> "" AndAlso String.Equals(CS_QuitarGuiones(r("RFC").ToString), CS_QuitarGuiones(sFuente.Substring(4)), StringComparison.OrdinalIgnoreCase) Then rowCC = r
+            ElseIf ("" & r("CodAgrup").ToString).StartsWith(sFuente) Then
+                rowCC = r
+            End If
+            If rowCC IsNot Nothing Then Exit For
+        Next
+        If rowCC Is Nothing And sNomCta <> "" Then
+            rowCC = dsCC1.Tables("Catalogo_Cuentas").Rows.Cast(Of DataRow).FirstOrDefault(Function(r) InStr(r("NomCta").ToString, sNomCta, CompareMethod.Text) > 0)
+        End If
+        aGrd(0, 0) = If(rowCC Is Nothing, "", rowCC("IdCta").ToString)
+        aGrd(1, 0) = If(rowCC Is Nothing, "", rowCC("NumCta").ToString)
+        aGrd(2, 0) = If(rowCC Is Nothing, "", rowCC("NomCta").ToString)
     End Sub
 
     Public Sub pfrCC_CreaCuenta(ByVal rowCC As DataRow,

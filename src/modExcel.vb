@@ -707,7 +707,7 @@ SubLimpiar:
         frmAP_Menu.Enabled = True
         Cursor.Current = Cursors.Default
 
-        Dim objSave As New SaveFileDialog
+        Dim objSave As New Windows.Forms.SaveFileDialog
         objSave.Title = "ZenroRel"
         objSave.DefaultExt = "txt"
         objSave.Filter = "Archivos de texto|*.txt"

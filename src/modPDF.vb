@@ -3,7 +3,7 @@ Imports System.Xml
 Imports System.Drawing
 Imports PdfSharp
 
-Module modPDF
+Partial Module modPDF
     Dim dEspaciado As Double = 0.3
     Dim iPagina As Integer = 1
     Dim numberOfCharsToKeep As Integer = 15
@@ -209,7 +209,7 @@ Module modPDF
         Dim IntRed As String = Val("&H" + Mid(HexColor, 5, 2))
 
         Return New PdfSharp.Drawing.XSolidBrush(
-            System.Drawing.Color.FromArgb(IntRed, IntGreen, IntBlue))
+            PdfSharp.Drawing.XColor.FromArgb(IntRed, IntGreen, IntBlue))
 
     End Function
     Public Function pfPDF_PaginaAnchos(ByRef dVertical As Double, ByRef dHorizontal As Double) As Boolean

@@ -1940,7 +1940,7 @@ L0:
         GoTo L1
         Resume
 L1:
-        pfrSEM_Crea = False
+        pfrSEM_Crea = True
     End Function
 
     ''' <summary>

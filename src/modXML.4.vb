@@ -59,6 +59,12 @@ Partial Module modXML
             sArchivoSello = sNoCertificado
             sMsgErr = "No fue posible crear el sello digital paso # 1b"
             If AP_OpenSSL Then
+            Else
+                ' sCadenaOriginal holds the key's PEM path written by pfCSD_CreaPEM; removed once used.
+                Dim sSello As String = ""
+                pfCFD_SelloSHA1_Chilkat(sArchivo_Key, sClave, sCadenaOriginal, sCadena, sSello)
+                pfw_Archivo_Eliminar(sCadenaOriginal)
+                If sSello <> "" Then Return sSello
             End If
 
             'En caso de que no haya sido posible crear el OpenSSL  o se seleccionó no usar OpenSSL

@@ -1,0 +1,213 @@
+''' <summary>
+''' The company jobs (J01-J14, J73-J75, J83, J90) through the program's own functions, and the rules
+''' they rest on: a duplicate company is refused, a year file is created once, a backup brings back
+''' what it saved. Message boxes are answered by Responder.
+''' </summary>
+Public Class EmpresasTests
+
+    ''' <summary>Runs accion, answering every modal dialog it opens with r; a file dialog gets sArchivo.</summary>
+    Private Shared Function Responder(Of T)(r As DialogResult, accion As Func(Of T), Optional sArchivo As String = Nothing) As T
+        Dim tm As New Timer With {.Interval = 100}
+        AddHandler tm.Tick, Sub()
+                                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                    If Not f.Modal Then Continue For
+                                    Dim todos As New List(Of Control), pila As New Stack(Of Control)(f.Controls.Cast(Of Control))
+                                    While pila.Count > 0
+                                        todos.Add(pila.Pop())
+                                        For Each h As Control In todos.Last.Controls : pila.Push(h) : Next
+                                    End While
+                                    Dim cbArchivo = todos.OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                    If sArchivo IsNot Nothing AndAlso cbArchivo IsNot Nothing Then
+                                        cbArchivo.Text = sArchivo
+                                        todos.OfType(Of Button).First(Function(b) b.Text = "Open" Or b.Text = "Abrir").PerformClick()
+                                    Else
+                                        f.DialogResult = r
+                                    End If
+                                Next
+                            End Sub
+        tm.Start()
+        Try
+            Return accion()
+        Finally
+            tm.Stop()
+            tm.Dispose()
+        End Try
+    End Function
+
+    ''' <summary>The program's default form instances (My.Forms).</summary>
+    Private Shared ReadOnly Property Formas As ZenroRel.My.MyProject.MyForms
+        Get
+            Return ZenroRel.My.MyProject.Forms
+        End Get
+    End Property
+
+    Private Shared Function Registro() As DataTable
+        Return pfrEMS_DataSet(False, 0, 0, 0).Tables("Empresas")
+    End Function
+
+    Private Shared Function Fila(sRFC As String) As DataRow
+        Return Registro().Select("RFC = '" & sRFC & "'").FirstOrDefault()
+    End Function
+
+    <Fact>
+    Public Sub J03_J10_CrearEmpresaLaRegistraYAbreElEjercicio()
+        Dim sArchivo As String = Entorno.AbrirEmpresaNueva("CRE010101AAA")
+        Assert.NotEqual("", AP_DBg_EMA)
+        Assert.True(File.Exists(AP_DB_Ubicacion & "CEems.md_"))
+        Assert.True(File.Exists(AP_DB_Ubicacion & "Empresas\CRE010101AAA\CEseCRE010101AAA.md_"))
+        Assert.True(File.Exists(AP_DBu_EMA))
+        Assert.Equal(CLng(Date.Today.Year), AP_Ejercicio)
+        Dim r As DataRow = Fila("CRE010101AAA")
+        Assert.Equal(AP_DBg_EMA, r("GUID_EMS"))
+        Assert.True(CBool(r("EnUso")))
+    End Sub
+
+    <Fact>
+    Public Sub EmpresaDuplicadaSeRechaza()
+        Entorno.AbrirEmpresaNueva("DUP010101AAA")
+        pfrEMA_Cerrar_Total()
+        Dim n As Integer = Registro().Rows.Count
+        Assert.True(Responder(DialogResult.OK, Function() pfrSEM_Crea("Otra", "DUP010101AAA", "DUP010101AAA", Date.Today.Year, "", "", 0, 0, 0)))
+        Assert.Equal(n, Registro().Rows.Count)
+        Assert.Equal("", AP_DBg_EMA)
+    End Sub
+
+    <Fact>
+    Public Sub J01_J11_J02_SeleccionCierreYApertura()
+        Entorno.AbrirEmpresaNueva("SEL010101AAA")
+        Dim sGUID As String = AP_DBg_EMA
+        Dim sArchivo As String = AP_DBus_EMA
+        ' J11: closing frees the registry row
+        Assert.False(pfrEMA_Cerrar(True, "-"))
+        Assert.Equal("", AP_DBg_EMA)
+        Assert.False(CBool(Fila("SEL010101AAA")("EnUso")))
+        ' J01: the selection lists it
+        Formas.frmEMS_Seleccion.Show()
+        Assert.True(Formas.frmEMS_Seleccion.grdEMS.Rows.Count > 0)
+        Formas.frmEMS_Seleccion.Close()
+        ' J02: open it again, same GUID, same year
+        Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "SEL010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
+        Assert.Equal(sGUID, AP_DBg_EMA)
+        Assert.True(CBool(Fila("SEL010101AAA")("EnUso")))
+    End Sub
+
+    <Fact>
+    Public Sub J13_CargaCatalogosPredefinidos()
+        Entorno.Preparar()
+        Dim da As Object = Nothing, ds As DataSet = Nothing
+        Assert.False(pfrEMS_CC_DataSet(da, ds, "CC_F01"))
+        Assert.True(ds.Tables("CC_F01").Rows.Count > 20)
+        Assert.False(pfrEMS_CC_DataSet(da, ds, "CC_F04"))
+        Assert.True(ds.Tables("CC_F04").Select("CtaEspecial = 'BAN.A' AND Afectable = True").Length > 0)
+        ' The job itself: load the SAT chart into the new company's empty catalog
+        Entorno.AbrirEmpresaNueva("CAT010101AAA")
+        Formas.frmEM_Consulta.MdiParent = Formas.frmAP_Menu
+        Formas.frmEM_Consulta.Show()
+        Formas.frmEM_Consulta.tc1.SelectedTab = Formas.frmEM_Consulta.tp2
+        Application.DoEvents()
+        Responder(DialogResult.Yes, Function()
+                                         Formas.frmEM_Consulta.cmdCargarCatalogo2.PerformClick()
+                                         Return True
+                                     End Function)
+        Assert.Equal(ds.Tables("CC_F04").Rows.Count, CInt(pfrCC_Cuentas()))
+        Assert.True(AP_CC_Config)
+        pfrEMA_Cerrar(False, "-")
+    End Sub
+
+    <Fact>
+    Public Sub J90_J14_CambiarYEliminarEjercicio_ElArchivoSeCreaUnaVez()
+        Entorno.AbrirEmpresaNueva("EJE010101AAA")
+        Dim lAnio As Long = Date.Today.Year
+        Dim sAnterior As String = AP_DBu_EMA.Replace(lAnio & ".md_", (lAnio - 1) & ".md_")
+        Assert.False(pfrEM_CambiaEjercicio(lAnio - 1, True))
+        Assert.Equal(lAnio - 1, AP_Ejercicio)
+        Assert.True(File.Exists(sAnterior))
+        Assert.Equal(2, pfrSEM_Ejercicios())
+        Assert.False(pfrEM_Config_Guardar("Marca", "1"))
+        ' Back and forth: the earlier year's file is kept, not made again
+        Assert.False(pfrEM_CambiaEjercicio(lAnio, True))
+        Assert.False(pfrEM_CambiaEjercicio(lAnio - 1, True))
+        Assert.Equal(2, pfrSEM_Ejercicios())
+        Assert.Equal("1", pfrEM_Config("Marca"))
+        ' J14: delete the current year (lAnio - 1)
+        Dim sGUID As String = AP_DBg_EMA, sArchivo As String = AP_DBu_EMA
+        Assert.False(pfrEMA_Cerrar(False, "-"))
+        Assert.False(pfrEMS_Ejercicios_Eliminar(lAnio - 1, sGUID, sArchivo))
+        Assert.False(File.Exists(sAnterior))
+        Assert.Equal(lAnio, CLng(Fila("EJE010101AAA")("PeriodoAct")))
+    End Sub
+
+    <Fact>
+    Public Sub J12_J83_DatosDeLaEmpresaYConfiguracionAdicional()
+        Entorno.AbrirEmpresaNueva("DAT010101AAA")
+        Assert.Equal("DAT010101AAA", pfrEM_Campo("RFC"))
+        Formas.frmEM_Consulta.MdiParent = Formas.frmAP_Menu
+        Formas.frmEM_Consulta.Show()
+        Assert.True(Formas.frmEM_Consulta.Visible)
+        Formas.frmEM_Consulta.Close()
+        ' J83: system setting for opening PDFs
+        Assert.False(pfrEMS_Config_Guardar("pdfAbrir", "html"))
+        Assert.Equal("html", pfrEMS_Config("pdfAbrir"))
+        Formas.frmUT_ConfigAdd.Show()
+        Assert.True(Formas.frmUT_ConfigAdd.chkAbrirPDF_HTML.Checked)
+        Formas.frmUT_ConfigAdd.Close()
+        pfrEMS_Config_Guardar("pdfAbrir", "exe")
+    End Sub
+
+    <Fact>
+    Public Sub J07_J75_CompactarConservaLosDatos()
+        Entorno.AbrirEmpresaNueva("COM010101AAA")
+        Dim sArchivo As String = AP_DBus_EMA, sEjercicio As String = AP_DBu_EMA
+        pfrEMA_Cerrar_Total()
+        Assert.False(pfdDB_Compactar(sEjercicio, "-", "Compactar"))
+        Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "COM010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
+        Assert.Equal("COM010101AAA", pfrEM_Campo("RFC"))
+    End Sub
+
+    <Fact>
+    Public Sub J08_J09_J04_RespaldoRecuperacionEImportacionDevuelvenLoGuardado()
+        Dim sArchivo As String = Entorno.AbrirEmpresaNueva("RES010101AAA")
+        Assert.False(pfrEM_Config_Guardar("Marca", "R"))
+        Dim sCarpeta As String = pfwPath_Dir(sArchivo)
+        pfrEMA_Cerrar_Total()
+        ' J08: the files of the company into a backup folder
+        Dim sResp As String = Path.Combine(Path.GetTempPath(), "zr_resp_" & Guid.NewGuid.ToString("N"))
+        pfaUbic("Ubic_Resp", sResp, True)
+        Assert.False(pfrSEM_SoloAbrir(sArchivo))
+        Dim aArch() As String = {"CEseRES010101AAA.md_"}
+        Assert.False(pfrSEM_Archivos(aArch, True, Date.Today.Year, ""))
+        Responder(DialogResult.OK, Function() pfrSEM_Cerrar())
+        Dim sCarpetaResp As String = ""
+        Assert.False(Responder(DialogResult.OK, Function() pfrEMA_Respalda_Empresa(sCarpeta, aArch, "RES010101AAA", sCarpetaResp)))
+        Dim sRespaldo As String = Path.Combine(sCarpetaResp, "CEseRES010101AAA.md_")
+        Assert.True(File.Exists(sRespaldo))
+        ' J09: after a change, restoring the backup brings the saved data back
+        Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "RES010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
+        pfrEM_Config_Guardar("Marca", "X")
+        pfrEMA_Cerrar_Total()
+        pfaUbic("Ubic_Resp", sCarpetaResp, True)
+        Assert.False(Responder(DialogResult.Yes, Function() pfrSEM_Recuepra("", 0), "CEseRES010101AAA.md_"))
+        Assert.Equal("R", pfrEM_Config("Marca"))
+        pfrEMA_Cerrar_Total()
+        ' J04: a company imported from the backup holds what was saved
+        Assert.False(pfrSEM_Crea("Importada", "RES2", "RES010101AAA", Date.Today.Year, sRespaldo, "RES010101AAA", 0, 0, 0))
+        Assert.Equal("R", pfrEM_Config("Marca"))
+        Assert.Equal(2, Registro().Select("RFC = 'RES010101AAA'").Length)
+    End Sub
+
+    <Fact>
+    Public Sub J06_J05_EliminarDelRegistroYAdjuntar()
+        Entorno.AbrirEmpresaNueva("ADJ010101AAA")
+        Dim sArchivo As String = AP_DBus_EMA
+        pfrEMA_Cerrar_Total()
+        Dim r As DataRow = Fila("ADJ010101AAA")
+        ' J06: the row goes, the file is kept (answer No)
+        Assert.False(Responder(DialogResult.No, Function() pfrEMA_Eliminar(r("ArchEmp"), r("NomEmpresa"), r("Carpeta"))))
+        Assert.Null(Fila("ADJ010101AAA"))
+        Assert.True(File.Exists(sArchivo))
+        ' J05: attach the file in place
+        Assert.False(pfrSEM_Abrir(sArchivo, r("NomEmpresa"), "ADJ010101AAA", Date.Today.Year, "ADJ010101AAA", True, False, False, "", "AE|", "", False, 0, 0, 0))
+        Assert.Equal("AE|", Fila("ADJ010101AAA")("ManejoEsp"))
+        Assert.NotEqual("", AP_DBg_EMA)
+    End Sub
+End Class

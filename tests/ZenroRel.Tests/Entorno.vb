@@ -1,0 +1,43 @@
+Imports Microsoft.Win32
+
+''' <summary>
+''' The tests' environment, made the way the install step and the program's start make it: a fresh
+''' data folder, the installation key (and its Wow6432Node copy), the program's folder with its
+''' templates as AP_Ubicacion, an administrator logged in, and companies created through the
+''' program's own functions.
+''' </summary>
+Public Module Entorno
+    Private Const sClave As String = "SOFTWARE\DalraVia\ZenroRel_2026"
+    Public Const sClaveUsuario As String = "clave1"
+
+    ''' <summary>Closes what a previous test left open and prepares a fresh data folder. Returns it.</summary>
+    Public Function Preparar() As String
+        If AP_DBg_EMA <> "" Then pfrEMA_Cerrar(True)
+        Dim sPrograma As String = AppDomain.CurrentDomain.BaseDirectory.Replace("/", "\")
+        If Not sPrograma.EndsWith("\") Then sPrograma &= "\"
+        Dim sDatos As String = (Path.Combine(Path.GetTempPath(), "zenrorel-" & Guid.NewGuid().ToString("N").Substring(0, 10)) & "/").Replace("/", "\")
+        Directory.CreateDirectory(sDatos.Replace("\", "/") & "Empresas")
+        For Each sLlave As String In {sClave, "SOFTWARE\Wow6432Node\DalraVia\ZenroRel_2026"}
+            Registry.LocalMachine.DeleteSubKeyTree(sLlave, False)
+            Using rk As RegistryKey = Registry.LocalMachine.CreateSubKey(sLlave)
+                rk.SetValue("Ubicacion", sPrograma)
+                rk.SetValue("DB_Ubicacion", sDatos)
+                rk.SetValue("TipoSeguridad", "MONOUSUARIO")
+            End Using
+        Next
+        pfaInstalacion()
+        AP_TT_Ubicacion = ""
+        IdUsuarioAct = 0
+        Assert.False(pfrUS_Alta("Administrador", sClaveUsuario, "", True, True, 0, ""))
+        Assert.NotEqual(0L, CLng(IdUsuarioAct))
+        Return sDatos
+    End Function
+
+    ''' <summary>Prepares the environment, then creates and opens a company (folder = RFC) for the current year. Returns its company file.</summary>
+    Public Function AbrirEmpresaNueva(Optional sRFC As String = "AAA010101AAA") As String
+        Preparar()
+        Assert.False(pfrSEM_Crea("Empresa " & sRFC, sRFC, sRFC, Today.Year, "", "", IdUsuarioAct, 0, 0))
+        Assert.NotEqual("", AP_DBg_EMA)
+        Return AP_DBus_EMA
+    End Function
+End Module

@@ -1,0 +1,118 @@
+''' <summary>
+''' The start of the program (frmAP_Menu's Load) and the main window's own jobs: J17 Salir,
+''' J89 Acerca de, J91 update banner.
+''' </summary>
+Public Class InicioTests
+
+    ''' <summary>The program's default form instances (My.Forms).</summary>
+    Private Shared ReadOnly Property Formas As ZenroRel.My.MyProject.MyForms
+        Get
+            Return ZenroRel.My.MyProject.Forms
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Shows the main window through its own start. The login (frmUS_Act) runs in the "no users"
+    ''' mode, which logs in without a dialog: a login that fails would End the test process.
+    ''' </summary>
+    Private Shared Function AbrirMenu() As frmAP_Menu
+        Entorno.Preparar()
+        Assert.False(pfrUS_ManejoUS_Guardar(False, True))
+        Dim frm As frmAP_Menu = Formas.frmAP_Menu
+        frm.Show()
+        Return frm
+    End Function
+
+    Private Shared Sub CerrarMenu(frm As frmAP_Menu)
+        frm.Close()
+        pfrUS_ManejoUS_Guardar(False, False)
+    End Sub
+
+    <Fact>
+    Public Sub Inicio_AbreMenuConEjerciciosSinEmpresa()
+        Dim frm As frmAP_Menu = AbrirMenu()
+        Try
+            ' Installation values of the registry key
+            Assert.False(pfaInstalacion())
+            Assert.Equal("MONOUSUARIO", AP_TipoAuto)
+            Assert.False(AP_EsEducacion)
+            Assert.EndsWith("\", AP_Ubicacion)
+            Assert.Equal("", AP_Autoriza)
+            ' Year list from the current year down to 2014, not selectable without a company
+            Assert.Equal(Date.Today.Year - 2014 + 1, frm.cbEjercicio.Items.Count)
+            Assert.Equal(CStr(Date.Today.Year), frm.cbEjercicio.Text)
+            Assert.False(frm.cbEjercicio.Enabled)
+            Assert.False(frm.tsmi_EM_Cerrar.Enabled)
+            Assert.False(frm.tsmi_UT_Resp.Enabled)
+            Assert.True(frm.tsmi_EM_Selec.Enabled)
+            Assert.StartsWith("v ", frm.ts4.Text)
+            ' Logged in, the user shown in the status bar
+            Assert.NotEqual(0L, IdUsuarioAct)
+            If IdUsuarioAct > 0 Then Assert.Equal("Usuario: " & pfrUS_Nombre(IdUsuarioAct, False, False, ""), frm.ts3.Text)
+
+            ' A company opening enables what acts on it
+            pfaVerifMenus(True, -1)
+            Assert.True(frm.cbEjercicio.Enabled)
+            Assert.True(frm.tsmi_EM_Cerrar.Enabled)
+            pfaVerifMenus(False, -1)
+        Finally
+            CerrarMenu(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J17_CerrarMenuSinEmpresa()
+        Dim frm As frmAP_Menu = AbrirMenu()
+        ' Salir closes the window (frmAP_Menu_Close), then ExitD ends the process, which a test can't.
+        CerrarMenu(frm)
+        Assert.True(frm.IsDisposed)
+        Assert.Equal("", AP_DBg_EMA)
+    End Sub
+
+    <Fact>
+    Public Sub J89_AcercaDeSinAutorizacion()
+        Dim frm As frmAP_Menu = AbrirMenu()
+        Try
+            frm.tsmi_AY_AcercaDe.PerformClick()
+            Assert.Equal("Programa sin autorización de uso", Formas.frmAY_AcercaDe.lbAutoriza.Text)
+            Assert.Contains("MONOUSUARIO", Formas.frmAY_AcercaDe.lbTipoInst.Text)
+            Formas.frmAY_AcercaDe.Close()
+
+            AP_Autoriza = "ABCDEFGHIJKLMNOPQRSTU"
+            frm.tsmi_AY_AcercaDe.PerformClick()
+            Assert.Equal("ABCD-EFGH-IJKL-MNOP-QRSTU", Formas.frmAY_AcercaDe.lbAutoriza.Text)
+            Formas.frmAY_AcercaDe.Close()
+        Finally
+            AP_Autoriza = ""
+            CerrarMenu(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J91_AvisoDeActualizacionAbreLaPagina()
+        Dim frm As frmAP_Menu = AbrirMenu()
+        Try
+            Dim sLog As String = PDFTests.Abridor()
+            Assert.True(frm.panActualiza.Visible)
+            ' A click on the banner's label (Control.OnClick raises its Click event)
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm.lbActualiza, {EventArgs.Empty})
+            Assert.Equal("http://www.producto.example/zenrorel.html", PDFTests.Abierto(sLog))
+        Finally
+            CerrarMenu(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub pfaUbic_GuardaYLeeUltimaCarpeta()
+        Entorno.Preparar()
+        Dim sUbic As String = "\tmp\Prueba\"
+        pfaUbic("Ubic_Prueba", sUbic, True)
+        sUbic = ""
+        pfaUbic("Ubic_Prueba", sUbic)
+        Assert.Equal("\tmp\Prueba\", sUbic)
+        sUbic = ""
+        pfaUbic("Ubic_NoGuardada", sUbic, False)
+        Assert.Equal("", sUbic)
+    End Sub
+
+End Class

@@ -1,0 +1,232 @@
+''' <summary>
+''' The pólizas jobs (J22, J25-J37, J76, J77) through the program's own forms and functions, and the
+''' rules: an unbalanced póliza is not saved, numbering goes per type and period, the closing póliza
+''' zeroes the result accounts, recalculated balances equal the movements.
+''' </summary>
+Public Class PolizasTests
+
+    Private Shared Function Responder(Of T)(r As DialogResult, accion As Func(Of T), Optional alTick As Action = Nothing) As T
+        Dim tm As New Timer With {.Interval = 100}
+        AddHandler tm.Tick, Sub()
+                                If alTick IsNot Nothing Then alTick()
+                                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                    If f.Modal AndAlso Not TypeOf f Is frmPol_Cierre Then f.DialogResult = r
+                                Next
+                            End Sub
+        tm.Start()
+        Try
+            Return accion()
+        Finally
+            tm.Stop() : tm.Dispose()
+        End Try
+    End Function
+
+    Private Shared ReadOnly Property Formas As ZenroRel.My.MyProject.MyForms
+        Get
+            Return ZenroRel.My.MyProject.Forms
+        End Get
+    End Property
+
+    ''' <summary>New company (bAnterior: working in the year before) with the predefined chart; the first afectable account of each type.</summary>
+    Private Shared Function Empresa(sRFC As String, Optional bAnterior As Boolean = False) As Dictionary(Of String, Long)
+        Entorno.AbrirEmpresaNueva(sRFC)
+        For i As Integer = 0 To If(bAnterior, 1, 0)
+            If i = 1 Then Assert.False(pfrEM_CambiaEjercicio(AP_Ejercicio - 1, True))
+            Formas.frmEM_Consulta.MdiParent = Formas.frmAP_Menu
+            Formas.frmEM_Consulta.Show()
+            Responder(DialogResult.Yes, Function()
+                                            Formas.frmEM_Consulta.cmdCargarCatalogo2.PerformClick()
+                                            Return True
+                                        End Function)
+            Formas.frmEM_Consulta.Close()
+        Next
+        pfrEM_Config_Guardar("POL_PDF", "NO")
+        Dim ds As New DataSet
+        Assert.False(pfrCC_DataSet3(ds, "Catalogo_Cuentas.Afectable = -1"))
+        Dim d As New Dictionary(Of String, Long)
+        For Each r As DataRow In ds.Tables("Catalogo_Cuentas").Select("", "NumCta")
+            Dim k As String = r("TipoCuenta")
+            If d.ContainsKey(k) Then k &= "2"
+            If Not d.ContainsKey(k) Then d(k) = r("IdCta")
+            If r("CodAgrup") = "305.01" Then d("U") = r("IdCta")
+        Next
+        Return d
+    End Function
+
+    Private Shared Function Pol(sTipo As String, iMes As Integer, lCargo As Long, lAbono As Long, dImp As Double, Optional dAbono As Double = -1) As modDef.Poliza
+        Dim p As New modDef.Poliza(-1, pfrPol_Numero(sTipo, iMes), sTipo, "NOR", New Date(AP_Ejercicio, iMes, 1), "Prueba", iMes, AP_Ejercicio, iMes, Now, "-", IdUsuarioAct, 0, #1/1/1900#, "MXP", 1, False, "", 0)
+        Dim m() As modDef.Mov_Poliza = {New modDef.Mov_Poliza(0, -1, lCargo, "c", dImp, 0, "MXP", 1, True, 0, 0, 0),
+                                        New modDef.Mov_Poliza(0, -1, lAbono, "a", 0, If(dAbono < 0, dImp, dAbono), "MXP", 1, True, 0, 0, 0)}
+        Dim aPagos(0) As modDef.Pol_Compl_Pagos
+        Dim bMal As Boolean = Responder(DialogResult.OK, Function() pfrPol_GuardarCaptura(p, m, {"", ""}, {-1, -1}, -1, New String(14, 0) {}, aPagos, -1, "Prueba"))
+        Return If(bMal, Nothing, p)
+    End Function
+
+    Private Shared Function Valor(sSQL As String) As Object
+        Dim ds As New DataSet
+        Dim ad As Object = Activator.CreateInstance(cnnEMA.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), sSQL, cnnEMA)
+        ad.Fill(ds, "T")
+        Return If(ds.Tables("T").Rows.Count = 0, Nothing, ds.Tables("T").Rows(0)(0))
+    End Function
+
+    Private Shared Function Polizas() As Integer
+        Return CInt(Valor("SELECT Count(*) FROM Poliza WHERE (FechaRegistro > #1/1/1900#)"))
+    End Function
+
+    <Fact>
+    Public Sub J25_CuadradaSeGuardaDescuadradaNo_NumeroPorTipoYPeriodo()
+        Dim c = Empresa("POL010101AAA")
+        Formas.frmPol_Alta.MdiParent = Formas.frmAP_Menu
+        Formas.frmPol_Alta.Show()
+        Formas.frmPol_Alta.cbTipoPoliza.SelectedValue = "DIA"
+        Dim iMes As Integer = Formas.frmPol_Alta.dtFecha.Value.Month
+        For Each a In {New Object() {c("Act"), "1,500.00", ""}, New Object() {c("Ing"), "", "1,400.00"}}
+            Dim i As Integer = Formas.frmPol_Alta.grdPoliza.Rows.Add()
+            Formas.frmPol_Alta.grdPoliza.Rows(i).Cells("colIdCta").Value = a(0)
+            Formas.frmPol_Alta.grdPoliza.Rows(i).Cells("colDebe").Value = a(1)
+            Formas.frmPol_Alta.grdPoliza.Rows(i).Cells("colHaber").Value = a(2)
+        Next
+        ' Unbalanced: refused with a message
+        Responder(DialogResult.OK, Function()
+                                       Formas.frmPol_Alta.cmdGuardar.PerformClick()
+                                       Return True
+                                   End Function)
+        Assert.Equal(0, Polizas())
+        ' Balanced: saved, numbered DIA-MM-001, the form starts a new póliza
+        Formas.frmPol_Alta.grdPoliza.Rows(1).Cells("colHaber").Value = "1,500.00"
+        Formas.frmPol_Alta.cmdGuardar.PerformClick()
+        Assert.Equal(1, Polizas())
+        Assert.Equal("DIA-" & Format(iMes, "00") & "-001", Valor("SELECT NumUnIdenPol FROM Poliza WHERE (TipoPoliza = 'DIA')"))
+        Assert.Equal(0, Formas.frmPol_Alta.grdPoliza.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+        Formas.frmPol_Alta.Close()
+        ' Numbering per type and period
+        Assert.Equal(2L, pfrPol_Numero("DIA", iMes))
+        Assert.Equal(1L, pfrPol_Numero("ING", iMes))
+        Assert.Equal(1L, pfrPol_Numero("DIA", If(iMes = 1, 2, 1)))
+    End Sub
+
+    <Fact>
+    Public Sub J22_SaldosIniciales()
+        Dim c = Empresa("INI010101AAA")
+        Formas.frmPol_SdoIni.MdiParent = Formas.frmAP_Menu
+        Formas.frmPol_SdoIni.Show()
+        For Each a In {New Object() {c("Act"), "800.00", ""}, New Object() {c("Cap"), "", "800.00"}}
+            Dim i As Integer = Formas.frmPol_SdoIni.grdPoliza.Rows.Add()
+            Formas.frmPol_SdoIni.grdPoliza.Rows(i).Cells("colNumCuenta").Value = CInt(a(0))
+            Formas.frmPol_SdoIni.grdPoliza.Rows(i).Cells("colDebe").Value = a(1)
+            Formas.frmPol_SdoIni.grdPoliza.Rows(i).Cells("colHaber").Value = a(2)
+        Next
+        Formas.frmPol_SdoIni.cmdGuardar.PerformClick()
+        Assert.True(Formas.frmPol_SdoIni.cmdModificar.Visible)
+        Assert.Equal(800.0, CDbl(Valor("SELECT Sum(Debe) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'INI' AND Poliza.FechaRegistro > #1/1/1900#)")))
+        Formas.frmPol_SdoIni.Close()
+        ' J76: the opening balances reach Catalogo_Saldo after the recalculation
+        Assert.True(pfrPol_VerifSaldos(False))
+        Assert.False(pfrPol_RecalcSaldos(AP_MesRecalculo))
+        Assert.Equal(800.0, CDbl(Valor("SELECT SaldoInicial FROM Catalogo_Saldo WHERE (Periodo = 1 AND IdCta = " & c("Act") & ")")))
+    End Sub
+
+    <Fact>
+    Public Sub J76_J77_J32_J34_J29_J28_RecalculoExportacionListadoPagosYCFDIs()
+        Dim c = Empresa("REC010101AAA")
+        Dim p1 = Pol("ING", 2, c("Act"), c("Ing"), 1000)
+        Dim p2 = Pol("EGR", 3, c("Gas"), c("Act"), 250.126)
+        Assert.NotNull(p1) : Assert.NotNull(p2)
+        ' J77: no more than two decimals
+        pfrPol_RecalcSaldos_QuitaDecimales()
+        Assert.Equal(250.13, CDbl(Valor("SELECT Debe FROM Poliza_Movimiento WHERE (IdPoliza = " & p2.IdPoliza & " AND Debe > 0)")), 2)
+        ' J76 rule: recalculated balances equal the movements
+        Assert.True(pfrPol_VerifSaldos(False))
+        Assert.False(pfrPol_RecalcSaldos(-1))
+        Assert.False(pfrPol_VerifSaldos(True))
+        Assert.Equal(1250.13, CDbl(Valor("SELECT Sum(Debe) FROM Catalogo_Saldo WHERE (Periodo >= 1 AND Periodo <= 12 AND Afectable = -1)")), 2)
+        ' J32: export lines
+        Dim aMov() As String = {}, n As Long = 0
+        pfrPol_Exporta_Datos(p1.IdPoliza, aMov, n)
+        Assert.Equal(3L, n)
+        Assert.StartsWith("P|IN|1|", aMov(0))
+        ' J34: the list
+        Dim ds As DataSet = Nothing
+        Assert.False(pfrPol_List_DataSet(ds, ""))
+        Assert.Equal(2, ds.Tables("Poliza").Rows.Count)
+        ' J29 + J28: a payment and a CFDI linked to the bank line
+        Dim p As New modDef.Poliza(-1, pfrPol_Numero("EGR", 4), "EGR", "NOR", New Date(AP_Ejercicio, 4, 1), "Pago", 4, AP_Ejercicio, 4, Now, "-", IdUsuarioAct, 0, #1/1/1900#, "MXP", 1, False, "", 0)
+        Dim m() As modDef.Mov_Poliza = {New modDef.Mov_Poliza(0, -1, c("Gas"), "g", 116, 0, "MXP", 1, True, 0, 0, 0), New modDef.Mov_Poliza(0, -1, c("Act"), "b", 0, 116, "MXP", 1, True, 0, 0, 0)}
+        Dim aPagos() As modDef.Pol_Compl_Pagos = {New modDef.Pol_Compl_Pagos(-1, c("Act"), "TR", "03", "", "AAA010101AAA", "Proveedor", Date.Today, 116, "MXN", 1, "", "", "", "", "", "")}
+        Dim aCFDIs(14, 0) As String
+        For i As Integer = 0 To 14 : aCFDIs(i, 0) = "" : Next
+        aCFDIs(0, 0) = "I" : aCFDIs(1, 0) = "11111111-2222-3333-4444-555555555555" : aCFDIs(2, 0) = "AAA010101AAA" : aCFDIs(6, 0) = "116" : aCFDIs(7, 0) = "MXN" : aCFDIs(8, 0) = "1" : aCFDIs(9, 0) = pffFecha(Now, "FT", True)
+        Assert.False(pfrPol_GuardarCaptura(p, m, {"-1", ""}, {-1, 0}, 0, aCFDIs, aPagos, 0, "Prueba"))
+        Dim lIdPago As Long = Valor("SELECT IdMov FROM Poliza_Complemento_Pago WHERE (IdPoliza = " & p.IdPoliza & ")")
+        Assert.Equal(lIdPago, CLng(Valor("SELECT IdMovComplPA FROM Poliza_Movimiento WHERE (IdPoliza = " & p.IdPoliza & " AND Haber > 0)")))
+        Dim lIdMov As Long = Valor("SELECT IdMovPoliza FROM Poliza_Movimiento WHERE (IdPoliza = " & p.IdPoliza & " AND Debe > 0)")
+        Assert.Equal(lIdMov, CLng(Valor("SELECT IdMovPoliza FROM Poliza_CFDI WHERE (IdPoliza = " & p.IdPoliza & ")")))
+    End Sub
+
+    <Fact>
+    Public Sub J30_ConsultaModificaYElimina()
+        Dim c = Empresa("CON010101AAA")
+        Dim p1 = Pol("DIA", 5, c("Act"), c("Ing"), 300)
+        Pol("DIA", 5, c("Act"), c("Ing"), 10)
+        Formas.frmPol_Cons.MdiParent = Formas.frmAP_Menu
+        Formas.frmPol_Cons.Show()
+        Formas.frmPol_Cons.subSelecciona(p1.IdPoliza)
+        Formas.frmPol_Cons.cmdModificar.PerformClick()
+        Formas.frmPol_Cons.txConceptoPoliza.Text = "Modificada"
+        Formas.frmPol_Cons.cmdGuardar.PerformClick()
+        Assert.Equal("Modificada", Valor("SELECT Concepto FROM Poliza WHERE (IdPoliza = " & p1.IdPoliza & ")"))
+        Assert.Equal(2, CInt(Valor("SELECT Count(*) FROM Poliza_Movimiento WHERE (IdPoliza = " & p1.IdPoliza & ")")))
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmPol_Cons.cmdPol_Eliminar.PerformClick()
+                                        Return True
+                                    End Function)
+        Assert.Equal(1, Polizas())
+        Assert.Equal(0, CInt(Valor("SELECT Count(*) FROM Poliza_Movimiento WHERE (IdPoliza = " & p1.IdPoliza & ")")))
+        If Formas.frmPol_Cons.Visible Then Formas.frmPol_Cons.Close()
+        ' Lines added while editing take the freed slots and stay with their póliza
+        Dim p2 As New modDef.Poliza(CLng(Valor("SELECT IdPoliza FROM Poliza WHERE (FechaRegistro > #1/1/1900#)")), 2, "DIA", "NOR", New Date(AP_Ejercicio, 5, 1), "Editada", 5, AP_Ejercicio, 5, Now, "-", IdUsuarioAct, 0, #1/1/1900#, "MXP", 1, False, "", 0)
+        Dim m() As modDef.Mov_Poliza = {New modDef.Mov_Poliza(0, 0, c("Act"), "1", 10, 0, "MXP", 1, True, 0, 0, 0), New modDef.Mov_Poliza(0, 0, c("Ing"), "2", 0, 4, "MXP", 1, True, 0, 0, 0), New modDef.Mov_Poliza(0, 0, c("Ing"), "3", 0, 6, "MXP", 1, True, 0, 0, 0)}
+        Dim aPagos(0) As modDef.Pol_Compl_Pagos
+        Assert.False(pfrPol_GuardarCaptura(p2, m, {"", "", ""}, {-1, -1, -1}, -1, New String(14, 0) {}, aPagos, -1, "Prueba"))
+        Assert.Equal(3, CInt(Valor("SELECT Count(*) FROM Poliza_Movimiento WHERE (IdPoliza = " & p2.IdPoliza & ")")))
+    End Sub
+
+    <Fact>
+    Public Sub J35_PolizaDeCierreSaldaLasCuentasDeResultados()
+        Dim c = Empresa("CIE010101AAA", True)
+        Dim iAnio As Integer = AP_Ejercicio
+        Pol("ING", 6, c("Act"), c("Ing"), 5000)
+        Pol("EGR", 7, c("Gas"), c("Act"), 1200)
+        Formas.frmPol_Cierre_Ini.MdiParent = Formas.frmAP_Menu
+        Formas.frmPol_Cierre_Ini.Show()
+        Formas.frmPol_Cierre_Ini.chkMostarTodasCtas.Checked = True
+        Formas.frmPol_Cierre_Ini.cbCC_Num_Util.SelectedValue = c("U")
+        Formas.frmPol_Cierre_Ini.cbCC_Num_Perd.SelectedValue = c("Cap")
+        ' frmPol_Cierre opens modally: save it (J35), which carries the balances to the next year (J36)
+        Dim bEn As Boolean = False, dCierre As New Dictionary(Of String, Double)
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmPol_Cierre_Ini.cmdGuardar.PerformClick()
+                                        Return True
+                                    End Function,
+                  Sub()
+                      If bEn AndAlso dCierre.Count = 0 Then
+                          ' Inside the save, at the question before the year changes: the closing póliza zeroes the result accounts
+                          For Each k In {"Ing", "Gas", "U"}
+                              dCierre(k) = CDbl(Valor("SELECT Sum(Debe) - Sum(Haber) FROM Poliza_Movimiento WHERE (IdPoliza > 0 AND IdCta = " & c(k) & ")"))
+                          Next
+                      End If
+                      If bEn OrElse Not Application.OpenForms.OfType(Of frmPol_Cierre).Any(Function(f) f.Visible) Then Exit Sub
+                      bEn = True
+                      If Formas.frmPol_Cierre.cmdGuardar.Visible Then Formas.frmPol_Cierre.cmdGuardar.PerformClick()
+                      bEn = False
+                  End Sub)
+        Assert.Equal(0.0, dCierre("Ing"), 2)
+        Assert.Equal(0.0, dCierre("Gas"), 2)
+        Assert.Equal(-3800.0, dCierre("U"), 2)
+        Assert.Equal(iAnio + 1, CInt(AP_Ejercicio))
+        ' J36: the next year's opening balances carry the balance sheet (bank 3800, profit 3800)
+        Assert.Equal(3800.0, CDbl(Valor("SELECT Sum(Debe) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'INI')")), 2)
+        Assert.Equal(3800.0, CDbl(Valor("SELECT Sum(Haber) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'INI')")), 2)
+    End Sub
+
+End Class
