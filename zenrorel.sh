@@ -28,8 +28,19 @@ type="string">MONOUSUARIO</value>
 XML
 done
 
+# The services the program calls are pointed at this machine: the licence stand-in (stubs/Licencias,
+# it always refuses) and a local SMTP server that keeps what it receives in <data folder>/correo.log.
+LICENCIAS="$RAIZ/stubs/Licencias/bin/Licencias.exe"
+[ -f "$LICENCIAS" ] || dotnet build "$RAIZ/stubs/Licencias/Licencias.vbproj" -v q -nologo -o "$RAIZ/stubs/Licencias/bin"
+CONFIG="$PROGRAMA/ZenroRel2026.exe.config"
+grep -q 'name="Licencias_Servidor"' "$CONFIG" || sed -i 's#</ZenroRel.My.MySettings>#<setting name="Licencias_Servidor" serializeAs="String"><value>127.0.0.1:8471/</value></setting><setting name="Correo_Servidor" serializeAs="String"><value>127.0.0.1</value></setting><setting name="Correo_Puerto" serializeAs="String"><value>2525</value></setting><setting name="Correo_SSL" serializeAs="String"><value>False</value></setting></ZenroRel.My.MySettings>#' "$CONFIG"
+mono "$LICENCIAS" 8471 >> "$DATOS/licencias.log" 2>&1 &
+python3 -u -m smtpd -n -c DebuggingServer 127.0.0.1:2525 >> "$DATOS/correo.log" 2>&1 &
+trap 'kill $(jobs -p) 2>/dev/null' EXIT
+
 cd "$DATOS"
 if [ -z "$DISPLAY" ]; then
-    exec xvfb-run -a -s "-screen 0 1280x1024x24" mono "$PROGRAMA/ZenroRel2026.exe" "$@"
+    xvfb-run -a -s "-screen 0 1280x1024x24" mono "$PROGRAMA/ZenroRel2026.exe" "$@"
+else
+    mono "$PROGRAMA/ZenroRel2026.exe" "$@"
 fi
-exec mono "$PROGRAMA/ZenroRel2026.exe" "$@"

@@ -466,7 +466,7 @@ ErrTrap:
             For iCont As Integer = 0 To grdCSD.ColumnCount - 1
                 Select Case grdCSD.Columns(iCont).Name
                     Case "IdCSD"
-                        grdCSD.Columns(iCont).Width = 0
+                        grdCSD.Columns(iCont).Width = grdCSD.Columns(iCont).MinimumWidth
                         grdCSD.Columns(iCont).Visible = False
                         iColId = iCont
                     Case "CSD_Serie"
@@ -494,7 +494,7 @@ ErrTrap:
                         grdCSD.Columns(iCont).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
                         iColActivo = iCont
                     Case Else
-                        grdCSD.Columns(iCont).Width = 0
+                        grdCSD.Columns(iCont).Width = grdCSD.Columns(iCont).MinimumWidth
                         grdCSD.Columns(iCont).Visible = False
                 End Select
                 grdCSD.Columns(iCont).ReadOnly = True

@@ -342,11 +342,11 @@ Partial Module modACE_Comun
             Dim smtp As New Net.Mail.SmtpClient
             smtp.UseDefaultCredentials = False
             smtp.Credentials = _
-                        New Net.NetworkCredential("avisos@remitente.example", "<SMTP_PASSWORD>")
+                        New Net.NetworkCredential(My.Settings.Correo_Usuario, My.Settings.Correo_Contrasenya)
 
-            smtp.Port = 587
-            smtp.EnableSsl = True
-            smtp.Host = "smtp.gmail.com"
+            smtp.Port = My.Settings.Correo_Puerto
+            smtp.EnableSsl = My.Settings.Correo_SSL
+            smtp.Host = My.Settings.Correo_Servidor
 
             frmUTC_Proceso.lbEstado.Text = "Enviando correo electrónico a: " & email.To(0).ToString
             frmUTC_Proceso.Progreso1.Value = 40

@@ -4,8 +4,9 @@ Imports System.Text
 Imports Newtonsoft.Json
 
 Public Class modACE_WS
-    Const url_ace = "https://servicio-licencias.example/"
-    Const url_ace_http = "http://servicio-licencias.example/"
+    ' Licence server from the settings (My.Settings.Licencias_Servidor), default servicio-licencias.example/
+    Private ReadOnly url_ace As String = "https://" & My.Settings.Licencias_Servidor
+    Private ReadOnly url_ace_http As String = "http://" & My.Settings.Licencias_Servidor
 
     Public Function ACE_Solicitud(solicitud As DatosSolicitud, adjuntos As DatosConAdjuntos, boHttps As Boolean, verifica As Boolean) As RespuestaDeviceValidar
         Dim ejecuta As String

@@ -180,7 +180,7 @@ Salir:
         If node Is Nothing Then node = dataDoc.SelectSingleNode("//" & sCFDi_Ruta, manager)
         ' Without a Version attribute the file is treated as 3.2, which switches every later
         ' attribute lookup to lowercase names.
-        If Not node.Attributes.Item("Version") Is Nothing Then sVersion = node.Attributes.Item("Version").Value
+        If Not node.Attributes.GetNamedItem("Version") Is Nothing Then sVersion = node.Attributes.GetNamedItem("Version").Value
         CFDiVersion = Double.Parse(sVersion)
         If CFDiVersion >= 3.3 Then
             sAttrName = "TipoDeComprobante"
@@ -189,7 +189,7 @@ Salir:
         End If
         ' TipoDeComprobante, Total, both Rfc attributes, UUID and FechaTimbrado are required; if
         ' one is missing, an error is raised and reported.
-        aCFDI(0) = node.Attributes.Item(sAttrName).Value
+        aCFDI(0) = node.Attributes.GetNamedItem(sAttrName).Value
         If CFDiVersion >= 3.3 Then
             ' Codes not listed here are kept as they appear in the file.
             Select Case aCFDI(0)
@@ -210,9 +210,9 @@ Salir:
         Else
             sAttrName = "total"
         End If
-        aCFDI(6) = node.Attributes.Item(sAttrName).Value
-        If Not node.Attributes.Item("Moneda") Is Nothing Then aCFDI(7) = node.Attributes.Item("Moneda").Value
-        If Not node.Attributes.Item("TipoCambio") Is Nothing Then aCFDI(8) = node.Attributes.Item("TipoCambio").Value
+        aCFDI(6) = node.Attributes.GetNamedItem(sAttrName).Value
+        If Not node.Attributes.GetNamedItem("Moneda") Is Nothing Then aCFDI(7) = node.Attributes.GetNamedItem("Moneda").Value
+        If Not node.Attributes.GetNamedItem("TipoCambio") Is Nothing Then aCFDI(8) = node.Attributes.GetNamedItem("TipoCambio").Value
         If boNumFact Then
             ' When requested, series defaults to empty and folio to "-" if absent.
             aCFDI(12) = "" : aCFDI(13) = "-"
@@ -221,13 +221,13 @@ Salir:
             Else
                 sAttrName = "serie"
             End If
-            If Not node.Attributes.Item(sAttrName) Is Nothing Then aCFDI(12) = node.Attributes.Item(sAttrName).Value
+            If Not node.Attributes.GetNamedItem(sAttrName) Is Nothing Then aCFDI(12) = node.Attributes.GetNamedItem(sAttrName).Value
             If CFDiVersion >= 3.3 Then
                 sAttrName = "Folio"
             Else
                 sAttrName = "folio"
             End If
-            If Not node.Attributes.Item(sAttrName) Is Nothing Then aCFDI(13) = node.Attributes.Item(sAttrName).Value
+            If Not node.Attributes.GetNamedItem(sAttrName) Is Nothing Then aCFDI(13) = node.Attributes.GetNamedItem(sAttrName).Value
         End If
         If boMetodoPago Then
             aCFDI(14) = "-"
@@ -236,7 +236,7 @@ Salir:
             Else
                 sAttrName = "metodoDePago"
             End If
-            If Not node.Attributes.Item(sAttrName) Is Nothing Then aCFDI(14) = node.Attributes.Item(sAttrName).Value
+            If Not node.Attributes.GetNamedItem(sAttrName) Is Nothing Then aCFDI(14) = node.Attributes.GetNamedItem(sAttrName).Value
         End If
         sNodeName = "Emisor"
         sMsg = "Error al verificar el archivo XML del documento " & IIf(boCFDI, "CFDI", "CFD") & ", cargando datos del nodo " & sNodeName
@@ -249,17 +249,17 @@ Salir:
         Else
             sAttrName = "rfc"
         End If
-        aCFDI(2) = node.Attributes.Item(sAttrName).Value
+        aCFDI(2) = node.Attributes.GetNamedItem(sAttrName).Value
         If CFDiVersion >= 3.3 Then
             sAttrName = "Nombre"
         Else
             sAttrName = "nombre"
         End If
         ' A missing name is stored as "-".
-        If node.Attributes.Item(sAttrName) Is Nothing Then
+        If node.Attributes.GetNamedItem(sAttrName) Is Nothing Then
             aCFDI(3) = "-"
         Else
-            aCFDI(3) = node.Attributes.Item(sAttrName).Value
+            aCFDI(3) = node.Attributes.GetNamedItem(sAttrName).Value
         End If
         sNodeName = "Receptor"
         sMsg = "Error al verificar el archivo XML del documento " & If(boCFDI, "CFDI", "CFD") & ", cargando datos del nodo " & sNodeName
@@ -271,16 +271,16 @@ Salir:
         Else
             sAttrName = "rfc"
         End If
-        aCFDI(4) = node.Attributes.Item(sAttrName).Value
+        aCFDI(4) = node.Attributes.GetNamedItem(sAttrName).Value
         If CFDiVersion >= 3.3 Then
             sAttrName = "Nombre"
         Else
             sAttrName = "nombre"
         End If
-        If node.Attributes.Item(sAttrName) Is Nothing Then
+        If node.Attributes.GetNamedItem(sAttrName) Is Nothing Then
             aCFDI(5) = "-"
         Else
-            aCFDI(5) = node.Attributes.Item(sAttrName).Value
+            aCFDI(5) = node.Attributes.GetNamedItem(sAttrName).Value
         End If
         sNodeName = "Impuestos"
         sMsg = "Error al verificar el archivo XML del documento " & IIf(boCFDI, "CFDI", "CFD") & ", cargando datos del nodo " & sNodeName

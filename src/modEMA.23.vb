@@ -259,7 +259,7 @@ Partial Module modEMA
                 cbd = New OleDbCommandBuilder(datsM)
                 drM.BeginEdit()
                 ' A free slot (IdPoliza 0) taken while editing must be given the póliza too.
-                If bNuevo Or bNR Or drM("IdPoliza") <> dr("IdPoliza") Then drM("IdPoliza") = dr("IdPoliza")
+                If bNuevo OrElse bNR OrElse drM("IdPoliza") <> dr("IdPoliza") Then drM("IdPoliza") = dr("IdPoliza")
                 drM("IdCta") = lIdCta
                 drM("Concepto") = mpol(i).Concepto
                 drM("Debe") = mpol(i).Debe

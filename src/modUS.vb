@@ -223,6 +223,10 @@ Module modUS
         cb.DisplayMember = "NomUsuario"
         cb.ValueMember = "IdUsuario"
         cb.DataSource = dt
+        ' The current user starts selected when listed (a teacher adding his own subject).
+        For i As Integer = 0 To dt.Rows.Count - 1
+            If CLng(dt.Rows(i)("IdUsuario")) = IdUsuarioAct Then cb.SelectedIndex = i
+        Next
         Return False
     End Function
 

@@ -3,6 +3,7 @@
 set -uo pipefail
 cd "$(dirname "$0")/.."
 dotnet build tests/ZenroRel.Tests/ZenroRel.Tests.vbproj -nologo -v q || exit 1
+dotnet build stubs/Licencias/Licencias.vbproj -nologo -v q -o stubs/Licencias/bin || exit 1
 export MONO_IOMAP=all LANG=es_MX.UTF-8 LC_ALL=es_MX.UTF-8
 export MONO_REGISTRY_PATH="$(mktemp -d)/registro"
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)

@@ -36,3 +36,4 @@ INSERT INTO CFDIs_Estados VALUES (12, 'Cargado en Póliza de Diario y Egresos');
 INSERT INTO CFDIs_Estados VALUES (13, 'Cargado en Póliza de Diario e Ingresos');
 INSERT INTO CFDIs_Estados VALUES (14, 'Cargado en Póliza de Egresos e Ingresos');
 INSERT INTO CFDIs_Estados VALUES (15, 'Cargado en Póliza de Diario, Egresos e Ingresos');
+INSERT INTO EM_Config VALUES ('CFDIs_Edos', 'v1.00');

@@ -193,23 +193,17 @@ Namespace Global.System.Data.OleDb
             End Using
         End Function
 
-        Private Shared Function Escalar(db As SqliteConnection, sql As String, ParamArray valores As Object()) As Object
-            Using cmd = Comando(db, sql, valores)
-                Return cmd.ExecuteScalar()
-            End Using
-        End Function
-
         ' ExecuteNonQuery: DDL and the Jet-only statement forms are rewritten here; valores Nothing = SQLite text as is.
         Friend Shared Function Ejecutar(db As SqliteConnection, sql As String, valores As Object()) As Integer
             If valores Is Nothing Then Return Directo(db, sql)
             Dim t = Traducir(sql)
             Dim texto = String.Concat(t).Trim()
             Dim m = Regex.Match(texto, "^CREATE\s+TABLE\s+(\S+)\s*\((.*)\)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-            If m.Success Then Return Directo(db, "CREATE TABLE " & m.Groups(1).Value & " (" & String.Join(", ", Partir(m.Groups(2).Value).Select(Function(d) Definicion(d, False))) & ")")
+            If m.Success Then Return Directo(db, "CREATE TABLE " & m.Groups(1).Value & " (" & String.Join(", ", Partir(m.Groups(2).Value).Select(AddressOf Definicion)) & ")")
             m = Regex.Match(texto, "^ALTER\s+TABLE\s+(\S+)\s+(ADD|ALTER)\s+(?:COLUMN\s+)?(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If m.Success AndAlso m.Groups(2).Value.ToUpperInvariant() = "ADD" Then
                 For Each d In Partir(m.Groups(3).Value)
-                    Directo(db, "ALTER TABLE " & m.Groups(1).Value & " ADD COLUMN " & Definicion(d, True))
+                    Directo(db, "ALTER TABLE " & m.Groups(1).Value & " ADD COLUMN " & Definicion(d))
                 Next
                 Return 0
             End If
@@ -289,20 +283,18 @@ Namespace Global.System.Data.OleDb
         ' ---------------------------------------------------------------- DDL
 
         ' Jet column definition -> SQLite ("Name TYPE[(n)] [CONSTRAINT x PRIMARY KEY]").
-        Private Shared Function Definicion(d As String, agregada As Boolean) As String
+        Private Shared Function Definicion(d As String) As String
             Dim m = Regex.Match(d, "^\s*(\[[^\]]+\]|""[^""]+""|\w+)\s+(\w+)\s*(?:\(\s*(\d+)\s*\))?\s*(.*?)\s*$", RegexOptions.Singleline)
             If Not m.Success OrElse m.Groups(1).Value.ToUpperInvariant() = "CONSTRAINT" Then Return d
             Dim nombre = m.Groups(1).Value, resto = m.Groups(4).Value
             Dim tipo = m.Groups(2).Value.ToUpperInvariant()
-            If (tipo = "COUNTER" OrElse tipo = "AUTOINCREMENT") AndAlso Not agregada Then Return nombre & " INTEGER PRIMARY KEY AUTOINCREMENT"
             Select Case tipo
-                Case "COUNTER", "AUTOINCREMENT", "LONG", "INTEGER4" : tipo = "LONG"
-                Case "INTEGER", "SHORT", "SMALLINT", "INTEGER2", "BYTE" : tipo = "SHORT"
-                Case "DOUBLE", "FLOAT", "NUMBER", "CURRENCY", "SINGLE", "REAL" : tipo = "DOUBLE"
-                Case "LOGICAL", "YESNO", "BIT" : tipo = "LOGICAL"
-                Case "DATE", "DATETIME", "TIME", "JETDATE" : tipo = "JETDATE"
-                Case "MEMO", "LONGTEXT" : tipo = "LONGTEXT COLLATE NOCASE"
-                Case "TEXT", "VARCHAR", "CHAR", "STRING" : tipo = "TEXT(" & If(m.Groups(3).Value = "", "255", m.Groups(3).Value) & ") COLLATE NOCASE"
+                Case "COUNTER" : Return nombre & " INTEGER PRIMARY KEY AUTOINCREMENT"
+                Case "INTEGER" : tipo = "SHORT"
+                Case "YESNO" : tipo = "LOGICAL"
+                Case "DATE" : tipo = "JETDATE"
+                Case "MEMO" : tipo = "LONGTEXT COLLATE NOCASE"
+                Case "TEXT" : tipo = "TEXT(" & If(m.Groups(3).Value = "", "255", m.Groups(3).Value) & ") COLLATE NOCASE"
             End Select
             Return nombre & " " & tipo & If(resto = "", "", " " & resto)
         End Function
@@ -341,7 +333,7 @@ Namespace Global.System.Data.OleDb
             Dim i = defs.FindIndex(Function(d) String.Equals(Regex.Match(d, "^\s*(\S+)").Groups(1).Value.Trim("["c, "]"c, """"c), col, StringComparison.OrdinalIgnoreCase))
             If i < 0 Then Throw New InvalidOperationException("Field '" & col & "' not found in table '" & tabla & "'.")
             Dim resto = Regex.Replace(Regex.Match(defs(i), "^\s*\S+\s+\w+\s*(?:\(\s*\d+\s*\))?(.*)$", RegexOptions.Singleline).Groups(1).Value, "COLLATE\s+NOCASE", "", RegexOptions.IgnoreCase)
-            defs(i) = Definicion(def & " " & resto, False)
+            defs(i) = Definicion(def & " " & resto)
             Dim tmp = Ident(nombre & "__jet")
             Directo(db, "BEGIN; CREATE TABLE " & tmp & " (" & String.Join(", ", defs) & "); INSERT INTO " & tmp & " SELECT * FROM " & Ident(nombre) &
                     "; DROP TABLE " & Ident(nombre) & "; ALTER TABLE " & tmp & " RENAME TO " & Ident(nombre) & "; COMMIT")

@@ -9,8 +9,8 @@ Public Class BaseDatosTests
         Return GetType(modDef).Assembly.GetType("System.Data.OleDb." & nombre)
     End Function
 
-    Private Shared Function Ejecutar(sql As String, Optional cnn As Object = Nothing) As Integer
-        Dim cmd As Object = Activator.CreateInstance(Tipo("OleDbCommand"), sql, If(cnn, cnnEMA))
+    Private Shared Function Ejecutar(sql As String) As Integer
+        Dim cmd As Object = Activator.CreateInstance(Tipo("OleDbCommand"), sql, cnnEMA)
         Return cmd.ExecuteNonQuery()
     End Function
 
@@ -80,9 +80,8 @@ Public Class BaseDatosTests
     <Fact>
     Public Sub ActualizacionesForzadasDesdeCeroPasanSobreLasPlantillas()
         Abrir()
-        Dim sMsg As String = ""
         Dim boError As Boolean
-        sMsg = Mensajes(Sub() boError = pfrEMA_Actualiza(0))
+        Dim sMsg = Mensajes(Sub() boError = pfrEMA_Actualiza(0))
         Assert.False(boError, sMsg)
         Assert.Equal(1.82, CDbl(Llenar("SELECT * FROM DatosGenerales").Rows.Find(1)("Actualiza")))
         sMsg = Mensajes(Sub() boError = pfrEMA_Actualiza(0))
@@ -91,6 +90,7 @@ Public Class BaseDatosTests
         Assert.True(Llenar("SELECT * FROM SAT_Bancos").Rows.Count > 0)    ' loaded from Lib\CE_CC.md_
     End Sub
 
+    ' Copies of the company and CFDI templates; the CFDI connection is closed afterwards.
     <Fact>
     Public Sub ActualizacionesForzadasDeEmpresaYCFDIsSobreSusPlantillas()
         Entorno.Preparar()
@@ -99,6 +99,7 @@ Public Class BaseDatosTests
         File.Copy((AP_Ubicacion & "CEsem.md_").Replace("\", "/"), sTmp & ".sem")
         Dim boError As Boolean
         Dim sMsg = Mensajes(Sub() boError = pfrCFDI_Abrir(sTmp & ".cfdi", True))    ' runs pfrCFDI_Actualiza(0)
+        pfrCFDI_Cerrar()
         Assert.False(boError, sMsg)
         Dim cnnAnterior = cnnSEM
         cnnSEM = Activator.CreateInstance(Tipo("OleDbConnection"), "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & sTmp & ".sem")
@@ -148,11 +149,9 @@ Public Class BaseDatosTests
         Ejecutar("INSERT INTO Catalogo_SubCuentas (IdCta, IdSubCuenta1) VALUES (" & id & ", 0)")
         Dim sJoin = "SELECT Catalogo_Cuentas.* FROM Catalogo_Cuentas INNER JOIN Catalogo_SubCuentas ON Catalogo_Cuentas.IdCta = Catalogo_SubCuentas.IdCta"
         Dim ds As New DataSet
-        Llenar(sJoin, ds).Rows.Find(id)("NomCta") = "Cambiada"
-        Guardar(sJoin, ds)
+        Llenar(sJoin, ds).Rows.Find(id)("NomCta") = "Cambiada" : Guardar(sJoin, ds)
         Assert.Equal("Cambiada", Llenar("SELECT NomCta FROM Catalogo_Cuentas WHERE IdCta = " & id).Rows(0)(0))
-        ds.Tables("T").Rows.Find(id).Delete()
-        Guardar(sJoin, ds)
+        ds.Tables("T").Rows.Find(id).Delete() : Guardar(sJoin, ds)
         Assert.Equal(0, Llenar("SELECT * FROM Catalogo_Cuentas WHERE IdCta = " & id).Rows.Count)
     End Sub
 

@@ -41,7 +41,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Function
 
     Private Shared Function Listar(iTipoDoc As Integer) As Integer
-        Dim aCFDIs(14, 0) As String, aEstado() As Long = Nothing, n As Integer
+        Dim aCFDIs(15, 0) As String, aEstado(0) As Long, n As Integer
         Assert.False(pfrCFDIs_Datos(aCFDIs, aEstado, n, New Date(2025, 1, 1), New Date(2025, 12, 31), 0, iTipoDoc, 0, 0, RFC, "", "", False))
         Return n
     End Function
@@ -128,28 +128,28 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
 
     <Fact>
     Public Sub SolicitudSinCoincidenciasSeRegistraRechazada()
-        Dim fIni As New Date(2025, 6, 1), fFin As New Date(2025, 6, 30), n As Integer
+        Dim fIni As New Date(AP_Ejercicio, 6, 1), fFin As New Date(AP_Ejercicio, 6, 30), n As Integer
         Dim sol = SAT_DescargaCFDI.SolicitudDescarga(Nothing, Nothing, "", RFC, False, fIni, fFin, sSAT, False, 0, "", Now, "", False)
         Assert.True(SAT_DescargaCFDI.SolicitudRechazada(sol.VSD_EstadoSolicitud))
         Assert.False(pfrCFDI_SolicitudDescarga_Guardar(sol))
-        Assert.Equal(modCFDIs.EstadoMesDescarga.Rechazada, pfrCFDI_EstadoSolicitudDescarga(RFC, False, "2025", "06", fIni, fFin, n))
+        Assert.Equal(modCFDIs.EstadoMesDescarga.Rechazada, pfrCFDI_EstadoSolicitudDescarga(RFC, False, AP_Ejercicio.ToString, "06", fIni, fFin, n))
     End Sub
 
     <Fact>
     Public Sub J66_DescargaAutomaticaAlAbrirLaEmpresa()
-        CFDI(RFC, "XAXX010101000", 100, New Date(AP_Ejercicio, 1, 15))
+        Dim fIni As New Date(AP_Ejercicio, 1, 1), fFin As New Date(AP_Ejercicio, 1, 31), n As Integer
+        CFDI(RFC, "XAXX010101000", 100, New Date(AP_Ejercicio, 1, 2))
         Using f As New frmEM_CSD_Nuevo
             f.Show()
             f.txCSD_Cer.Text = CertificadosTests.Dato("fiel.cer") : f.txCSD_Key.Text = CertificadosTests.Dato("fiel.key") : f.txCSD_Clave.Text = CertificadosTests.Clave
             f.cmdValidar.PerformClick() : f.cmdGuardar.PerformClick()
         End Using
-        pfrEM_Config_Guardar("SATSolAut", "Aut")
+        ' A first (manual) request exists; the automatic one then asks for every past month.
+        pfrCFDI_SolicitudDescarga_Guardar(SAT_DescargaCFDI.SolicitudDescarga(Nothing, Nothing, "", RFC, False, fIni, fFin, sSAT, False, 0, "", Now, "", False))
         Using f As New frmCFDI_DescargaSAT_Auto
             f.Show() : Application.DoEvents()
         End Using
         Assert.Equal("pt", pfrEM_Config("CFDIdown"))
-        Dim n As Integer
-        Assert.NotEqual(modCFDIs.EstadoMesDescarga.NoDescargados,
-                        pfrCFDI_EstadoSolicitudDescarga(RFC, True, AP_Ejercicio.ToString, "01", New Date(AP_Ejercicio, 1, 1), New Date(AP_Ejercicio, 1, 31), n))
+        Assert.Equal(modCFDIs.EstadoMesDescarga.EnProceso, pfrCFDI_EstadoSolicitudDescarga(RFC, True, AP_Ejercicio.ToString, "01", fIni, fFin, n))
     End Sub
 End Class

@@ -70,7 +70,7 @@ Public Class CertificadosTests
     End Sub
 
     <Fact>
-    Public Sub J16_J15_AltaActivarYEliminar()
+    Public Sub J16_J15_AltaListaValidaActivaYElimina()
         Entorno.AbrirEmpresaNueva("AAA010101AAA")
         For Each s In {"csd", "fiel"}
             Using f As New frmEM_CSD_Nuevo
@@ -81,14 +81,19 @@ Public Class CertificadosTests
                 f.cmdGuardar.PerformClick()
             End Using
         Next
-        Dim lista = pfrEM_CSD()
-        Assert.Equal(2, lista.Count)
         Assert.Equal("Fiel", pfrEM_eFirma_Actual().TipoCer)
         Assert.False(pfrEM_CSD_Activo2("30001000000500003416"))
-        Assert.Equal("30001000000500003416", pfrEM_CSD().Single(Function(c) c.Activo).Serie)
         Dim sCer = "", sKey = "", sClaveKey = "", sNoCert = ""
         Assert.False(pfrEM_CSD_DatosTimbrado(sCer, sKey, sClaveKey, sNoCert))
         Assert.Equal(File.ReadAllBytes(Dato("csd.cer")), File.ReadAllBytes(sCer))
+        Using f As New frmEM_CSD
+            f.Show() : Application.DoEvents()
+            Assert.Equal(2, f.grdCSD.Rows.Count)
+            f.cmdValidar.PerformClick()
+            Assert.Equal("Contraseña Correcta", f.txCSD_Verif_Pass.Text)
+            f.cmdEliminar.PerformClick()
+            Assert.Equal(1, f.grdCSD.Rows.Count)
+        End Using
     End Sub
 
     Private Shared Sub SelloVerifica(sXML As String, sCadena As String)

@@ -101,7 +101,6 @@ Public Class EmpresasTests
         Assert.True(ds.Tables("CC_F04").Select("CtaEspecial = 'BAN.A' AND Afectable = True").Length > 0)
         ' The job itself: load the SAT chart into the new company's empty catalog
         Entorno.AbrirEmpresaNueva("CAT010101AAA")
-        Formas.frmEM_Consulta.MdiParent = Formas.frmAP_Menu
         Formas.frmEM_Consulta.Show()
         Formas.frmEM_Consulta.tc1.SelectedTab = Formas.frmEM_Consulta.tp2
         Application.DoEvents()
@@ -141,7 +140,6 @@ Public Class EmpresasTests
     Public Sub J12_J83_DatosDeLaEmpresaYConfiguracionAdicional()
         Entorno.AbrirEmpresaNueva("DAT010101AAA")
         Assert.Equal("DAT010101AAA", pfrEM_Campo("RFC"))
-        Formas.frmEM_Consulta.MdiParent = Formas.frmAP_Menu
         Formas.frmEM_Consulta.Show()
         Assert.True(Formas.frmEM_Consulta.Visible)
         Formas.frmEM_Consulta.Close()
@@ -156,8 +154,17 @@ Public Class EmpresasTests
 
     <Fact>
     Public Sub J07_J75_CompactarConservaLosDatos()
-        Entorno.AbrirEmpresaNueva("COM010101AAA")
-        Dim sArchivo As String = AP_DBus_EMA, sEjercicio As String = AP_DBu_EMA
+        Dim sArchivo As String = Entorno.AbrirEmpresaNueva("COM010101AAA")
+        Dim sEjercicio As String = AP_DBu_EMA
+        ' J75: Utilerías › Compactar y reparar closes, compacts, reopens and re-runs the updates
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmAP_Menu.tsmi_UT_Compactar.PerformClick()
+                                        Return True
+                                    End Function)
+        Formas.frmAP_Menu.timerDescargasSAT.Enabled = False
+        Assert.NotEqual("", AP_DBg_EMA)
+        Assert.Equal("COM010101AAA", pfrEM_Campo("RFC"))
+        ' J07: the selection's Reparar compacts the year file of a closed company
         pfrEMA_Cerrar_Total()
         Assert.False(pfdDB_Compactar(sEjercicio, "-", "Compactar"))
         Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "COM010101AAA", False, False, False, "", "", "", False, 0, 0, 0))

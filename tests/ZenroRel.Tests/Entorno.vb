@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 ''' <summary>
 ''' The tests' environment, made the way the install step and the program's start make it: a fresh
 ''' data folder, the installation key (and its Wow6432Node copy), the program's folder with its
-''' templates as AP_Ubicacion, an administrator logged in, and companies created through the
+''' templates as AP_Ubicacion, the main window shown with an administrator logged in, and companies created through the
 ''' program's own functions.
 ''' </summary>
 Public Module Entorno
@@ -29,6 +29,11 @@ Public Module Entorno
         AP_TT_Ubicacion = ""
         IdUsuarioAct = 0
         Assert.False(pfrUS_Alta("Administrador", sClaveUsuario, "", True, True, 0, ""))
+        If Not Global.ZenroRel.My.MyProject.Forms.frmAP_Menu.Visible Then
+            ' The main window starts as the program does; the user assigned to this computer logs in without the dialog.
+            Assert.False(pfrUS_Modificar("Administrador", sClaveUsuario, "", True, True))
+            Global.ZenroRel.My.MyProject.Forms.frmAP_Menu.Show()
+        End If
         Assert.NotEqual(0L, CLng(IdUsuarioAct))
         Return sDatos
     End Function

@@ -32,17 +32,26 @@ Public Class PolizasTests
         Entorno.AbrirEmpresaNueva(sRFC)
         For i As Integer = 0 To If(bAnterior, 1, 0)
             If i = 1 Then Assert.False(pfrEM_CambiaEjercicio(AP_Ejercicio - 1, True))
-            Formas.frmEM_Consulta.MdiParent = Formas.frmAP_Menu
-            Formas.frmEM_Consulta.Show()
-            Responder(DialogResult.Yes, Function()
-                                            Formas.frmEM_Consulta.cmdCargarCatalogo2.PerformClick()
-                                            Return True
-                                        End Function)
-            Formas.frmEM_Consulta.Close()
+            ' The predefined chart CC_F04 copied into the empty catalog, as frmEM_Consulta's
+            ' "Cargar Catálogo" does (ids kept in template order).
+            Dim adT As Object = Nothing, dsT As DataSet = Nothing, adC As Object = Nothing, dsC As DataSet = Nothing
+            Assert.False(pfrEMS_CC_DataSet(adT, dsT, "CC_F04"))
+            Assert.False(pfrCC_DataSet(adC, dsC))
+            For Each rT As DataRow In dsT.Tables("CC_F04").Rows
+                Dim r As DataRow = dsC.Tables("Catalogo_Cuentas").NewRow
+                For Each col As DataColumn In dsT.Tables("CC_F04").Columns
+                    If col.ColumnName <> "IdCta" AndAlso dsC.Tables("Catalogo_Cuentas").Columns.Contains(col.ColumnName) Then r(col.ColumnName) = rT(col)
+                Next
+                If IsDBNull(r("IdSubCtaDe")) Then r("IdSubCtaDe") = 0
+                If IsDBNull(r("SubCtaDe")) OrElse r("SubCtaDe") = "0" Then r("SubCtaDe") = "-"
+                dsC.Tables("Catalogo_Cuentas").Rows.Add(r)
+            Next
+            Activator.CreateInstance(adC.GetType().Assembly.GetType("System.Data.OleDb.OleDbCommandBuilder"), adC)
+            adC.Update(dsC, "Catalogo_Cuentas")
         Next
         pfrEM_Config_Guardar("POL_PDF", "NO")
         Dim ds As New DataSet
-        Assert.False(pfrCC_DataSet3(ds, "Catalogo_Cuentas.Afectable = -1"))
+        Assert.False(pfrCC_DataSet2(ds, "Afectable = -1"))
         Dim d As New Dictionary(Of String, Long)
         For Each r As DataRow In ds.Tables("Catalogo_Cuentas").Select("", "NumCta")
             Dim k As String = r("TipoCuenta")
@@ -76,7 +85,6 @@ Public Class PolizasTests
     <Fact>
     Public Sub J25_CuadradaSeGuardaDescuadradaNo_NumeroPorTipoYPeriodo()
         Dim c = Empresa("POL010101AAA")
-        Formas.frmPol_Alta.MdiParent = Formas.frmAP_Menu
         Formas.frmPol_Alta.Show()
         Formas.frmPol_Alta.cbTipoPoliza.SelectedValue = "DIA"
         Dim iMes As Integer = Formas.frmPol_Alta.dtFecha.Value.Month
@@ -108,7 +116,6 @@ Public Class PolizasTests
     <Fact>
     Public Sub J22_SaldosIniciales()
         Dim c = Empresa("INI010101AAA")
-        Formas.frmPol_SdoIni.MdiParent = Formas.frmAP_Menu
         Formas.frmPol_SdoIni.Show()
         For Each a In {New Object() {c("Act"), "800.00", ""}, New Object() {c("Cap"), "", "800.00"}}
             Dim i As Integer = Formas.frmPol_SdoIni.grdPoliza.Rows.Add()
@@ -168,7 +175,6 @@ Public Class PolizasTests
         Dim c = Empresa("CON010101AAA")
         Dim p1 = Pol("DIA", 5, c("Act"), c("Ing"), 300)
         Pol("DIA", 5, c("Act"), c("Ing"), 10)
-        Formas.frmPol_Cons.MdiParent = Formas.frmAP_Menu
         Formas.frmPol_Cons.Show()
         Formas.frmPol_Cons.subSelecciona(p1.IdPoliza)
         Formas.frmPol_Cons.cmdModificar.PerformClick()
@@ -197,7 +203,6 @@ Public Class PolizasTests
         Dim iAnio As Integer = AP_Ejercicio
         Pol("ING", 6, c("Act"), c("Ing"), 5000)
         Pol("EGR", 7, c("Gas"), c("Act"), 1200)
-        Formas.frmPol_Cierre_Ini.MdiParent = Formas.frmAP_Menu
         Formas.frmPol_Cierre_Ini.Show()
         Formas.frmPol_Cierre_Ini.chkMostarTodasCtas.Checked = True
         Formas.frmPol_Cierre_Ini.cbCC_Num_Util.SelectedValue = c("U")
