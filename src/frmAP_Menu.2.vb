@@ -142,11 +142,12 @@ Partial Public Class frmAP_Menu
     ''' </summary>
     Private Sub tsmi_EM_Cons_Click(sender As Object, e As EventArgs) Handles tsmi_EM_Cons.Click, cmdEmpresa.Click
         If AP_DBg_EMA = "" Then
-            ' Under the "EDUCACION" authorization, only user type 10 gets the masters list and
-            ' leaves. All other types go on to company selection.
+            ' Under the "EDUCACION" authorization, user type 10 gets the masters list and a
+            ' teacher (100) the list of his students; both leave. Students go on to company selection.
             If AP_TipoAuto = "EDUCACION" Then
                 Dim pId As Long = IdUsuarioAct
                 If pfrUS_TipoUsuario(pId, "", "") <> 10 Then
+                    If pfrUS_TipoUsuario(pId, "", "") = 100 Then frmUS_ListadoAlumnos.ShowDialog(Me) : Exit Sub
                 Else
                     frmUS_MaestrosListado.ShowDialog(Me) : Exit Sub
                 End If

@@ -985,7 +985,7 @@ Public Class frmEF_AnalisisIndCtas
                Case "IdCta", "IdPoliza", "IdMovPoliza", "TipoMov"
                   ' An error while hiding a key column is ignored so the load carries on; the
                   ' previous handler is restored right after.
-                  .Columns.Item(i).Width = 0
+                  .Columns.Item(i).Width = .Columns.Item(i).MinimumWidth
                   On Error Resume Next
                   .Columns.Item(i).Visible = False
                   On Error GoTo FAlta

@@ -1007,7 +1007,7 @@ Public Class frmEF_LibroMayor
             Select Case grdEF.Columns.Item(I).Name
                 Case "IdCta", "IdPoliza", "IdMovPoliza", "TipoMov", "IdSubCtaDe"
 
-                    grdEF.Columns.Item(I).Width = 0
+                    grdEF.Columns.Item(I).Width = grdEF.Columns.Item(I).MinimumWidth
                     On Error Resume Next
                     grdEF.Columns.Item(I).Visible = False
                     On Error GoTo L_subCargarDatos_Err

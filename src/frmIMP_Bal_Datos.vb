@@ -435,8 +435,10 @@ vbError:
 
         If pfrBal_Mov_DataSet2(dsEMS, fPeriodo) Then Return True
 
+        ' An account not found in the catalog (IdCta 0) is not imported; the others are unless the
+        ' period already holds them.
         For iCont As Integer = 0 To aIMP_BalanzaMov.Length - 1
-            If aIMP_BalanzaMov(iCont).Id = 0 Then
+            If aIMP_BalanzaMov(iCont).IdCta = 0 Then
                 aIMP_BalanzaMov(iCont).Existente = False
                 aIMP_BalanzaMov(iCont).importar = False
             Else
@@ -456,7 +458,7 @@ vbError:
         txCtasImp.Text = iCtasImp
 
         ' Clearing the source first makes rebinding the same array rebuild the rows.
-        grdIMP.DataSource = ""
+        grdIMP.DataSource = Nothing
         grdIMP.DataSource = aIMP_BalanzaMov
         grdIMP.DefaultCellStyle.NullValue = "-"
         grdIMP.AllowUserToAddRows = False
@@ -476,7 +478,7 @@ vbError:
         For iCont As Integer = 0 To grdIMP.ColumnCount - 1
             Select Case grdIMP.Columns.Item(iCont).Name
                 Case "id", "IdCta"
-                    grdIMP.Columns.Item(iCont).Width = 0
+                    grdIMP.Columns.Item(iCont).Width = grdIMP.Columns.Item(iCont).MinimumWidth
                     grdIMP.Columns.Item(iCont).Visible = False
                 Case "importar"
                     grdIMP.Columns.Item(iCont).Width = 60
@@ -507,7 +509,7 @@ vbError:
                     grdIMP.Columns.Item(iCont).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                     grdIMP.Columns.Item(iCont).DefaultCellStyle.Format = "#,##0.00"
                 Case Else
-                    grdIMP.Columns.Item(iCont).Width = 0
+                    grdIMP.Columns.Item(iCont).Width = grdIMP.Columns.Item(iCont).MinimumWidth
                     grdIMP.Columns.Item(iCont).Visible = False
             End Select
             ' Only the "importar" column can be edited.

@@ -26,6 +26,9 @@ Partial Public Class frmPol_Alta
             Exit Sub
         End If
         If cbCajaBanco.Items.Count < 0 Then Exit Sub
+        ' The cash-flow option is not saved, and Mono validates every child when the form closes:
+        ' its prompt text must not stop the close.
+        If cbCajaBanco.Name = cbFlujo.Name Then Exit Sub
 
         Dim sCta = cbCajaBanco.Text
         If sCta = "" Then

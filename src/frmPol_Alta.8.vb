@@ -45,11 +45,11 @@ Partial Public Class frmPol_Alta
                                      Now, "-", IdUsuarioAct, 0, DateSerial(1900, 1, 1), "MXP", 1, False, "", 0)
         If pfrPol_GuardarCaptura(pol, aMov, aRefCFDI, aRefPago, iCFDI, aCFDIs, aPagos, iPagos, Me.Name) Then Return True
 
-        boCambios = False
         If boX Then
             If cmdPDF.Checked Then pfPDF_Poliza("", pol.IdPoliza, True, lbEstado)
             subCtrIni(False)
         End If
+        boCambios = False
         Return False
     End Function
 

@@ -918,6 +918,8 @@ L0:
                     End If
                     drPol = dsPol.Tables("Poliza").Rows(0)
                 End If
+                ' The lines and the save belong to the header just created.
+                IdPoliza = drPol.Item("IdPoliza")
             Else
                 boSinDatos = True
             End If

@@ -106,6 +106,8 @@ Partial Public Class frmPol_Cons
         ' Indexes from ACE_Posicion.CTR upward are accepted as they are. Only a missing selection
         ' falls through to the text checks.
         If cb.SelectedIndex >= ACE_Posicion.CTR Then Exit Sub
+        ' The cash-flow option is not saved, and Mono validates every child when the form closes.
+        If cb.Name = cbFlujo.Name Then Exit Sub
 
         If cb.Items.Count < 0 Then Exit Sub
         Dim sItem As String = cb.Text

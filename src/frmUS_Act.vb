@@ -6,18 +6,21 @@
 ''' </summary>
 Public Class frmUS_Act
     Private lIntentos As Long
-    ''' <summary>The automatic login of the user assigned to this computer is only for the start.</summary>
-    Private Shared boYaInicio As Boolean = False
+    ''' <summary>
+    ''' The main window whose start login already ran: the automatic login of the user assigned to
+    ''' this computer is only for a start, not for a change of user in the same window.
+    ''' </summary>
+    Private Shared frmInicio As Form
 
     Private Sub frmUS_Act_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If Not Visible Then Exit Sub
-        Dim boCerrar As Boolean = subCtrIni()
-        boYaInicio = True
-        If boCerrar Then Me.Close()
+        Dim boInicio As Boolean = Owner IsNot Nothing AndAlso Owner IsNot frmInicio
+        If Owner IsNot Nothing Then frmInicio = Owner
+        If subCtrIni(boInicio) Then Me.Close()
     End Sub
 
     ''' <summary>True when there is nothing to ask (already logged in, or nobody can log in).</summary>
-    Private Function subCtrIni() As Boolean
+    Private Function subCtrIni(boInicio As Boolean) As Boolean
         Dim boNoAdmin As Boolean, boNoUS As Boolean, boAdmin As Boolean, boEquipo As Boolean
         lIntentos = 0
         txClave.Text = ""
@@ -33,7 +36,7 @@ Public Class frmUS_Act
             pfrUS_ManejoUS_Consulta(boNoAdmin, boNoUS)
             Return If(boNoUS, subEntrar(-1), True)
         End If
-        If Not boYaInicio Then
+        If boInicio Then
             For Each r As DataRow In dt.Rows
                 pfrUS_Nombre(CLng(r("IdUsuario")), boAdmin, boEquipo, "")
                 If boEquipo Then Return subEntrar(CLng(r("IdUsuario")))

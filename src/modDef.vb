@@ -137,6 +137,10 @@ Partial Public Module modDef
             Me.id = id
             Me.name = name
         End Sub
+        ' Lo que muestra una lista que no toma DisplayMember (ToolStripComboBox en Mono)
+        Public Overrides Function ToString() As String
+            Return name
+        End Function
     End Class
 
     Public Class ComboListStr

@@ -521,7 +521,9 @@ El:
 
         Dim dra() As DataRow
 
-        Dim aC() As DataRow = ds.Tables("Catalogo_Saldo").Select()
+        ' Sorted as the query (an unsorted Select follows the primary key, IdMov, and would split an
+        ' account's rows).
+        Dim aC() As DataRow = ds.Tables("Catalogo_Saldo").Select("", "NumCta, Periodo DESC")
         Dim lIdCtaAnt As Long = 0
         For i As Long = 0 To aC.Length - 1
 

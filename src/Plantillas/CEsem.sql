@@ -32,5 +32,6 @@ CREATE TABLE Poliza (IdPoliza COUNTER CONSTRAINT indiceprim PRIMARY KEY, TipoPol
 INSERT INTO DatosGenerales (IdDatos, Version, Actualiza, GUID_EMS, EnEvento) VALUES (1, 1, 1.1, '', 'N');
 INSERT INTO Empresa (IdEmpresa, NombreEmp, RFC, EjercicioAct, TipoPeriodo, Periodo, CantCuentas, CantPolizas, TimbradoContabilidad, ManejoOpenSSL,
   TimbradoClieCerSaltoLinea, CC_Config, CC_TipoCar, CC_ManejoBloq, CC_Formato, CC_CarBloq, CC_CarTot, CC_Bloq, Dom_Calle, Dom_NumExt, Dom_NumInt,
-  Dom_Colonia, Dom_Municipio, Ciudad, Estado, CodPost, Telefono, Correo, RegimenFiscal, CIEC, Cierre_Ejercicio, ValidarEducacion, ValidarMateria)
-  VALUES (1, '', '', 0, 0, 0, 0, 0, False, False, False, False, 'XX', 'XX', '', '', 0, 0, '', '', '', '', '', '', '', '', '', '', '', '', False, '', '');
+  Dom_Colonia, Dom_Municipio, Ciudad, Estado, CodPost, Telefono, Correo, RegimenFiscal, CIEC, Cierre_Ejercicio, ValidarEducacion, ValidarMateria,
+  IdCta_CP_IVA_AP, IdCta_CP_IVA_AC, IdCta_CP_IVA_TR, IdCta_CP_IVA_TP, IdCta_CP_Ventas, IdCta_CP_Costos, IdCta_Banco)
+  VALUES (1, '', '', 0, 0, 0, 0, 0, False, False, False, False, 'XX', 'XX', '', '', 0, 0, '', '', '', '', '', '', '', '', '', '', '', '', False, '', '', 0, 0, 0, 0, 0, 0, 0);

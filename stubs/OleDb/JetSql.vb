@@ -383,6 +383,14 @@ Namespace Global.System.Data.OleDb
             For j = 0 To t.Count - 1
                 If (Palabra(t, j, "TRUE") OrElse Palabra(t, j, "FALSE")) AndAlso Not (j > 0 AndAlso t(j - 1) = ".") Then t(j) = If(Palabra(t, j, "TRUE"), "-1", "0")
             Next
+            ' x = Not y -> x = -(NOT y): Jet's Not of a Yes/No value gives -1 or 0
+            For j = 0 To t.Count - 1
+                Dim n = Siguiente(t, j)
+                If t(j) = "=" AndAlso Palabra(t, n, "NOT") Then
+                    t.Insert(FinOperando(t, Siguiente(t, n)) + 1, ")")
+                    t(n) = "-(NOT"
+                End If
+            Next
             ' IsNull(x) -> ((x) IS NULL)
             i = -1
             While i + 1 < t.Count

@@ -217,4 +217,22 @@ Public Class EmpresasTests
         Assert.Equal("AE|", Fila("ADJ010101AAA")("ManejoEsp"))
         Assert.NotEqual("", AP_DBg_EMA)
     End Sub
+    <Fact>
+    Public Sub CombosDeLaEmpresa()
+        Entorno.AbrirEmpresaNueva("CMB010101AAA")
+        Using cb As New ComboBox With {.BindingContext = New BindingContext()}
+            Assert.False(pfrEM_TipoPolizas(cb))
+            Assert.Equal({"ING", "EGR", "DIA", "ORD", "EST"}, cb.Items.Cast(Of DataRowView)().Select(Function(r) CStr(r("TipoPoliza"))).ToArray())
+            Assert.Equal("EGR", pfrEM_TipoPolizaStr2("Egreso"))
+            Assert.Equal("DIA", pfrEM_TipoPolizaStr2("DIA"))
+            pfrEM_RegimenesFiscales(cb, True)
+            cb.SelectedValue = 601
+            Assert.StartsWith("601", cb.Text)
+            pfrEM_ISR_Determina(cb)
+            Assert.Equal(10, cb.Items.Count)
+            pfrEM_ISR_Niveles_Determina(cb)
+            cb.SelectedValue = 3
+            Assert.Equal(3, CInt(cb.SelectedValue))
+        End Using
+    End Sub
 End Class

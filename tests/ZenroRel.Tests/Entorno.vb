@@ -9,9 +9,18 @@ Imports Microsoft.Win32
 Public Module Entorno
     Private Const sClave As String = "SOFTWARE\DalraVia\ZenroRel_2026"
     Public Const sClaveUsuario As String = "clave1"
+    Private boFinal As Boolean
+
+    ''' <summary>The windows left open are disposed while the run still can: their finalizers fail once GDI+ is gone.</summary>
+    Private Sub Finalizar(sender As Object, e As EventArgs)
+        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+            frm.Dispose()
+        Next
+    End Sub
 
     ''' <summary>Closes what a previous test left open and prepares a fresh data folder. Returns it.</summary>
     Public Function Preparar() As String
+        If Not boFinal Then AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf Finalizar : boFinal = True
         If AP_DBg_EMA <> "" Then pfrEMA_Cerrar(True)
         Dim sPrograma As String = AppDomain.CurrentDomain.BaseDirectory.Replace("/", "\")
         If Not sPrograma.EndsWith("\") Then sPrograma &= "\"
@@ -43,6 +52,8 @@ Public Module Entorno
         Preparar()
         Assert.False(pfrSEM_Crea("Empresa " & sRFC, sRFC, sRFC, Today.Year, "", "", IdUsuarioAct, 0, 0))
         Assert.NotEqual("", AP_DBg_EMA)
+        ' The automatic SAT download that the opening schedules has jobs of its own
+        Global.ZenroRel.My.MyProject.Forms.frmAP_Menu.timerDescargasSAT.Enabled = False
         Return AP_DBus_EMA
     End Function
 End Module

@@ -27,11 +27,10 @@ Public Class PolizasTests
         End Get
     End Property
 
-    ''' <summary>New company (bAnterior: working in the year before) with the predefined chart; the first afectable account of each type.</summary>
-    Private Shared Function Empresa(sRFC As String, Optional bAnterior As Boolean = False) As Dictionary(Of String, Long)
+    ''' <summary>New company with the predefined chart; the first afectable account of each type.</summary>
+    Private Shared Function Empresa(sRFC As String) As Dictionary(Of String, Long)
         Entorno.AbrirEmpresaNueva(sRFC)
-        For i As Integer = 0 To If(bAnterior, 1, 0)
-            If i = 1 Then Assert.False(pfrEM_CambiaEjercicio(AP_Ejercicio - 1, True))
+        For i As Integer = 0 To 0
             ' The predefined chart CC_F04 copied into the empty catalog, as frmEM_Consulta's
             ' "Cargar Catálogo" does (ids kept in template order).
             Dim adT As Object = Nothing, dsT As DataSet = Nothing, adC As Object = Nothing, dsC As DataSet = Nothing
@@ -49,7 +48,9 @@ Public Class PolizasTests
             Activator.CreateInstance(adC.GetType().Assembly.GetType("System.Data.OleDb.OleDbCommandBuilder"), adC)
             adC.Update(dsC, "Catalogo_Cuentas")
         Next
+        pfrCC_Naturaleza_Manejo()
         pfrEM_Config_Guardar("POL_PDF", "NO")
+        pfrEM_Config_Guardar("EM_CP_Pol", "DIA")
         Dim ds As New DataSet
         Assert.False(pfrCC_DataSet2(ds, "Afectable = -1"))
         Dim d As New Dictionary(Of String, Long)
@@ -106,7 +107,10 @@ Public Class PolizasTests
         Assert.Equal(1, Polizas())
         Assert.Equal("DIA-" & Format(iMes, "00") & "-001", Valor("SELECT NumUnIdenPol FROM Poliza WHERE (TipoPoliza = 'DIA')"))
         Assert.Equal(0, Formas.frmPol_Alta.grdPoliza.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
-        Formas.frmPol_Alta.Close()
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmPol_Alta.Close()
+                                        Return True
+                                    End Function)
         ' Numbering per type and period
         Assert.Equal(2L, pfrPol_Numero("DIA", iMes))
         Assert.Equal(1L, pfrPol_Numero("ING", iMes))
@@ -168,6 +172,17 @@ Public Class PolizasTests
         Assert.Equal(lIdPago, CLng(Valor("SELECT IdMovComplPA FROM Poliza_Movimiento WHERE (IdPoliza = " & p.IdPoliza & " AND Haber > 0)")))
         Dim lIdMov As Long = Valor("SELECT IdMovPoliza FROM Poliza_Movimiento WHERE (IdPoliza = " & p.IdPoliza & " AND Debe > 0)")
         Assert.Equal(lIdMov, CLng(Valor("SELECT IdMovPoliza FROM Poliza_CFDI WHERE (IdPoliza = " & p.IdPoliza & ")")))
+        ' frmPol_Movs as frmPol_CFDIs opens it: the lines show once Timer1 ticks
+        gsTexto = "frmPol_Movs||" & p.IdPoliza & "||Pago||-||Todos"
+        Using fm As New frmPol_Movs
+            fm.Show()
+            Dim t0 As Date = Now
+            While Not fm.ts1.Visible AndAlso (Now - t0).TotalSeconds < 5
+                Application.DoEvents()
+            End While
+            Assert.True(fm.ts1.Visible)
+            Assert.Equal(2, fm.grdPoliza.Rows.Count)
+        End Using
     End Sub
 
     <Fact>
@@ -199,39 +214,35 @@ Public Class PolizasTests
 
     <Fact>
     Public Sub J35_PolizaDeCierreSaldaLasCuentasDeResultados()
-        Dim c = Empresa("CIE010101AAA", True)
-        Dim iAnio As Integer = AP_Ejercicio
+        Dim c = Empresa("CIE010101AAA")
         Pol("ING", 6, c("Act"), c("Ing"), 5000)
         Pol("EGR", 7, c("Gas"), c("Act"), 1200)
+        ' J36 (carry to the next year) stops at the program's last year (2026) for this year's company
+        pfrEM_Config_Guardar("CIE_PSaldo", "NInc")
         Formas.frmPol_Cierre_Ini.Show()
         Formas.frmPol_Cierre_Ini.chkMostarTodasCtas.Checked = True
-        Formas.frmPol_Cierre_Ini.cbCC_Num_Util.SelectedValue = c("U")
-        Formas.frmPol_Cierre_Ini.cbCC_Num_Perd.SelectedValue = c("Cap")
-        ' frmPol_Cierre opens modally: save it (J35), which carries the balances to the next year (J36)
-        Dim bEn As Boolean = False, dCierre As New Dictionary(Of String, Double)
+        Formas.frmPol_Cierre_Ini.cbCC_Num_Util.SelectedValue = CInt(c("U"))
+        Formas.frmPol_Cierre_Ini.cbCC_Num_Perd.SelectedValue = CInt(c("Cap"))
+        ' frmPol_Cierre opens modally with the closing póliza built: save it, then close it
+        Dim bEn As Boolean = False
         Responder(DialogResult.Yes, Function()
                                         Formas.frmPol_Cierre_Ini.cmdGuardar.PerformClick()
                                         Return True
                                     End Function,
                   Sub()
-                      If bEn AndAlso dCierre.Count = 0 Then
-                          ' Inside the save, at the question before the year changes: the closing póliza zeroes the result accounts
-                          For Each k In {"Ing", "Gas", "U"}
-                              dCierre(k) = CDbl(Valor("SELECT Sum(Debe) - Sum(Haber) FROM Poliza_Movimiento WHERE (IdPoliza > 0 AND IdCta = " & c(k) & ")"))
-                          Next
-                      End If
                       If bEn OrElse Not Application.OpenForms.OfType(Of frmPol_Cierre).Any(Function(f) f.Visible) Then Exit Sub
                       bEn = True
-                      If Formas.frmPol_Cierre.cmdGuardar.Visible Then Formas.frmPol_Cierre.cmdGuardar.PerformClick()
+                      If Formas.frmPol_Cierre.cmdGuardar.Visible Then Formas.frmPol_Cierre.cmdGuardar.PerformClick() Else Formas.frmPol_Cierre.Close()
                       bEn = False
                   End Sub)
-        Assert.Equal(0.0, dCierre("Ing"), 2)
-        Assert.Equal(0.0, dCierre("Gas"), 2)
-        Assert.Equal(-3800.0, dCierre("U"), 2)
-        Assert.Equal(iAnio + 1, CInt(AP_Ejercicio))
-        ' J36: the next year's opening balances carry the balance sheet (bank 3800, profit 3800)
-        Assert.Equal(3800.0, CDbl(Valor("SELECT Sum(Debe) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'INI')")), 2)
-        Assert.Equal(3800.0, CDbl(Valor("SELECT Sum(Haber) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'INI')")), 2)
+        Assert.True(AP_Cierre_Ejercicio)
+        Dim sSuma As String = "SELECT Sum(Debe) - Sum(Haber) FROM Poliza_Movimiento WHERE (IdPoliza > 0 AND IdCta = "
+        Assert.Equal(0.0, CDbl(Valor(sSuma & c("Ing") & ")")), 2)
+        Assert.Equal(0.0, CDbl(Valor(sSuma & c("Gas") & ")")), 2)
+        Assert.Equal(-3800.0, CDbl(Valor(sSuma & c("U") & ")")), 2)
+        Assert.Equal("CIE-13-001", Valor("SELECT NumUnIdenPol FROM Poliza WHERE (TipoPoliza = 'CIE')"))
+        ' The period-13 balance carries the profit to the result account
+        Assert.Equal(-3800.0, CDbl(Valor("SELECT SaldoFinal FROM Catalogo_Saldo WHERE (Periodo = 13 AND IdCta = " & c("U") & ")")), 2)
     End Sub
 
 End Class

@@ -1,0 +1,125 @@
+''' <summary>
+''' Importaciones (J55 catalog, J56 trial balance, J57 pólizas in each text format) through the
+''' parsers and the preview forms' own Importar buttons, with files written here; parser rules: a
+''' malformed line refused with its message, an unknown account reported, another year refused.
+''' </summary>
+Public Class ImportacionesTests
+    Private Shared ReadOnly Property Formas As ZenroRel.My.MyProject.MyForms
+        Get
+            Return ZenroRel.My.MyProject.Forms
+        End Get
+    End Property
+
+    Private Shared Function Archivo(ParamArray aLineas() As String) As String
+        Dim sArchivo As String = Path.Combine(Path.GetTempPath(), "imp" & Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllLines(sArchivo, aLineas, Text.Encoding.ASCII)
+        Return sArchivo
+    End Function
+
+    Private Shared Sub Privado(oForm As Object, sCampo As String, oValor As Object)
+        oForm.GetType().GetField(sCampo, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(oForm, oValor)
+    End Sub
+
+    <Fact>
+    Public Sub J55_CatalogoDeTexto_YSuEjemplo()
+        Entorno.AbrirEmpresaNueva("IMC010101AAA")
+        Dim sEjemplo As String = Path.Combine(Path.GetTempPath(), "cat" & Guid.NewGuid.ToString("N") & ".txt")
+        ReportesTests.Responder(Sub() pfrIMP_TXT_CatCta_Ej(sEjemplo, "|"))
+        Dim aCtas() As String = {}, sFormato As String = ""
+        Assert.False(pfrIMP_TXT_CatCta(sEjemplo, aCtas, "|", sFormato))
+        Assert.Equal("000-000", sFormato)
+        Privado(Formas.frmIMP_CatCuentas, "aCuentas", aCtas)
+        ReportesTests.Responder(Sub()
+                                    Formas.frmIMP_CatCtas.Show()
+                                    Formas.frmIMP_CatCtas.cmdImportar.PerformClick()
+                                End Sub)
+        Assert.Equal(CLng(aCtas.Length), pfrCC_Cuentas())
+    End Sub
+
+    <Fact>
+    Public Sub J56_J39_BalanzaDeTexto_YSuCaptura()
+        Dim sRFC As String = ReportesTests.Datos(False)
+        Dim sFecha As String = DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 1).ToString("dd/MM/yyyy")
+        Dim aCtas() As String = {}, fPeriodo As Date
+        Assert.False(pfrIMP_TXT_Balanza(Archivo("Balanza de comprobacion," & sFecha, "102-01-000,Bancos,0,500,0,500", "301-01-000,Capital,0,0,500,-500"), aCtas, ",", fPeriodo))
+        Privado(Formas.frmIMP_Balanza, "aCuentas", aCtas)
+        Privado(Formas.frmIMP_Balanza, "fPeriodo", fPeriodo)
+        ReportesTests.Responder(Sub()
+                                    Formas.frmIMP_Bal_Datos.Show()
+                                    Formas.frmIMP_Bal_Datos.cmdImportar.PerformClick()
+                                End Sub)
+        ' J39: a year with a trial balance and no póliza opens the capture form
+        Dim sArchivo As String = AP_DBus_EMA
+        Assert.False(pfrEMA_Cerrar(True, "-"))
+        Assert.False(pfrSEM_Abrir(sArchivo, "", "", AP_Ejercicio, sRFC, False, False, False, "", "", "", False, 0, 0, 0))
+        Assert.False(AP_Empresa_Contab)
+        AP_CC_Config = True
+        Dim f As Form = ReportesTests.Menu("tsmi_Bal_Cons", "frmBal_Cons")
+        Assert.True(f IsNot Nothing, ReportesTests.sUltimos)
+        ReportesTests.Responder(Sub() f.Close())
+    End Sub
+
+    ''' <summary>The same two pólizas (number 7, a 100.00 charge to Bancos against Capital) in each format.</summary>
+    Private Shared Function Polizas(sFormato As String, fFecha As Date, ByRef aMovs() As String) As Boolean
+        Dim sD As String = fFecha.ToString("dd/MM/yyyy"), aCta() As String = aMovs
+        Select Case sFormato
+            Case "TXT"
+                Return pfrIMP_TXT_Poliza(Archivo("P,DI,7," & sD & ",Importada", "M," & aCta(0) & ",C,100,R1,Uno", "M," & aCta(1) & ",A,100,R1,Dos"), aMovs, ",", sFormato)
+            Case "ContpaqW"
+                Dim sP As String = ("P " & fFecha.ToString("yyyyMMdd") & " 3 " & "7".PadLeft(8) & Space(7) & "Importada").PadRight(134)
+                Return pfrIMP_ContpaqW_Poliza(Archivo(sP, "M " & aCta(0).PadRight(20) & " R1         1 " & "100.00".PadLeft(16), "M " & aCta(1).PadRight(20) & " R1         2 " & "100.00".PadLeft(16)), aMovs, sFormato)
+            Case "ContpaqDOS"
+                Dim sP As String = "P " & fFecha.ToString("ddMMyyyy") & " 3 " & "7".PadLeft(8) & Space(7) & "Importada"
+                Return pfrIMP_ContpaqDOS_Poliza(Archivo(sP, "M " & aCta(0).PadRight(14) & " R1       1 " & "100.00".PadLeft(16), "M " & aCta(1).PadRight(14) & " R1       2 " & "100.00".PadLeft(16)), aMovs, sFormato)
+            Case "COI"
+                Dim sC As String = "Dr" & "7".PadLeft(5) & fFecha.ToString("d/MM/yyyy").PadLeft(9)
+                Return pfrIMP_COI_ASCII_Poliza(Archivo(sC & "1Importada", sC & "3" & aCta(0).PadRight(21) & "R1".PadRight(30) & "D" & "100.00".PadLeft(19),
+                                                       sC & "3" & aCta(1).PadRight(21) & "R1".PadRight(30) & "H" & "100.00".PadLeft(19)), aMovs, sFormato)
+            Case Else
+                Return pfrIMP_COI_ASCII_Delim_Poliza(Archivo("""Dr"",7," & sD & ",1,""Importada""", """Dr"",7," & sD & ",3,""" & aCta(0) & "0"",""R1"",D,100",
+                                                             """Dr"",7," & sD & ",3,""" & aCta(1) & "0"",""R1"",H,100"), aMovs, sFormato)
+        End Select
+    End Function
+
+    <Theory>
+    <InlineData("TXT")>
+    <InlineData("ContpaqW")>
+    <InlineData("ContpaqDOS")>
+    <InlineData("COI")>
+    <InlineData("COIDelim")>
+    Public Sub J57_PolizasDeCadaFormato(sFormato As String)
+        ReportesTests.Datos(False)
+        Dim fFecha As Date = DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 5)
+        Dim aMovs() As String = {"102-01-000", "301-01-000"}
+        Assert.False(Polizas(sFormato, fFecha, aMovs))
+        Assert.Equal(2, aMovs.Length)
+        Formas.frmIMP_Polizas.subVerificarMovimientos(aMovs)
+        Assert.All(aMovs, Sub(s) Assert.Equal("0", Split(s, "||")(10)))
+        ReportesTests.Responder(Sub()
+                                    Formas.frmIMP_PolizasDatos.Show()
+                                    Formas.frmIMP_PolizasDatos.cmdImportar.PerformClick()
+                                End Sub)
+        Dim ds As DataSet = Nothing
+        Assert.False(pfrPol_List_DataSet(ds, "Poliza.NumPoliza = 7 AND Poliza.FechaRegistro > #1/1/1900#"))
+        Assert.True(ds.Tables(0).Rows.Count > 0)
+        Formas.frmIMP_Polizas.subVerificarMovimientos(aMovs)
+        Assert.True(CLng(Split(aMovs(0), "||")(10)) > 0)
+    End Sub
+
+    <Fact>
+    Public Sub Reglas_LineaMalFormada_CuentaDesconocida_OtroEjercicio()
+        ReportesTests.Datos(False)
+        Dim aMovs() As String = {}
+        Dim sMensajes As String = ReportesTests.Responder(Sub() Assert.True(pfrIMP_TXT_Poliza(Archivo("P,DI,siete,01/01/2026,Mal", "M,102-01-000,C,100,R,X"), aMovs, ",", "")))
+        Assert.Contains("Error", sMensajes)
+        aMovs = {"999-99-999", "301-01-000"}
+        Assert.False(Polizas("TXT", DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 5), aMovs))
+        Formas.frmIMP_Polizas.subVerificarMovimientos(aMovs)
+        Assert.Equal("-10", Split(aMovs(0), "||")(10))
+        aMovs = {"102-01-000", "301-01-000"}
+        Assert.False(Polizas("TXT", DateSerial(AP_Ejercicio - 1, 3, 5), aMovs))
+        Formas.frmIMP_Polizas.subVerificarMovimientos(aMovs)
+        Assert.Equal("-2", Split(aMovs(0), "||")(10))
+        Assert.Equal("0", Split(aMovs(0), "||")(13))
+    End Sub
+End Class
