@@ -168,14 +168,16 @@ Partial Module modPDF
         Try
             If lb IsNot Nothing Then lb.Text = "Creando el archivo PDF de la póliza..." : lb.Refresh()
             Dim dsPol As New DataSet
-            Dim adp As New OleDb.OleDbDataAdapter("SELECT Poliza.*, Poliza_Tipos.Tipo FROM Poliza LEFT JOIN Poliza_Tipos ON Poliza.TipoPoliza = Poliza_Tipos.TipoPoliza WHERE (Poliza.IdPoliza = " & lIdPoliza & ")", cnnEMA)
+            Dim adp As New OleDb.OleDbDataAdapter("SELECT Poliza.*, Poliza_Tipos.Tipo FROM Poliza LEFT JOIN Poliza_Tipos ON Poliza.TipoPoliza = Poliza_Tipos.TipoPoliza WHERE (Poliza.IdPoliza = ?)", cnnEMA)
+            adp.SelectCommand.Parameters.AddWithValue("?", lIdPoliza)
             adp.Fill(dsPol, "Poliza")
             If dsPol.Tables("Poliza").Rows.Count = 0 Then
                 MsgBox("La póliza no existe", MsgBoxStyle.Information, "PDF de la póliza")
                 Return True
             End If
             Dim drPol As DataRow = dsPol.Tables("Poliza").Rows(0)
-            adp = New OleDb.OleDbDataAdapter("SELECT Poliza_Movimiento.*, Catalogo_Cuentas.NumCta, Catalogo_Cuentas.NomCta FROM Poliza_Movimiento LEFT JOIN Catalogo_Cuentas ON Poliza_Movimiento.IdCta = Catalogo_Cuentas.IdCta WHERE (Poliza_Movimiento.IdPoliza = " & lIdPoliza & ") ORDER BY Poliza_Movimiento.IdMovPoliza", cnnEMA)
+            adp = New OleDb.OleDbDataAdapter("SELECT Poliza_Movimiento.*, Catalogo_Cuentas.NumCta, Catalogo_Cuentas.NomCta FROM Poliza_Movimiento LEFT JOIN Catalogo_Cuentas ON Poliza_Movimiento.IdCta = Catalogo_Cuentas.IdCta WHERE (Poliza_Movimiento.IdPoliza = ?) ORDER BY Poliza_Movimiento.IdMovPoliza", cnnEMA)
+            adp.SelectCommand.Parameters.AddWithValue("?", lIdPoliza)
             adp.Fill(dsPol, "Movs")
 
             ' Datos de la empresa

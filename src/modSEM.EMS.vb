@@ -45,17 +45,21 @@ L0:
         Dim cnnEMS As New OleDb.OleDbConnection
         If pfrEMS_Abrir(cnnEMS) Then Return Nothing
         Dim sFiltro As String = ""
+        Dim aValores As New List(Of Long)
         If AP_EsEducacion And Not boTodas Then
             If lTipoUsuario > 100 Then
-                sFiltro = " AND Empresas.IdUsuario = " & IdUsuarioAct
+                sFiltro = " AND Empresas.IdUsuario = ?" : aValores.Add(IdUsuarioAct)
             ElseIf lTipoUsuario = 100 Then
-                sFiltro = " AND (Empresas.IdMaestro = " & IdUsuarioAct & " OR Empresas.IdUsuario = " & IdUsuarioAct & ")"
+                sFiltro = " AND (Empresas.IdMaestro = ? OR Empresas.IdUsuario = ?)" : aValores.AddRange({IdUsuarioAct, IdUsuarioAct})
             End If
-            If lIdMateria > 0 Then sFiltro &= " AND Empresas.IdMateria = " & lIdMateria
-            If lIdAlumno > 0 Then sFiltro &= " AND Empresas.IdUsuario = " & lIdAlumno
+            If lIdMateria > 0 Then sFiltro &= " AND Empresas.IdMateria = ?" : aValores.Add(lIdMateria)
+            If lIdAlumno > 0 Then sFiltro &= " AND Empresas.IdUsuario = ?" : aValores.Add(lIdAlumno)
         End If
         Dim sSql As String = "SELECT * FROM Empresas WHERE (Empresas.IdEmp > 0" & sFiltro & ") ORDER BY Empresas.NomEmpresa"
         Dim adapter As New OleDb.OleDbDataAdapter(sSql, cnnEMS)
+        For Each lValor As Long In aValores
+            adapter.SelectCommand.Parameters.AddWithValue("?", lValor)
+        Next
         adapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
         Dim ds As New DataSet
         adapter.Fill(ds, "Empresas")
