@@ -9,6 +9,8 @@ DATOS="$(mkdir -p "${ZENROREL_DATOS:-$HOME/ZenroRel}" && cd "${ZENROREL_DATOS:-$
 [ -f "$PROGRAMA/ZenroRel2026.exe" ] || dotnet build "$RAIZ/src" -v q -nologo
 
 export MONO_REGISTRY_PATH="$DATOS/registro" MONO_IOMAP=all LANG=es_MX.UTF-8
+# The CFDI XML files that the SAT stand-ins (stubs/SAT_*.vb) take as the SAT's records
+mkdir -p "$DATOS/SAT_Registros"
 
 # The code joins names to these folders with backslashes: they are written the same way, ending in "\".
 ubic() { printf '%s\\' "${1//\//\\}"; }

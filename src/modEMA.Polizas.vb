@@ -18,7 +18,7 @@ Partial Module modEMA
             Dim rPol As DataRow = pfrPol_VerifFila(sSQL & " WHERE (Poliza.FechaRegistro > #1/1/1900# And Poliza.TipoPoliza <> 'INI')")
             Dim rPer As DataRow = pfrPol_VerifFila(sSQL & " WHERE (Poliza.FechaRegistro > #1/1/1900# And Poliza.TipoPoliza <> 'INI' And Poliza.Periodo >= 1 And Poliza.Periodo <= 12)")
             Dim rSdo As DataRow = pfrPol_VerifFila("SELECT Sum(Debe) AS TDebe, Sum(Haber) AS THaber FROM Catalogo_Saldo WHERE (Periodo >= 1 AND Periodo <= 12 AND Afectable = -1)")
-            Dim rMes As DataRow = pfrPol_VerifFila("SELECT * FROM Catalogo_Saldo_Mes WHERE (Ejercicio = " & AP_Ejercicio & " AND Mes = 13) ORDER BY IdMes")
+            Dim rMes As DataRow = pfrPol_VerifFila("SELECT * FROM Catalogo_Saldo_Mes WHERE (Ejercicio = ? AND Mes = 13) ORDER BY IdMes", AP_Ejercicio)
 
             ' Movements of periods 1 to 12 must equal the balances.
             If Math.Abs(pfrPol_Val(rPer, "TDebe") - pfrPol_Val(rSdo, "TDebe")) > 0.011 Or Math.Abs(pfrPol_Val(rPer, "THaber") - pfrPol_Val(rSdo, "THaber")) > 0.011 Then boMal = True
@@ -41,8 +41,11 @@ Partial Module modEMA
         Return boMal
     End Function
 
-    Private Function pfrPol_VerifFila(sSQL As String) As DataRow
+    Private Function pfrPol_VerifFila(sSQL As String, ParamArray aValores() As Object) As DataRow
         Dim ad As New OleDbDataAdapter(sSQL, cnnEMA)
+        For Each v As Object In aValores
+            ad.SelectCommand.Parameters.AddWithValue("?", v)
+        Next
         Dim ds As New DataSet
         ad.Fill(ds, "T")
         ad.Dispose()
@@ -89,7 +92,7 @@ Partial Module modEMA
         Try
             For i As Integer = 0 To mpol.Length - 1
                 If mpol(i).IdMovCFDI >= 0 Then Continue For
-                Dim r As DataRow = pfrPol_VerifFila("SELECT IdMovPoliza FROM Poliza_Movimiento WHERE (IdPoliza = " & pol.IdPoliza & " AND IdMovCFDI = " & mpol(i).IdMovCFDI & ")")
+                Dim r As DataRow = pfrPol_VerifFila("SELECT IdMovPoliza FROM Poliza_Movimiento WHERE (IdPoliza = ? AND IdMovCFDI = ?)", pol.IdPoliza, mpol(i).IdMovCFDI)
                 If r Is Nothing Then Continue For
                 Dim lIdMov As Long = r("IdMovPoliza")
                 Dim lIdCFDI As Long = 0
@@ -188,7 +191,8 @@ Partial Module modEMA
             Dim dsCC As New DataSet
             If pfrCC_DataSet3(dsCC, "") Then Return True
             Dim dDebe As New Dictionary(Of Long, Double), dHaber As New Dictionary(Of Long, Double)
-            Dim adM As New OleDbDataAdapter("SELECT IdCta, Sum(Debe) AS TDebe, Sum(Haber) AS THaber FROM Poliza_Movimiento WHERE (IdPoliza = " & IdPoliza & ") GROUP BY IdCta", cnnEMA)
+            Dim adM As New OleDbDataAdapter("SELECT IdCta, Sum(Debe) AS TDebe, Sum(Haber) AS THaber FROM Poliza_Movimiento WHERE (IdPoliza = ?) GROUP BY IdCta", cnnEMA)
+            adM.SelectCommand.Parameters.AddWithValue("?", IdPoliza)
             Dim dsM As New DataSet
             adM.Fill(dsM, "M")
             For Each rM As DataRow In dsM.Tables("M").Rows
