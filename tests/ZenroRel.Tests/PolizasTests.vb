@@ -30,25 +30,14 @@ Public Class PolizasTests
     ''' <summary>New company with the predefined chart; the first afectable account of each type.</summary>
     Private Shared Function Empresa(sRFC As String) As Dictionary(Of String, Long)
         Entorno.AbrirEmpresaNueva(sRFC)
-        For i As Integer = 0 To 0
-            ' The predefined chart CC_F04 copied into the empty catalog, as frmEM_Consulta's
-            ' "Cargar Catálogo" does (ids kept in template order).
-            Dim adT As Object = Nothing, dsT As DataSet = Nothing, adC As Object = Nothing, dsC As DataSet = Nothing
-            Assert.False(pfrEMS_CC_DataSet(adT, dsT, "CC_F04"))
-            Assert.False(pfrCC_DataSet(adC, dsC))
-            For Each rT As DataRow In dsT.Tables("CC_F04").Rows
-                Dim r As DataRow = dsC.Tables("Catalogo_Cuentas").NewRow
-                For Each col As DataColumn In dsT.Tables("CC_F04").Columns
-                    If col.ColumnName <> "IdCta" AndAlso dsC.Tables("Catalogo_Cuentas").Columns.Contains(col.ColumnName) Then r(col.ColumnName) = rT(col)
-                Next
-                If IsDBNull(r("IdSubCtaDe")) Then r("IdSubCtaDe") = 0
-                If IsDBNull(r("SubCtaDe")) OrElse r("SubCtaDe") = "0" Then r("SubCtaDe") = "-"
-                dsC.Tables("Catalogo_Cuentas").Rows.Add(r)
-            Next
-            Activator.CreateInstance(adC.GetType().Assembly.GetType("System.Data.OleDb.OleDbCommandBuilder"), adC)
-            adC.Update(dsC, "Catalogo_Cuentas")
-        Next
-        pfrCC_Naturaleza_Manejo()
+        ' The predefined chart CC_F04, loaded by frmEM_Consulta's "Cargar Catálogo"
+        Formas.frmEM_Consulta.Show()
+        Formas.frmEM_Consulta.tc1.SelectedTab = Formas.frmEM_Consulta.tp2
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmEM_Consulta.cmdCargarCatalogo2.PerformClick()
+                                        Return True
+                                    End Function)
+        Formas.frmCC_Consulta.Close() : Formas.frmEM_Consulta.Close()
         pfrEM_Config_Guardar("POL_PDF", "NO")
         pfrEM_Config_Guardar("EM_CP_Pol", "DIA")
         Dim ds As New DataSet
@@ -213,11 +202,12 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J35_PolizaDeCierreSaldaLasCuentasDeResultados()
+    Public Sub J35_J36_PolizaDeCierreSaldaLasCuentasDeResultadosYPasaSaldos()
         Dim c = Empresa("CIE010101AAA")
+        ' The previous year, so that J36 can carry its balances to this one
+        Assert.False(pfrEM_CambiaEjercicio(Today.Year - 1, True))
         Pol("ING", 6, c("Act"), c("Ing"), 5000)
         Pol("EGR", 7, c("Gas"), c("Act"), 1200)
-        ' J36 (carry to the next year) stops at the program's last year (2026) for this year's company
         pfrEM_Config_Guardar("CIE_PSaldo", "NInc")
         Formas.frmPol_Cierre_Ini.Show()
         Formas.frmPol_Cierre_Ini.chkMostarTodasCtas.Checked = True
@@ -243,6 +233,78 @@ Public Class PolizasTests
         Assert.Equal("CIE-13-001", Valor("SELECT NumUnIdenPol FROM Poliza WHERE (TipoPoliza = 'CIE')"))
         ' The period-13 balance carries the profit to the result account
         Assert.Equal(-3800.0, CDbl(Valor("SELECT SaldoFinal FROM Catalogo_Saldo WHERE (Periodo = 13 AND IdCta = " & c("U") & ")")), 2)
+        ' J36: the balances carried to the next year as its opening balances
+        Formas.frmAP_Menu.tsmi_Pol_Cierre.PerformClick()
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmPol_Cierre.cmdPol_Exporta.PerformClick()
+                                        Return True
+                                    End Function)
+        Assert.Equal(Today.Year, AP_Ejercicio)
+        Assert.Equal(3800.0, CDbl(Valor("SELECT Sum(Debe) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'INI')")), 2)
+        Assert.True(Formas.frmPol_SdoIni.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub J26_J33_DiarioAIngreso()
+        Dim c = Empresa("DIA010101AAA")
+        Dim ds As New DataSet
+        Assert.False(pfrCC_DataSet2(ds, "CtaEspecial = 'CL.A'"))
+        Dim lCL As Long = ds.Tables("Catalogo_Cuentas").Rows(0)("IdCta")
+        ' J26: Guardar + Ingresos saves the Diario and turns its grid into the Ingreso (customer paid into the bank)
+        Formas.frmPol_Alta.Show()
+        Formas.frmPol_Alta.cbTipoPoliza.SelectedValue = "DIA"
+        For Each a In {New Object() {lCL, "1,160.00", ""}, New Object() {c("Ing"), "", "1,160.00"}}
+            Dim i As Integer = Formas.frmPol_Alta.grdPoliza.Rows.Add()
+            Formas.frmPol_Alta.grdPoliza.Rows(i).Cells("colIdCta").Value = a(0)
+            Formas.frmPol_Alta.grdPoliza.Rows(i).Cells("colDebe").Value = a(1)
+            Formas.frmPol_Alta.grdPoliza.Rows(i).Cells("colHaber").Value = a(2)
+        Next
+        Formas.frmPol_Alta.cmdGuardar2.PerformClick()
+        Assert.Equal("Ingreso", Formas.frmPol_Alta.txTipoPoliza.Text)
+        Assert.Equal("1,160.00", Formas.frmPol_Alta.grdPoliza.Rows(0).Cells("colHaber").Value)
+        Formas.frmPol_Alta.cmdGuardar.PerformClick()
+        Assert.Equal(1, CInt(Valor("SELECT Count(*) FROM Poliza WHERE (TipoPoliza = 'ING')")))
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmPol_Alta.Close()
+                                        Return True
+                                    End Function)
+        ' J33: the saved Diario turned into an Ingreso from the consultation
+        Formas.frmPol_Cons.Show()
+        Formas.frmPol_Cons.subSelecciona(CLng(Valor("SELECT IdPoliza FROM Poliza WHERE (TipoPoliza = 'DIA')")))
+        Responder(DialogResult.OK, Function()
+                                       Formas.frmPol_Cons.cmdCreaIE_1Mov.PerformClick()
+                                       Return True
+                                   End Function)
+        Assert.Equal("Ingreso", Formas.frmPol_Cons.txTipoPoliza.Text)
+        Formas.frmPol_Cons.cmdGuardar.PerformClick()
+        Assert.Equal(2320.0, CDbl(Valor("SELECT Sum(Haber) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'ING' AND IdCta = " & lCL & ")")), 2)
+        Formas.frmPol_Cons.Close()
+    End Sub
+
+    <Fact>
+    Public Sub J37_XMLDePolizas()
+        Dim c = Empresa("XML010101AAA")
+        Pol("ING", 2, c("Act"), c("Ing"), 1000)
+        Dim sArch As String = Path.Combine(Path.GetTempPath(), "zr_pl_" & Guid.NewGuid.ToString("N") & ".xml")
+        Formas.frmPol_XML.Show()
+        Formas.frmPol_XML.dtPeriodo.Value = New Date(AP_Ejercicio, 2, 1)
+        Formas.frmPol_XML.cbTipoSol.SelectedValue = "DE"
+        Formas.frmPol_XML.txNumTramite.Text = "0123456789"
+        ' The save dialog gets the file name; the offer to open the file is declined
+        Responder(DialogResult.No, Function()
+                                       Formas.frmPol_XML.cmdXML.PerformClick()
+                                       Return True
+                                   End Function,
+                  Sub()
+                      For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                          Dim cbA = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown)
+                          If cbA Is Nothing Then Continue For
+                          cbA.Text = sArch
+                          f.Controls.OfType(Of Button).First(Function(b) b.Text = "Save" Or b.Text = "Guardar").PerformClick()
+                      Next
+                  End Sub)
+        Assert.Contains("NumUnIdenPol=""ING-02-001""", File.ReadAllText(sArch))
+        File.Delete(sArch)
     End Sub
 
 End Class
