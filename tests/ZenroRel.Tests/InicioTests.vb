@@ -16,6 +16,9 @@ Public Class InicioTests
     ''' mode, which logs in without a dialog: a login that fails would End the test process.
     ''' </summary>
     Private Shared Function AbrirMenu() As frmAP_Menu
+        ' The start under test begins with no main window (another test may have left one open)
+        If AP_DBg_EMA <> "" Then pfrEMA_Cerrar(True)
+        If Formas.frmAP_Menu.Visible Then Formas.frmAP_Menu.Close()
         Entorno.Preparar()
         Assert.False(pfrUS_ManejoUS_Guardar(False, True))
         Dim frm As frmAP_Menu = Formas.frmAP_Menu
