@@ -38,7 +38,7 @@ CONFIG="$PROGRAMA/ZenroRel2026.exe.config"
 grep -q 'name="Licencias_Servidor"' "$CONFIG" || sed -i 's#</ZenroRel.My.MySettings>#<setting name="Licencias_Servidor" serializeAs="String"><value>127.0.0.1:8471/</value></setting><setting name="Correo_Servidor" serializeAs="String"><value>127.0.0.1</value></setting><setting name="Correo_Puerto" serializeAs="String"><value>2525</value></setting><setting name="Correo_SSL" serializeAs="String"><value>False</value></setting></ZenroRel.My.MySettings>#' "$CONFIG"
 mono "$LICENCIAS" 8471 >> "$DATOS/licencias.log" 2>&1 &
 python3 -u -m smtpd -n -c DebuggingServer 127.0.0.1:2525 >> "$DATOS/correo.log" 2>&1 &
-trap 'kill $(jobs -p) 2>/dev/null' EXIT
+trap 'kill $(jobs -p) 2>/dev/null || true' EXIT
 
 cd "$DATOS"
 if [ -z "$DISPLAY" ]; then

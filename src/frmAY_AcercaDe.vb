@@ -122,8 +122,8 @@ Public Class frmAY_AcercaDe
         pstrNavega = pobjLinkL.Text
         ' The page is chosen by control name; a name not listed exits before the cursor changes.
         Select Case pobjLinkL.Name
-            Case lb01.Name : pstrNavega = "https://www.ejemplo-norte.example/"
-            Case lb02.Name : pstrNavega = "http://www.ejemplo-sur.example/"
+            Case ll02.Name : pstrNavega = "https://www.ejemplo-norte.example/"
+            Case ll01.Name : pstrNavega = "http://www.ejemplo-sur.example/"
             Case ll05.Name : pstrNavega = "http://www.ejemplo-sur.example/zenrorel.html"
             Case Else : Exit Sub
         End Select

@@ -128,7 +128,10 @@ Partial Public Class frmREG_Alta
         subVerificarCodigos()
     End Sub
     Private Sub cmdAcercaDe_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdAcercaDe.Click
-        frmAY_AcercaDe.ShowDialog(Me)
+        ' Registration may itself be open from About's default form (already visible): a form of its own is shown.
+        Using frmAcercaDe As New frmAY_AcercaDe
+            frmAcercaDe.ShowDialog(Me)
+        End Using
     End Sub
     Private Sub cmdBuscarDeposito_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdBuscarDeposito.Click
         Dim ofdEmp As OpenFileDialog

@@ -658,7 +658,7 @@ hWeb_Resize_Err:
         ' Starts a new instance before End terminates this process.
         MsgBox("El sistema reiniciará para realizar los cambios necesarios", MsgBoxStyle.Information, Me.Text)
         If My.Computer.FileSystem.FileExists(txUbicacionAplicacion.Text & "ZenroRel2026.exe") Then
-            Process.Start(AP_Ubicacion & "ZenroRel2026.exe")
+            Process.Start(AP_Ubicacion.Replace("\"c, Path.DirectorySeparatorChar) & "ZenroRel2026.exe")
         End If
 
         Call Me.Close()

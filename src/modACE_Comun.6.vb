@@ -215,6 +215,8 @@ Partial Module modACE_Comun
         'Devuelve:  TRUE o FALSE según si fue posible iniciar el visualizador de archivos.
         Dim sCmd As String
 
+        ' The program joins its paths with "\"; the system's opener gets them with the system's separator.
+        sArchivo = sArchivo.Replace("\"c, Path.DirectorySeparatorChar)
         Try
             sCmd = pfw_Archivo_Exe(sArchivo)
             ' An empty program path counts as success.
@@ -240,6 +242,7 @@ Partial Module modACE_Comun
         Dim sCmd As String
         Dim sExe As String
 
+        sArchivo = sArchivo.Replace("\"c, Path.DirectorySeparatorChar)
         sExe = pfrEMS_Config("pdfAbrir")
         Dim key As Microsoft.Win32.RegistryKey
         Dim slugar As String = "ChromeHTML\shell\open\command"
