@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The start of the program (frmAP_Menu's Load) and the main window's own jobs: J17 Salir,
-''' J89 Acerca de, J91 update banner.
+''' J86 Manual, J89 Acerca de, J91 update banner.
 ''' </summary>
 Public Class InicioTests
 
@@ -87,6 +87,41 @@ Public Class InicioTests
             Formas.frmAY_AcercaDe.Close()
         Finally
             AP_Autoriza = ""
+            CerrarMenu(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J89_AcercaDe_EnlacesAbrenSuPagina()
+        Dim frm As frmAP_Menu = AbrirMenu()
+        Try
+            Dim sLog As String = PDFTests.Abridor()
+            frm.tsmi_AY_AcercaDe.PerformClick()
+            Dim frmAcerca As frmAY_AcercaDe = Formas.frmAY_AcercaDe
+            Dim metodo As Reflection.MethodInfo = GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            ' Each link shows its site and hands that page to the opener
+            metodo.Invoke(frmAcerca.ll01, {New LinkLabelLinkClickedEventArgs(frmAcerca.ll01.Links(0))})
+            Assert.Equal("http://www.ejemplo-sur.example/", PDFTests.Abierto(sLog))
+            File.Delete(sLog)
+            metodo.Invoke(frmAcerca.ll02, {New LinkLabelLinkClickedEventArgs(frmAcerca.ll02.Links(0))})
+            Assert.Equal("https://www.ejemplo-norte.example/", PDFTests.Abierto(sLog))
+            frmAcerca.Close()
+        Finally
+            CerrarMenu(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J86_ManualEntregadoAlAbridorPorSuRutaReal()
+        Dim frm As frmAP_Menu = AbrirMenu()
+        Try
+            Dim sLog As String = PDFTests.Abridor()
+            frm.tsmi_AY_Manual.PerformClick()
+            ' The program's folder is joined with "\" (AP_Ubicacion); the opener gets the file's real path
+            Dim sAbierto As String = PDFTests.Abierto(sLog)
+            Assert.Equal(AP_Ubicacion.Replace("\", "/") & "Manual de ZenroRel v202600.pdf", sAbierto)
+            Assert.True(File.Exists(sAbierto))
+        Finally
             CerrarMenu(frm)
         End Try
     End Sub

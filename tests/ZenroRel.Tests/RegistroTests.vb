@@ -67,8 +67,11 @@ Public Class RegistroTests
         Formas.frmAY_AcercaDe.Show()
         Assert.Equal("Programa sin autorización de uso", Formas.frmAY_AcercaDe.lbAutoriza.Text)
         Mensajes(Sub() GetType(Control).GetMethod("OnDoubleClick", NP).Invoke(Formas.frmAY_AcercaDe.pic01, {EventArgs.Empty}), DialogResult.Yes)
-        Formas.frmAY_AcercaDe.Close()
         Assert.Matches("^[0-9A-F]{4}(-[0-9A-F]{4}){4}$", Formas.frmREG_Alta.txCodSol.Text)
+        ' Registration's own About button, while About (which opened it) is still shown
+        Formas.frmREG_Alta.Show()
+        Assert.Contains("Acerca de ZenroRel", Mensajes(Sub() Formas.frmREG_Alta.cmdAcercaDe.PerformClick()))
+        Formas.frmAY_AcercaDe.Close()
         Formas.frmREG_Alta.Dispose()
     End Sub
 
