@@ -725,6 +725,8 @@ Partial Class frmAP_Menu
         Me.txEmpresa.Name = "txEmpresa"
         Me.txEmpresa.ReadOnly = True
         Me.txEmpresa.Size = New System.Drawing.Size(250, 46)
+        ' Mono sizes a toolbar text box by its text alone (0 while empty): the box keeps its 250.
+        Me.txEmpresa.TextBox.MinimumSize = New System.Drawing.Size(250, 0)
         '
         'cbEjercicio
         '

@@ -29,7 +29,7 @@ Partial Public Class frmAP_Menu
             If Application.OpenForms.Count > 1 Then
                 MsgBox("No es posible cambiar de ejercicio en caso de tener pantallas abiertas del ejercicio actual.", vbCritical, Text)
                 Dim lIndex As Integer
-                lIndex = cbEjercicio.FindStringExact(lAPEje.ToString())
+                lIndex = cbEjercicio.FindStringExact(AP_Ejercicio.ToString())
                 ' If the year is not an item of the list, the first item is selected instead.
                 If lIndex < 0 Then
                     lIndex = 0

@@ -110,11 +110,11 @@ Partial Module modACE_Comun
         Dim lPos, lPos1 As Long  'Posición del "\"
 
         'Función que devuelve la carpeta en la cual se encuentra un archivo
-        lPos = InStrRev(sPath, "\", , vbTextCompare)
+        lPos = Math.Max(InStrRev(sPath, "\", , vbTextCompare), InStrRev(sPath, "/", , vbTextCompare))
 
         If lPos > 0 Then
 
-            lPos1 = InStrRev(sPath, "\", lPos - 1, vbTextCompare)
+            lPos1 = Math.Max(InStrRev(sPath, "\", lPos - 1, vbTextCompare), InStrRev(sPath, "/", lPos - 1, vbTextCompare))
             If lPos1 > 0 Then
 
                 ' For example, "C:\a\b.txt" gives lPos1 3 and lPos 5, so Mid(s, 4, 1) = "a".

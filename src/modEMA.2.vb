@@ -190,9 +190,10 @@ Partial Module modEMA
                                 FileIO.SearchOption.SearchTopLevelOnly,
                                 Mid(sNomEMARespaldo, 2) & "*.md_")
 
-                    n = InStr(st, sNomEMARespaldo, CompareMethod.Text)
+                    ' GetFiles under Mono returns "/" paths, so both sides are compared with "\".
+                    n = InStr(Replace(st, "/", "\"), sNomEMARespaldo, CompareMethod.Text)
                     ' The copy just made is left out of the ranking, so it is never deleted here.
-                    If st <> sDirRespaldo And n > 1 Then
+                    If Replace(st, "/", "\") <> Replace(sDirRespaldo, "/", "\") And n > 1 Then
                         sNombreFormAnt = Mid(st, n + sNomEMARespaldo.Length)
                         n = InStr(sNombreFormAnt, ".", CompareMethod.Text)
                         ' The date text is everything between the prefix and the next dot. The

@@ -2110,7 +2110,7 @@ L0:
         Dim sArchRespOrg As String = ""
 
         If AP_DBg_EMA <> "" And AP_DBu_EMA <> "" Then
-            sArchResp = AP_DBu_EMA
+            sArchResp = AP_DBus_EMA
             sArchRespOrg = AP_DBus_EMA
             If Not My.Computer.FileSystem.FileExists(sArchResp) Then
                 MsgBox("El archivo de la empresa no existe" & vbCrLf &
