@@ -235,4 +235,73 @@ Public Class EmpresasTests
             Assert.Equal(3, CInt(cb.SelectedValue))
         End Using
     End Sub
+
+    ' Backups, restores and the year box (issue 18, items 5-8)
+
+    <Fact>
+    Public Sub J11_CerrarConservaLasDosCopiasPreviasMasRecientes()
+        Entorno.AbrirEmpresaNueva("PRU010101AAA")
+        Dim sCarpeta As String = pfwPath_DirFuente(AP_Ubicacion) & "Respaldos\Sistema\"
+        pfwPath_DirVerif(sCarpeta)
+        Dim sNombre As String = pfwPath_Archivo(AP_DBu_EMA, False) & "_"
+        For Each sCopia As String In Directory.GetFiles(sCarpeta, sNombre & "*.md_") : File.Delete(sCopia) : Next
+        For Each sFecha As String In {"20200101", "20200103", "20200102"}
+            File.Copy(AP_DBu_EMA, sCarpeta & sNombre & sFecha & ".md_")
+        Next
+        Assert.False(pfrEMA_Cerrar(True, "-"))
+        Assert.Equal({"20200102", "20200103", Date.Today.ToString("yyyyMMdd")},
+                     Directory.GetFiles(sCarpeta, sNombre & "*.md_").Select(Function(f) Path.GetFileNameWithoutExtension(f).Substring(sNombre.Length)).OrderBy(Function(f) f).ToArray())
+    End Sub
+
+    ''' <summary>Creates a company with the setting Marca = "R", backs its files up and closes it; the backup folder becomes the last one used. Returns the company file.</summary>
+    Private Shared Function EmpresaRespaldada(sRFC As String) As String
+        Dim sArchivo As String = Entorno.AbrirEmpresaNueva(sRFC)
+        Assert.False(pfrEM_Config_Guardar("Marca", "R"))
+        pfrEMA_Cerrar_Total()
+        Assert.False(pfrSEM_SoloAbrir(sArchivo))
+        Dim aArch() As String = {"CEse" & sRFC & ".md_"}
+        Assert.False(pfrSEM_Archivos(aArch, True, Date.Today.Year, ""))
+        Responder(DialogResult.OK, Function() pfrSEM_Cerrar())
+        Dim sCarpetaResp As String = ""
+        pfaUbic("Ubic_Resp", Path.Combine(Path.GetTempPath(), "zr_resp_" & Guid.NewGuid.ToString("N")), True)
+        Assert.False(Responder(DialogResult.OK, Function() pfrEMA_Respalda_Empresa(pfwPath_Dir(sArchivo), aArch, sRFC, sCarpetaResp)))
+        pfaUbic("Ubic_Resp", sCarpetaResp, True)
+        Return sArchivo
+    End Function
+
+    <Fact>
+    Public Sub J74_RecuperarConLaEmpresaAbiertaLaVuelveAAbrir()
+        Dim sArchivo As String = EmpresaRespaldada("REC010101AAA")
+        Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "REC010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
+        Dim sGUID As String = AP_DBg_EMA
+        pfrEM_Config_Guardar("Marca", "X")
+        Assert.False(Responder(DialogResult.Yes, Function() pfrSEM_Recuepra("", 0), "CEseREC010101AAA.md_"))
+        Assert.Equal(sGUID, AP_DBg_EMA)
+        Assert.Equal("R", pfrEM_Config("Marca"))
+    End Sub
+
+    <Fact>
+    Public Sub J09_RespaldoDeEmpresaNoRegistradaQuedaEnSuCarpeta()
+        EmpresaRespaldada("REN010101AAA")
+        Dim r As DataRow = Fila("REN010101AAA")
+        Assert.False(Responder(DialogResult.No, Function() pfrEMA_Eliminar(r("ArchEmp"), r("NomEmpresa"), r("Carpeta"))))
+        Assert.False(Responder(DialogResult.Yes, Function() pfrSEM_Recuepra("", 0), "CEseREN010101AAA.md_"))
+        Assert.Equal("REN010101AAA", Fila("REN010101AAA")("Carpeta"))
+    End Sub
+
+    <Fact>
+    Public Sub J90_CambioRechazadoMuestraElEjercicioAbierto()
+        Entorno.AbrirEmpresaNueva("REH010101AAA")
+        Dim lAnio As Long = AP_Ejercicio
+        Formas.frmEM_Consulta.Show()
+        With Formas.frmAP_Menu.cbEjercicio
+            Responder(DialogResult.OK, Function()
+                                           .SelectedIndex = .FindStringExact((lAnio - 1).ToString())
+                                           Return True
+                                       End Function)
+            Assert.Equal(lAnio, AP_Ejercicio)
+            Assert.Equal(lAnio.ToString(), .Text)
+        End With
+        Formas.frmEM_Consulta.Close()
+    End Sub
 End Class
