@@ -6,7 +6,7 @@ Partial Public Class frmCC_Consulta
     'General
     Private adapterEMA_CC As New OleDbDataAdapter
     Private dsEMA_CC As New DataSet
-    Private IdCtaAct As Long = 0
+    Private IdCtaAct As Integer = 0 ' Jet's Long Integer (Int32), as the IdCta the combos hold
     Private boAltaCuenta As Boolean = False
     Private boNiveles As Boolean = False
     Private boCL As Boolean = False

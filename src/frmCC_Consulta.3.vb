@@ -82,8 +82,6 @@ Partial Public Class frmCC_Consulta
         If cb.Items.Count < 0 Then Exit Sub  'hay vacias?
         If cb.SelectedIndex < 0 Then Exit Sub 'inicializando?
 
-        boEnProceso = True
-
         Dim wxIdx As Integer = cb.SelectedIndex
 
         If wxIdx < 0 Then Exit Sub
@@ -93,6 +91,9 @@ Partial Public Class frmCC_Consulta
         If cb.Name = cbCC_Num.Name Or cb.Name = cbCC_Nom.Name Then
             ' Picking the row already shown does not reload it.
             If wxIdx = iReg Then Exit Sub
+            ' Set only here: Mono moves the twin combo (and runs its handler, which loads the account)
+            ' before this one's, whose early exits above must not leave boEnProceso set.
+            boEnProceso = True
             ' The selected index is used directly as a row index of Catalogo_Cuentas, so the combo
             ' items must stay in the same order as the table rows. Column 0 holds the account id.
             IdCtaAct = CLng(dsEMA_CC.Tables("Catalogo_Cuentas").Rows(wxIdx).Item(0))

@@ -159,6 +159,9 @@ Salir:
             Return True
         End If
 
+        ' Held until subCtrIni ends: Mono moves the bound combos off the removed row, and their
+        ' handlers would reload the account in the middle of the delete.
+        boEnProceso = True
         dr(0).Delete()
         adapterEMA_CC.Update(dsEMA_CC, "Catalogo_Cuentas")
         ' Runs after the database update, so the deleted row leaves the local table as well.

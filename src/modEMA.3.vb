@@ -88,8 +88,8 @@ Partial Module modEMA
             dstCnfg.Dispose()
             ' ---------------------------------
             If sNomCampo <> sVer Then
-                ' LOGICAL is the Jet Yes/No type. Rows already in the table get NULL in the new
-                ' column, since the statement gives no default and no UPDATE follows.
+                ' LOGICAL is the Jet Yes/No type. Rows already in the table get False in the new
+                ' column, since a Yes/No value is never Null in Jet.
                 sSQL = "ALTER TABLE " & sNomTabla & " ADD " & sNomCampo & " LOGICAL"
                 cmdCnfg = New OleDbCommand(sSQL, cnnEMA)
                 cmdCnfg.ExecuteNonQuery()

@@ -2,7 +2,7 @@
 ' statement runner behind OleDbCommand and OleDbDataAdapter.
 ' Storage: Jet types are kept as the declared SQLite types, so a Fill gives Jet's .NET types back:
 '   COUNTER -> INTEGER PRIMARY KEY AUTOINCREMENT (Int32, AutoIncrement)   LONG -> LONG (Int32)
-'   INTEGER -> SHORT (Int16)   DOUBLE -> DOUBLE   LOGICAL/YESNO -> LOGICAL (Boolean, True stored as -1)
+'   INTEGER -> SHORT (Int16)   DOUBLE -> DOUBLE   LOGICAL/YESNO -> LOGICAL (Boolean, True stored as -1, Null stored as 0)
 '   DATE -> JETDATE (DateTime, stored as text yyyy-MM-dd HH:mm:ss)   TEXT(n) -> TEXT(n) COLLATE NOCASE
 '   MEMO -> LONGTEXT COLLATE NOCASE
 Imports System.Globalization
@@ -291,7 +291,7 @@ Namespace Global.System.Data.OleDb
             Select Case tipo
                 Case "COUNTER" : Return nombre & " INTEGER PRIMARY KEY AUTOINCREMENT"
                 Case "INTEGER" : tipo = "SHORT"
-                Case "YESNO" : tipo = "LOGICAL"
+                Case "YESNO", "LOGICAL" : tipo = "LOGICAL NOT NULL ON CONFLICT REPLACE DEFAULT 0"   ' Jet: a Yes/No value is never Null
                 Case "DATE" : tipo = "JETDATE"
                 Case "MEMO" : tipo = "LONGTEXT COLLATE NOCASE"
                 Case "TEXT" : tipo = "TEXT(" & If(m.Groups(3).Value = "", "255", m.Groups(3).Value) & ") COLLATE NOCASE"
@@ -332,7 +332,7 @@ Namespace Global.System.Data.OleDb
             Dim col = Regex.Match(def, "^\s*(\S+)").Groups(1).Value.Trim("["c, "]"c)
             Dim i = defs.FindIndex(Function(d) String.Equals(Regex.Match(d, "^\s*(\S+)").Groups(1).Value.Trim("["c, "]"c, """"c), col, StringComparison.OrdinalIgnoreCase))
             If i < 0 Then Throw New InvalidOperationException("Field '" & col & "' not found in table '" & tabla & "'.")
-            Dim resto = Regex.Replace(Regex.Match(defs(i), "^\s*\S+\s+\w+\s*(?:\(\s*\d+\s*\))?(.*)$", RegexOptions.Singleline).Groups(1).Value, "COLLATE\s+NOCASE", "", RegexOptions.IgnoreCase)
+            Dim resto = Regex.Replace(Regex.Match(defs(i), "^\s*\S+\s+\w+\s*(?:\(\s*\d+\s*\))?(.*)$", RegexOptions.Singleline).Groups(1).Value, "COLLATE\s+NOCASE|NOT NULL ON CONFLICT REPLACE DEFAULT 0", "", RegexOptions.IgnoreCase)
             defs(i) = Definicion(def & " " & resto)
             Dim tmp = Ident(nombre & "__jet")
             Directo(db, "BEGIN; CREATE TABLE " & tmp & " (" & String.Join(", ", defs) & "); INSERT INTO " & tmp & " SELECT * FROM " & Ident(nombre) &
