@@ -202,9 +202,10 @@ Public Class frmISR_Define
         ' Llena combo
         Dim cboISR_1 As DataGridViewComboBoxColumn = DirectCast(grdCC.Columns.Item("ISR_Integra1"), DataGridViewComboBoxColumn)
         cboISR_1.DisplayMember = "Tipo_Determina"
-        cboISR_1.ValueMember = "IdTipoDetermina"
-        ' The combo list is bound before any rows are added. Cell values are matched against
-        ' IdTipoDetermina.
+        ' The cells hold the concept's name: Mono's combo cell shows its value as text and gives
+        ' back the chosen item's text. subGuardarCambios turns the name into IdTipoDetermina.
+        cboISR_1.ValueMember = "Tipo_Determina"
+        ' The combo list is bound before any rows are added.
         cboISR_1.DataSource = dtsComb.Tables("ISR_Tipo_Determina")
         ' recorre rubros de cuentas
         Dim intRow As Integer = 0
@@ -218,9 +219,9 @@ Public Class frmISR_Define
                 If strNomCol <> "ISR_Integra1" Then
                     grdCC.Rows(intRow).Cells.Item(strNomCol).Value = drw(strNomCol)
                 Else
-                    ' ISR_Integra1 starts with the same value as the hidden ISR_Integra.
+                    ' ISR_Integra1 starts with the same name as Tipo_Determina.
                     ' subGuardarCambios saves a row only when the two differ.
-                    grdCC.Rows(intRow).Cells.Item(strNomCol).Value = drw("ISR_Integra")
+                    grdCC.Rows(intRow).Cells.Item(strNomCol).Value = drw("Tipo_Determina")
                 End If
             Next
             intRow += 1
@@ -291,12 +292,14 @@ L_subCargaTablas_Fin:
             adpCC.MissingSchemaAction = MissingSchemaAction.AddWithKey
             Dim dtsCC As New DataSet
             adpCC.Fill(dtsCC, "Catalogo_Cuentas")
+            ' The concept chosen in the cell being edited is taken too.
+            grdCC.EndEdit()
             ' recorre la bases de cuentas para localizar modificaciones
             For intRow As Integer = 0 To grdCC.Rows.Count - 1
                 strMsgErr = "Error al verificar la cuenta: " & grdCC.Rows(intRow).Cells("NumCta").Value & "; " &
                             grdCC.Rows(intRow).Cells("NomCta").Value
                 ' Only rows whose combo value differs from the value loaded are written.
-                If grdCC.Rows(intRow).Cells("ISR_Integra").Value <> grdCC.Rows(intRow).Cells("ISR_Integra1").Value Then
+                If grdCC.Rows(intRow).Cells("Tipo_Determina").Value <> grdCC.Rows(intRow).Cells("ISR_Integra1").Value Then
                     strMsgErr = "Error al modificar la cuenta: " & grdCC.Rows(intRow).Cells("NumCta").Value & "; " &
                                 grdCC.Rows(intRow).Cells("NomCta").Value
 
@@ -307,7 +310,7 @@ L_subCargaTablas_Fin:
                         ' before adpCC.Update is called.
                         Dim cmdCB As New OleDb.OleDbCommandBuilder(adpCC)
                         dtrRowCC.BeginEdit()
-                        dtrRowCC.Item("ISR_Integra") = grdCC.Rows(intRow).Cells("ISR_Integra1").Value
+                        dtrRowCC.Item("ISR_Integra") = DirectCast(ISR_Integra1.DataSource, DataTable).Select("Tipo_Determina = '" & Replace(grdCC.Rows(intRow).Cells("ISR_Integra1").Value, "'", "''") & "'")(0)("IdTipoDetermina")
                         dtrRowCC.Item("F_Mod") = Now
                         dtrRowCC.EndEdit()
                         ' Each changed row is written at once. AcceptChanges then clears its
