@@ -9,4 +9,24 @@ Public Class DefinicionesTests
         Assert.Equal("GOMA-800101", modACE_Comun.CS_RFC_Empl("GOMA800101"))
     End Sub
 
+    ''' <summary>J48: the concepts show by name, and one chosen in the grid (its edit still open) is saved.</summary>
+    <Fact>
+    Public Sub J48_ConceptoElegidoSeVeYSeGuarda()
+        ReportesTests.Datos(False)
+        Dim f As frmISR_Define = ReportesTests.Menu("tsmi_ISR_Define", "frmISR_Define")
+        Assert.True(f IsNot Nothing, ReportesTests.sUltimos)
+        f.cmdModificar.PerformClick()
+        Dim fila As DataGridViewRow = f.grdCC.Rows(0), sNumCta As String = fila.Cells("NumCta").Value
+        Assert.Equal(fila.Cells("Tipo_Determina").Value, fila.Cells("ISR_Integra1").FormattedValue)
+        f.grdCC.CurrentCell = fila.Cells("ISR_Integra1")
+        Assert.True(f.grdCC.BeginEdit(True))
+        Dim cb As ComboBox = f.grdCC.EditingControl
+        cb.SelectedIndex = cb.FindStringExact("Devolución de Ingresos")
+        ReportesTests.Responder(Sub() f.cmdGuardar.PerformClick())
+        Dim ds As DataSet = Nothing
+        Assert.False(pfrCC_DataSet2(ds, "NumCta = '" & sNumCta & "'"))
+        Assert.Equal(11, CInt(ds.Tables(0).Rows(0)("ISR_Integra")))
+        ReportesTests.Responder(Sub() f.Close())
+    End Sub
+
 End Class

@@ -36,6 +36,29 @@ Public Class ImportacionesTests
         Assert.Equal(CLng(aCtas.Length), pfrCC_Cuentas())
     End Sub
 
+    ''' <summary>J55 and J18: an imported account opens in the catalogue, whose combos select the account shown;
+    ''' a pick from either combo loads that account, and a delete goes back to the parent.</summary>
+    <Fact>
+    Public Sub J55_J18_CuentasImportadasEnElCatalogo()
+        ReportesTests.Datos(False)
+        Dim f As frmCC_Consulta = ReportesTests.Menu("tsmi_CC_Cons", "frmCC_Consulta")
+        Assert.True(f IsNot Nothing AndAlso Not ReportesTests.sUltimos.Contains("Error"), ReportesTests.sUltimos)
+        Assert.Equal(ReportesTests.Cta("100-00-000"), CLng(f.cbCC_Num.SelectedValue))
+        Assert.Equal(ReportesTests.Cta("100-00-000"), CLng(f.cbCC_Nom.SelectedValue))
+        f.cbCC_Num.SelectedIndex = f.cbCC_Num.FindStringExact("102-01-000")
+        Assert.Equal("102-01-000", f.txCC_Num.Text)
+        f.cbCC_Nom.SelectedIndex = f.cbCC_Nom.FindStringExact("Capital fijo")
+        Assert.Equal("301-01-000", f.txCC_Num.Text)
+        f.subSelecciona(ReportesTests.Cta("601-84-000"))
+        Dim sMensajes As String = ReportesTests.Responder(Sub() f.cmdEliminar.PerformClick())
+        Assert.DoesNotContain("Error", sMensajes)
+        Assert.Equal("601-00-000", f.txCC_Num.Text)
+        Dim ds As DataSet = Nothing
+        Assert.False(pfrCC_DataSet2(ds, "NumCta = '601-84-000'"))
+        Assert.Equal(0, ds.Tables(0).Rows.Count)
+        ReportesTests.Responder(Sub() f.Close())
+    End Sub
+
     <Fact>
     Public Sub J56_J39_BalanzaDeTexto_YSuCaptura()
         Dim sRFC As String = ReportesTests.Datos(False)
