@@ -140,6 +140,12 @@ Public Class frmISR_Define
         End If
         frmCC_Consulta.subSelecciona(lgCC)
     End Sub
+    Private Sub grdCC_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles grdCC.EditingControlShowing
+        ' Mono's combo editor opens on the list's current row, not on the cell's concept, which a
+        ' leave or a save would then store: it is set to the cell's concept, as .NET opens it.
+        Dim cb As ComboBox = DirectCast(e.Control, ComboBox)
+        cb.SelectedIndex = cb.FindStringExact(grdCC.CurrentCell.Value)
+    End Sub
     Private Sub grdCC_GotFocus(Sender As Object, e As EventArgs) Handles grdCC.GotFocus
         If boPendiente Then subCargarDatos()
     End Sub

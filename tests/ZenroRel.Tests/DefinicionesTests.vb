@@ -9,7 +9,7 @@ Public Class DefinicionesTests
         Assert.Equal("GOMA-800101", modACE_Comun.CS_RFC_Empl("GOMA800101"))
     End Sub
 
-    ''' <summary>J48: the concepts show by name, and one chosen in the grid (its edit still open) is saved.</summary>
+    ''' <summary>J48: the concepts show by name, the editor opens on the cell's concept, and one chosen (its edit still open) is saved.</summary>
     <Fact>
     Public Sub J48_ConceptoElegidoSeVeYSeGuarda()
         ReportesTests.Datos(False)
@@ -21,6 +21,7 @@ Public Class DefinicionesTests
         f.grdCC.CurrentCell = fila.Cells("ISR_Integra1")
         Assert.True(f.grdCC.BeginEdit(True))
         Dim cb As ComboBox = f.grdCC.EditingControl
+        Assert.Equal(fila.Cells("ISR_Integra1").Value, cb.Text)
         cb.SelectedIndex = cb.FindStringExact("Devolución de Ingresos")
         ReportesTests.Responder(Sub() f.cmdGuardar.PerformClick())
         Dim ds As DataSet = Nothing
