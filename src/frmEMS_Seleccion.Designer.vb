@@ -215,7 +215,7 @@ Partial Class frmEMS_Seleccion
         Me.grdEMS.Name = "grdEMS"
         Me.grdEMS.Size = New System.Drawing.Size(1055, 516)
         Me.grdEMS.TabIndex = 0
-        Me.grdEMS.Visible = False
+        Me.grdEMS.Visible = True
         '
         'Panel1
         '

@@ -622,11 +622,12 @@ L_ErrCargar:
     Private Sub cmdMov_Anterior_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMov_Anterior.Click
         If grdEMS.Rows.Count < 1 Then Exit Sub
         If grdEMS.Rows(0).Selected Then Exit Sub
-        ' The scan starts at row 1 because the first row was handled above. Changing the selection
+        ' The scan starts at row 1 because the first row was handled above. Moving the current cell
+        ' selects its row (CurrentRow is the row Abrir, Eliminar, Reparar and Respaldar use) and
         ' raises SelectionChanged, which updates the combo.
         For RowNum As Integer = 1 To grdEMS.Rows.Count - 1
             If grdEMS.Rows(RowNum).Selected Then
-                grdEMS.Rows(RowNum - 1).Selected = True
+                grdEMS.CurrentCell = grdEMS.Rows(RowNum - 1).Cells("NomEmpresa")
                 Exit For
             End If
         Next
@@ -635,7 +636,7 @@ L_ErrCargar:
     Private Sub cmdMov_Primero_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMov_Primero.Click
         If grdEMS.Rows.Count < 1 Then Exit Sub
         If grdEMS.Rows(0).Selected Then Exit Sub
-        grdEMS.Rows(0).Selected = True
+        grdEMS.CurrentCell = grdEMS.Rows(0).Cells("NomEmpresa")
     End Sub
 
     Private Sub cmdMov_Siguiente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMov_Siguiente.Click
@@ -644,7 +645,7 @@ L_ErrCargar:
         ' The scan stops at the next-to-last row because the last row was handled above.
         For RowNum As Integer = 0 To grdEMS.Rows.Count - 2
             If grdEMS.Rows(RowNum).Selected Then
-                grdEMS.Rows(RowNum + 1).Selected = True
+                grdEMS.CurrentCell = grdEMS.Rows(RowNum + 1).Cells("NomEmpresa")
                 Exit For
             End If
         Next
@@ -652,7 +653,7 @@ L_ErrCargar:
 
     Private Sub cmdMov_Ultimo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMov_Ultimo.Click
         If grdEMS.Rows.Count < 1 Then Exit Sub
-        grdEMS.Rows(grdEMS.Rows.Count - 1).Selected = True
+        grdEMS.CurrentCell = grdEMS.Rows(grdEMS.Rows.Count - 1).Cells("NomEmpresa")
     End Sub
 
     Private Sub cmdSalir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSalir.Click
@@ -661,6 +662,14 @@ L_ErrCargar:
 
     Private Sub cmdSalir2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSalir2.Click
         Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Mono validates the child controls on Close and hands a failed validation in as a cancel. A
+    ''' dialog its own code has already hidden still closes, so FormClosed re-enables the main window.
+    ''' </summary>
+    Private Sub frmEMS_Seleccion_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If Not Me.Visible Then e.Cancel = False
     End Sub
 
     ''' <summary>
@@ -682,6 +691,10 @@ L_ErrCargar:
             Me.WindowState = FormWindowState.Normal
             Me.Top = CInt(nAlto * 0.025)
             Me.Left = CInt(nAncho * 0.025)
+            ' Mono stacks the child controls at the first show only while the form is still maximized;
+            ' after this change Panel1 (the company combo) would stay under Panel2, so they are
+            ' stacked here.
+            Me.OnVisibleChanged(EventArgs.Empty)
         End If
 
     End Sub
@@ -707,9 +720,11 @@ L_ErrCargar:
 
         boEnProceso = True
         If grdEMS.CurrentRow.Index >= 0 Then
-            ' The id is read from the hidden IdEmp cell and pushed to the combo under the guard.
+            ' The id is read from the hidden IdEmp cell and pushed to the combo under the guard. The
+            ' combo gets the cell's own value: Mono's SelectedValue compares by type, and an Int64
+            ' against the table's Int32 finds nothing and moves the shared table back to row 1.
             IdEmpresa = CType(grdEMS.Rows(grdEMS.CurrentRow.Index).Cells("IdEmp").Value, Int64)
-            cbEMS.SelectedValue = IdEmpresa
+            cbEMS.SelectedValue = grdEMS.Rows(grdEMS.CurrentRow.Index).Cells("IdEmp").Value
         Else
             IdEmpresa = 0
             cbEMS.SelectedIndex = -1
@@ -787,7 +802,8 @@ L_ErrCargar:
         dtsEMS = pfrEMS_DataSet(False, tipoUsuario, IdAlumno, IdMateria)
 
         ' The grid stays hidden while it is rebound and restyled, and is shown again once the
-        ' columns are set.
+        ' columns are set. It is created visible (Designer), so its handle already exists here:
+        ' under Mono a handle created later rebinds and regenerates the columns unformatted.
         grdEMS.Visible = False
         grdEMS.DataSource = dtsEMS.Tables("Empresas")
         ' Grid and combo are bound to the same DataTable, so row N of the grid is item N of the
