@@ -92,6 +92,30 @@ Public Class EmpresasTests
     End Sub
 
     <Fact>
+    Public Sub J01_J02_LaSeleccionActuaSobreLaFilaElegida()
+        Entorno.AbrirEmpresaNueva("SEA010101AAA")
+        Assert.False(pfrSEM_Crea("Empresa SEB010101AAA", "SEB010101AAA", "SEB010101AAA", Today.Year, "", "", IdUsuarioAct, 0, 0))
+        pfrEMA_Cerrar_Total()
+        Dim frm As frmEMS_Seleccion = Formas.frmEMS_Seleccion
+        frm.Show()
+        ' J01: the first opening formats the columns
+        Assert.False(frm.grdEMS.Columns("IdEmp").Visible)
+        Assert.Equal("Empresa", frm.grdEMS.Columns("NomEmpresa").HeaderText)
+        ' A row picked in the grid stays the current row and the combo follows it; Siguiente moves it
+        frm.grdEMS.CurrentCell = frm.grdEMS.Rows(1).Cells("NomEmpresa")
+        Assert.Equal(1, frm.grdEMS.CurrentRow.Index)
+        Assert.Equal(CStr(frm.grdEMS.Rows(1).Cells("NomEmpresa").Value), frm.cbEMS.Text)
+        frm.cmdMov_Primero.PerformClick()
+        frm.cmdMov_Siguiente.PerformClick()
+        Assert.Equal(1, frm.grdEMS.CurrentRow.Index)
+        ' J02: Abrir opens that row and the dialog closes
+        frm.cmdEMS_Abrir.PerformClick()
+        Formas.frmAP_Menu.timerDescargasSAT.Enabled = False
+        Assert.True(frm.IsDisposed)
+        Assert.Equal("SEB010101AAA", pfrEM_Campo("RFC"))
+    End Sub
+
+    <Fact>
     Public Sub J13_CargaCatalogosPredefinidos()
         Entorno.Preparar()
         Dim da As Object = Nothing, ds As DataSet = Nothing
