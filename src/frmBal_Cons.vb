@@ -55,6 +55,9 @@ Public Class frmBal_Cons
         iReg = cbCC_Num.SelectedIndex
         txCC_CASAT1.Text = dsEMA_CC.Tables("Catalogo_Cuentas").Rows(iReg).Item("CodAgrup")
         txCC_CASAT2.Text = dsEMA_CC.Tables("Catalogo_Cuentas").Rows(iReg).Item("Cta")
+        ' The account's nature, and the final balance that follows it, as tx_Validating works it out.
+        txAcredora.Text = IIf(dsEMA_CC.Tables("Catalogo_Cuentas").Rows(iReg).Item(txAcredora.Tag), "Acreedora", "Deudora")
+        Call tx_Validating(txSdoIni, New System.ComponentModel.CancelEventArgs)
     End Sub
     Private Sub cb2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbPeriodo.SelectedIndexChanged
         ' Navigation by period runs only in list mode. The combo index equals the Balanza_Datos
@@ -653,7 +656,8 @@ L2:
 L2:
         If Err().Number Then sMsg = sMsg & vbNewLine & "Error # " & Err().Number & "; " & Err().Description
         MsgBox(sMsg, vbCritical + vbOKOnly, Me.Text)
-        Resume L4
+        ' The duplicate-account message comes here by GoTo, with no error to resume from.
+        If Err().Number Then Resume L4
 L4:
         Return True
     End Function

@@ -188,7 +188,7 @@ Public Class frmIVA_Determina
     Private Sub frm_Close(sender As Object, e As EventArgs) Handles Me.Closing
 
         '----Actualiza menú
-        frmAP_Menu.tsmi_ISR_Determina.Checked = False
+        frmAP_Menu.tsmi_IVA_Determina.Checked = False
 
         '----Guarda configuración
         pfrEM_Config_Guardar("IVA_Tra_De", (If(chkTras_Desg.Checked, "Des", "-")))
@@ -215,13 +215,15 @@ Public Class frmIVA_Determina
         Else
 
             ' Actualiza menú
-            frmAP_Menu.tsmi_ISR_Determina.Checked = True
+            frmAP_Menu.tsmi_IVA_Determina.Checked = True
 
             boEnProceso = False
         End If
     End Sub
     Private Sub frm_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
-        If boCerrarForm Then Me.Close()
+        ' Closing inside its own Show leaves Mono's MDI manager without the form: the close waits
+        ' until Show has returned.
+        If boCerrarForm Then boCerrarForm = False : BeginInvoke(New MethodInvoker(AddressOf Close))
     End Sub
 
     Private Sub grdCosto_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles grdTrasladado.CellContentDoubleClick, grdAcreditado.CellContentDoubleClick

@@ -368,12 +368,12 @@ Public Class frmOpT_Listado
         'Establece datos para manipular la tabla y el cambio de los datos
         If boEnProceso = True Then Exit Sub
         If byEstado = 0 Then Exit Sub
-        If grdOpT.CurrentCell Is Nothing Then Exit Sub
-        If grdOpT.CurrentCell.Value Is Nothing Then Exit Sub
+        ' The validated cell is the event's own: under Mono the current cell has already moved on.
+        If grdOpT.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing Then Exit Sub
         boEnProceso = True
-        Dim iRen As Integer = grdOpT.CurrentCell.RowIndex
-        Dim iCol As Integer = grdOpT.CurrentCell.ColumnIndex
-        Dim sCol As String = grdOpT.Columns(grdOpT.CurrentCell.ColumnIndex).Name
+        Dim iRen As Integer = e.RowIndex
+        Dim iCol As Integer = e.ColumnIndex
+        Dim sCol As String = grdOpT.Columns(e.ColumnIndex).Name
         Dim iPos As Integer = -1
         ' iPos is the slot in aDatosMov that holds the value the row had before the edit, so a
         ' rejected entry can be put back. The percentage uses slot 8 and IVA_NoDeducible uses slot

@@ -78,18 +78,18 @@ Partial Module modXML
                     aCampos(k) = Replace(aCampos(k), "  ", " ", , , CompareMethod.Text)
                     aCampos(k) = Trim(aCampos(k))
                 Next
-                sCadena += "|" & aCampos(2)
+                sCadena += "|" & aCampos(3)
                 ' Amounts are normalised to two decimals, so 1234.5 becomes "1234.50", with no
                 ' thousands separator. CDbl and Format follow the current culture's decimal
                 ' separator. An empty or non-numeric amount raises an error and ends in L0.
-                aCampos(3) = Format(CDbl(aCampos(3)), "0.00")
                 aCampos(4) = Format(CDbl(aCampos(4)), "0.00")
                 aCampos(5) = Format(CDbl(aCampos(5)), "0.00")
                 aCampos(6) = Format(CDbl(aCampos(6)), "0.00")
-                sCadena += "|" & aCampos(3)
+                aCampos(7) = Format(CDbl(aCampos(7)), "0.00")
                 sCadena += "|" & aCampos(4)
                 sCadena += "|" & aCampos(5)
                 sCadena += "|" & aCampos(6)
+                sCadena += "|" & aCampos(7)
 
             Next
 
@@ -174,17 +174,17 @@ Partial Module modXML
             aCampos = Split(aDatos(u), "||", , CompareMethod.Text)
 
             oWrt.WriteStartElement(sNS, "Ctas", sNS_esq)
-            oWrt.WriteAttributeString("NumCta", aCampos(2))
+            oWrt.WriteAttributeString("NumCta", aCampos(3))
             ' Amounts are formatted the same way here as in the original string, so the sealed
             ' values match the attributes.
-            aCampos(3) = Format(CDbl(aCampos(3)), "0.00")
-            oWrt.WriteAttributeString("SaldoIni", aCampos(3))
             aCampos(4) = Format(CDbl(aCampos(4)), "0.00")
-            oWrt.WriteAttributeString("Debe", aCampos(4))
+            oWrt.WriteAttributeString("SaldoIni", aCampos(4))
             aCampos(5) = Format(CDbl(aCampos(5)), "0.00")
-            oWrt.WriteAttributeString("Haber", aCampos(5))
+            oWrt.WriteAttributeString("Debe", aCampos(5))
             aCampos(6) = Format(CDbl(aCampos(6)), "0.00")
-            oWrt.WriteAttributeString("SaldoFin", aCampos(6))
+            oWrt.WriteAttributeString("Haber", aCampos(6))
+            aCampos(7) = Format(CDbl(aCampos(7)), "0.00")
+            oWrt.WriteAttributeString("SaldoFin", aCampos(7))
             oWrt.WriteEndElement() ' Ctas
         Next
 

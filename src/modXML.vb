@@ -332,7 +332,8 @@ L0:
 
     ''' <summary>
     ''' Writes the trial balance, schema 1.1. Returns False on success and True on failure. Row
-    ''' fields 2 to 6 are NumCta, SaldoIni, Debe, Haber and SaldoFin. Fields 0 and 1 are not used.
+    ''' fields 3 to 7 are NumCta, SaldoIni, Debe, Haber and SaldoFin. Fields 0 to 2 (IdCta, an empty
+    ''' field and CodAgrup, as frmBal_XML builds the rows) are not used.
     ''' </summary>
     Public Function pfrXML_Balanza_110(ByVal sRFC As String, ByVal sArchivo As String, ByVal fPeriodo As Date, ByVal aDatos() As String, ByVal fModBalanza As Date,
                           ByVal sArchivo_Certificado As String, Optional ByVal sArchivo_Key As String = "", Optional ByVal sClave As String = "",
@@ -408,18 +409,18 @@ L0:
                     aCampos(k) = Replace(aCampos(k), "  ", " ", , , CompareMethod.Text)
                     aCampos(k) = Trim(aCampos(k))
                 Next
-                sCadena += "|" & aCampos(2)
+                sCadena += "|" & aCampos(3)
                 ' Amounts are normalised to two decimals, so 1234.5 becomes "1234.50", with no
                 ' thousands separator. CDbl and Format follow the current culture's decimal
                 ' separator. An empty or non-numeric amount raises an error and ends in L0.
-                aCampos(3) = Format(CDbl(aCampos(3)), "0.00")
                 aCampos(4) = Format(CDbl(aCampos(4)), "0.00")
                 aCampos(5) = Format(CDbl(aCampos(5)), "0.00")
                 aCampos(6) = Format(CDbl(aCampos(6)), "0.00")
-                sCadena += "|" & aCampos(3)
+                aCampos(7) = Format(CDbl(aCampos(7)), "0.00")
                 sCadena += "|" & aCampos(4)
                 sCadena += "|" & aCampos(5)
                 sCadena += "|" & aCampos(6)
+                sCadena += "|" & aCampos(7)
 
             Next
 
@@ -504,17 +505,17 @@ L0:
             aCampos = Split(aDatos(u), "||", , CompareMethod.Text)
 
             oWrt.WriteStartElement(sNS, "Ctas", sNS_esq)
-            oWrt.WriteAttributeString("NumCta", aCampos(2))
+            oWrt.WriteAttributeString("NumCta", aCampos(3))
             ' Amounts are formatted the same way here as in the original string, so the sealed
             ' values match the attributes.
-            aCampos(3) = Format(CDbl(aCampos(3)), "0.00")
-            oWrt.WriteAttributeString("SaldoIni", aCampos(3))
             aCampos(4) = Format(CDbl(aCampos(4)), "0.00")
-            oWrt.WriteAttributeString("Debe", aCampos(4))
+            oWrt.WriteAttributeString("SaldoIni", aCampos(4))
             aCampos(5) = Format(CDbl(aCampos(5)), "0.00")
-            oWrt.WriteAttributeString("Haber", aCampos(5))
+            oWrt.WriteAttributeString("Debe", aCampos(5))
             aCampos(6) = Format(CDbl(aCampos(6)), "0.00")
-            oWrt.WriteAttributeString("SaldoFin", aCampos(6))
+            oWrt.WriteAttributeString("Haber", aCampos(6))
+            aCampos(7) = Format(CDbl(aCampos(7)), "0.00")
+            oWrt.WriteAttributeString("SaldoFin", aCampos(7))
             oWrt.WriteEndElement() ' Ctas
         Next
 
