@@ -362,13 +362,14 @@ Public Class frmOpT_Listado
     ''' <summary>
     ''' This handler keeps each row's parts consistent with ImporteSIVA after an edit. It runs only
     ''' in edit mode (byEstado &lt;&gt; 0), and boEnProceso stops the cell writes below from
-    ''' triggering it again.
+    ''' triggering it again. Mono raises CellValidated before it stores the typed value, so the
+    ''' handler also runs on CellValueChanged, once the new value is in the cell.
     ''' </summary>
-    Private Sub grdOpT_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles grdOpT.CellValidated
+    Private Sub grdOpT_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles grdOpT.CellValidated, grdOpT.CellValueChanged
         'Establece datos para manipular la tabla y el cambio de los datos
         If boEnProceso = True Then Exit Sub
         If byEstado = 0 Then Exit Sub
-        ' The validated cell is the event's own: under Mono the current cell has already moved on.
+        ' The cell is the event's own, not the current cell.
         If grdOpT.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing Then Exit Sub
         boEnProceso = True
         Dim iRen As Integer = e.RowIndex
