@@ -113,7 +113,7 @@ Public Class CertificadosTests
         Dim aPol() As String = {"PO||D-01-1||2025-01-15||Compra", "MP||10101000||Caja||Compra||100.00||0.00", "FIN"}
         Assert.False(Responder(Function() pfrXML_Polizas("AAA010101AAA", sXML, f, "AF", "ABC1234567/12", "", aPol, Dato("csd.cer"), Dato("csd.key"), Clave, "")))
         SelloVerifica(sXML, "||1.3|AAA010101AAA|01|2025|AF|ABC1234567/12|D-01-1|2025-01-15|Compra|10101000|Caja|Compra|100.00|0.00||")
-        Assert.False(Responder(Function() pfrXML_Balanza("AAA010101AAA", sXML, f, {"1||x||10101000||100||50||20||130"}, Date.MinValue, Dato("csd.cer"), Dato("csd.key"), Clave, "")))
+        Assert.False(Responder(Function() pfrXML_Balanza("AAA010101AAA", sXML, f, {"1||||101.01||10101000||100||50||20||130"}, Date.MinValue, Dato("csd.cer"), Dato("csd.key"), Clave, "")))
         SelloVerifica(sXML, "||1.3|AAA010101AAA|01|2025|N|10101000|100.00|50.00|20.00|130.00||")
     End Sub
 End Class

@@ -13,10 +13,11 @@ Public Class ReportesTests
     Private Shared iEmpresas As Integer
     Friend Shared sUltimos As String
 
-    ''' <summary>Runs accion answering every modal dialog with r; returns the texts they showed.</summary>
-    Friend Shared Function Responder(accion As Action, Optional r As DialogResult = DialogResult.Yes) As String
+    ''' <summary>Runs accion answering every modal dialog with r (a file dialog gets sArchivo); returns the texts they showed.</summary>
+    Friend Shared Function Responder(accion As Action, Optional r As DialogResult = DialogResult.Yes, Optional sArchivo As String = Nothing) As String
         Dim sb As New Text.StringBuilder
         Dim tm As New Timer With {.Interval = 100}
+        Dim fnTodos As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control)().SelectMany(Function(h) {h}.Concat(fnTodos(h)))
         AddHandler tm.Tick, Sub()
                                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                     If Not f.Modal Then Continue For
@@ -24,7 +25,13 @@ Public Class ReportesTests
                                     For Each fi In f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String))
                                         sb.Append(fi.GetValue(f)).Append("|")
                                     Next
-                                    f.DialogResult = r
+                                    Dim cbArchivo = fnTodos(f).OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                                    If sArchivo IsNot Nothing AndAlso cbArchivo IsNot Nothing Then
+                                        cbArchivo.Text = sArchivo
+                                        fnTodos(f).OfType(Of Button).First(Function(b) {"Save", "Guardar", "Open", "Abrir"}.Contains(b.Text)).PerformClick()
+                                    Else
+                                        f.DialogResult = r
+                                    End If
                                 Next
                             End Sub
         tm.Start()
@@ -177,15 +184,86 @@ Public Class ReportesTests
         Assert.Equal(500.0, CDbl(dsA.Tables(0).Rows(0)("ImporteSIVA")), 2)
     End Sub
 
+    ''' <summary>J46 as the user runs it: frmBal_XML builds the lines and the writer turns them into the file; each account keeps its own number and amounts.</summary>
     <Fact>
-    Public Sub J46_J23_XMLVersion13()
+    Public Sub J46_J23_XMLVersion13_NumCtaYSaldosDeCadaCuenta()
         Datos()
+        Dim f As frmBal_XML = Menu("tsmi_Bal_XML", "frmBal_XML")
+        f.dtPeriodo.Value = DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 1)
         Dim sArchivo As String = Path.Combine(Path.GetTempPath(), "bal" & Guid.NewGuid.ToString("N") & ".xml")
-        Assert.False(pfrXML_Balanza("AAA010101AAA", sArchivo, Today, {"1||x||102-01-000||0||11160||580||10580"}, #1/1/1990#, ""))
+        Dim sMensajes As String = Responder(Sub() f.cmdXML.PerformClick(), DialogResult.No, sArchivo)
+        Assert.True(File.Exists(sArchivo), sMensajes)
         Dim sXML As String = File.ReadAllText(sArchivo)
         Assert.Contains("Version=""1.3""", sXML)
-        Assert.Contains("SaldoFin=""10580.00""", sXML)
+        Assert.Contains("NumCta=""10200000"" SaldoIni=""0.00"" Debe=""11160.00"" Haber=""580.00"" SaldoFin=""10580.00""", sXML)
         Assert.Equal("000-00-000", subComparaFormato("102-01-000", "0-0", False))
+    End Sub
+
+    ''' <summary>J49 on a new company: without VAT accounts the load's message shows and the form closes, the program goes on; once configured it opens and ticks its own menu item.</summary>
+    <Fact>
+    Public Sub J49_DeterminacionIVA_SinCuentasSeCierraConSuMensaje_YMarcaSuMenu()
+        Datos(False)
+        Assert.Null(Menu("tsmi_IVA_Determina", "frmIVA_Determina"))
+        Assert.Contains("No ha sido posible localizar las cuentas de IVA", sUltimos)
+        Assert.DoesNotContain("Object reference", sUltimos)
+        Assert.False(Formas.frmAP_Menu.tsmi_IVA_Determina.Checked)
+        pfrEM_Campo_Guardar("IdCta_CP_IVA_AP", Cta("118-01-000"))
+        pfrEM_Campo_Guardar("IdCta_CP_IVA_TP", Cta("208-01-000"))
+        Dim f As Form = Menu("tsmi_IVA_Determina", "frmIVA_Determina")
+        Assert.True(f IsNot Nothing AndAlso f.Visible, sUltimos)
+        Assert.True(Formas.frmAP_Menu.tsmi_IVA_Determina.Checked)
+        Assert.False(Formas.frmAP_Menu.tsmi_ISR_Determina.Checked)
+        Responder(Sub() f.Close())
+        Assert.False(Formas.frmAP_Menu.tsmi_IVA_Determina.Checked)
+    End Sub
+
+    ''' <summary>J50: an amount typed in the list and left for the next cell is spread over the row and saved.</summary>
+    <Fact>
+    Public Sub J50_EdicionManualSeGuarda()
+        Datos()
+        Dim f As frmOpT_Listado = Menu("tsmi_OpT_Listado", "frmOpT_Listado")
+        Dim g As DataGridView = f.grdOpT
+        Try
+            f.cmdModificar.PerformClick()
+            g.CurrentCell = g("ImporteSIVA", 0)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "600"
+            g.CurrentCell = g("IVA_16_Importe", 0)
+            Responder(Sub() f.cmdGuardar.PerformClick())
+        Finally
+            Responder(Sub() f.Close())
+        End Try
+        Dim ad As Object = Nothing, ds As DataSet = Nothing
+        pfrSAT_OpTerceros_DataSet(ad, ds, "IdCta = " & Cta("201-01-000"))
+        Assert.Equal(600.0, CDbl(ds.Tables(0).Rows(0)("ImporteSIVA")), 2)
+        Assert.Equal(600.0, CDbl(ds.Tables(0).Rows(0)("IVA_16_Importe")), 2)
+    End Sub
+
+    ''' <summary>J39: a new line takes the nature of the account chosen and its final balance follows it; a second line for the same account and month is refused with its own message only.</summary>
+    <Fact>
+    Public Sub J39_CapturaDeBalanza_NaturalezaDeLaCuentaElegida_YDuplicadoSoloConSuMensaje()
+        Datos(False)
+        AP_Empresa_Contab = False
+        Dim f As frmBal_Cons = Menu("tsmi_Bal_Cons", "frmBal_Cons")
+        Dim sNaturaleza As String, sMensajes As String
+        Try
+            f.txHaber.Text = "$ 4,000.00"
+            f.cbCC_Num.SelectedIndex = f.cbCC_Num.FindStringExact("201-01-000")
+            sNaturaleza = f.txAcredora.Text
+            Responder(Sub() f.cmdGuardar.PerformClick())
+            f.cmdNuevo.PerformClick()
+            f.cbCC_Num.SelectedIndex = f.cbCC_Num.FindStringExact("201-01-000")
+            sMensajes = Responder(Sub() f.cmdGuardar.PerformClick())
+        Finally
+            Responder(Sub() f.Close())
+        End Try
+        Assert.Equal("Acreedora", sNaturaleza)
+        Dim ad As Object = Nothing, ds As DataSet = Nothing
+        Assert.False(pfrBal_Mov_DataSet(ad, ds, "SELECT * FROM Balanza_Movimientos WHERE (IdCta = " & Cta("201-01-000") & ")"))
+        Assert.Equal(1, ds.Tables("Balanza_Movimientos").Rows.Count)
+        Assert.Equal(4000.0, CDbl(ds.Tables("Balanza_Movimientos").Rows(0)("SaldoFin")), 2)
+        Assert.Contains("ya ha sido asignada", sMensajes)
+        Assert.DoesNotContain("Error #", sMensajes)
     End Sub
 
     <Fact>
