@@ -362,10 +362,10 @@ Public Class frmOpT_Listado
     ''' <summary>
     ''' This handler keeps each row's parts consistent with ImporteSIVA after an edit. It runs only
     ''' in edit mode (byEstado &lt;&gt; 0), and boEnProceso stops the cell writes below from
-    ''' triggering it again. Mono raises CellValidated before it stores the typed value, so the
-    ''' handler also runs on CellValueChanged, once the new value is in the cell.
+    ''' triggering it again. It runs when the edit ends: Mono raises CellValidated before it stores
+    ''' the typed value, CellEndEdit once the new value is in the cell.
     ''' </summary>
-    Private Sub grdOpT_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles grdOpT.CellValidated, grdOpT.CellValueChanged
+    Private Sub grdOpT_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles grdOpT.CellEndEdit
         'Establece datos para manipular la tabla y el cambio de los datos
         If boEnProceso = True Then Exit Sub
         If byEstado = 0 Then Exit Sub
