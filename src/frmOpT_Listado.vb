@@ -362,18 +362,19 @@ Public Class frmOpT_Listado
     ''' <summary>
     ''' This handler keeps each row's parts consistent with ImporteSIVA after an edit. It runs only
     ''' in edit mode (byEstado &lt;&gt; 0), and boEnProceso stops the cell writes below from
-    ''' triggering it again.
+    ''' triggering it again. It runs when the edit ends: Mono raises CellValidated before it stores
+    ''' the typed value, CellEndEdit once the new value is in the cell.
     ''' </summary>
-    Private Sub grdOpT_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles grdOpT.CellValidated
+    Private Sub grdOpT_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles grdOpT.CellEndEdit
         'Establece datos para manipular la tabla y el cambio de los datos
         If boEnProceso = True Then Exit Sub
         If byEstado = 0 Then Exit Sub
-        If grdOpT.CurrentCell Is Nothing Then Exit Sub
-        If grdOpT.CurrentCell.Value Is Nothing Then Exit Sub
+        ' The cell is the event's own, not the current cell.
+        If grdOpT.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing Then Exit Sub
         boEnProceso = True
-        Dim iRen As Integer = grdOpT.CurrentCell.RowIndex
-        Dim iCol As Integer = grdOpT.CurrentCell.ColumnIndex
-        Dim sCol As String = grdOpT.Columns(grdOpT.CurrentCell.ColumnIndex).Name
+        Dim iRen As Integer = e.RowIndex
+        Dim iCol As Integer = e.ColumnIndex
+        Dim sCol As String = grdOpT.Columns(e.ColumnIndex).Name
         Dim iPos As Integer = -1
         ' iPos is the slot in aDatosMov that holds the value the row had before the edit, so a
         ' rejected entry can be put back. The percentage uses slot 8 and IVA_NoDeducible uses slot
