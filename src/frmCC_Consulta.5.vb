@@ -147,7 +147,8 @@ Partial Public Class frmCC_Consulta
         If cbCC_CASAT2.SelectedIndex >= 0 Then txCC_CASAT2.Text = cbCC_CASAT2.Text
         If IsNumeric(txISR_Determina.Text) Then
             I = CLng(txISR_Determina.Text)
-            cbISR_Determina.SelectedValue = I
+            ' IdTipoDetermina is Jet's Integer (Int16): Mono's SelectedValue compares by type.
+            cbISR_Determina.SelectedValue = CShort(I)
             txISR_Determina.Text = cbISR_Determina.Text
         Else
             txISR_Determina.Text = "-"
