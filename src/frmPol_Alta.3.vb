@@ -31,13 +31,9 @@ Partial Public Class frmPol_Alta
         If cbCajaBanco.Name = cbFlujo.Name Then Exit Sub
 
         Dim sCta = cbCajaBanco.Text
-        If sCta = "" Then
-            MsgBox("Debe de capturar el tipo de Póliza para poder continuar", MsgBoxStyle.Information, Me.Text)
-            cbCajaBanco.DroppedDown = True
-            ' Cancelling keeps focus here with the list open until a value is chosen.
-            e.Cancel = True
-            Exit Sub
-        End If
+        ' Mono validates the box also when the form opens and closes: an empty type is refused when
+        ' the póliza is saved (subGuardarPoliza), not here.
+        If sCta = "" Then Exit Sub
 
         ' Typed text must match an item exactly, which sets SelectedIndex and SelectedValue. Only
         ' the type selector copies its text into txTipoPoliza.

@@ -16,6 +16,22 @@ Partial Public Class frmPol_Alta
                 End If
             End If
         Else
+            ' Mono stores a typed account only after this event, and keeps a row being typed in as
+            ' the grid's new row until the edit ends: text that is no account of the list is
+            ' refused, an account is written to its row once the grid is done.
+            If (e.ColumnIndex = colNumCuenta.Index OrElse e.ColumnIndex = colNomCuenta.Index) AndAlso "" & e.FormattedValue <> "" Then
+                Dim rows() As DataRow = dsCC.Tables("Catalogo_Cuentas").Select(If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember & " = '" & Replace(e.FormattedValue, "'", "''") & "'")
+                grdPoliza.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = If(rows.Length = 0, "Error de datos, la cuenta no existe o ya no es válida", "")
+                e.Cancel = rows.Length = 0
+                If e.Cancel Then Exit Sub
+                Dim iFila As Integer = e.RowIndex
+                BeginInvoke(New Action(Sub()
+                                           grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = rows(0).Item("NumCta")
+                                           grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = rows(0).Item("NomCta")
+                                           grdPoliza.Rows(iFila).Cells(colIdCta.Name).Value = rows(0).Item("IdCta")
+                                           If grdPoliza.Rows(iFila).Cells(colIdMovPol.Index).Value Is Nothing Then grdPoliza.Rows(iFila).Cells(colIdMovPol.Index).Value = (iFila + 1) * -1
+                                       End Sub))
+            End If
             ' Any cell that is not a combo box runs the full grid validation, passing Nothing for
             ' the event args.
             grdPoliza_Validating(sender, Nothing)
@@ -54,6 +70,13 @@ Partial Public Class frmPol_Alta
             ' DropDown style lets the user type an account number or name instead of only picking
             ' one.
             obComb.DropDownStyle = ComboBoxStyle.DropDown
+            ' Mono leaves the text of the last edit in the reused combo: it starts from the cell's
+            ' own text, selected, so what is typed replaces it.
+            Dim boEn As Boolean = boEnProceso
+            boEnProceso = True
+            obComb.Text = "" & grdPoliza.CurrentCell.FormattedValue
+            obComb.SelectAll()
+            boEnProceso = boEn
 
             If obComb IsNot Nothing Then
                 ' The grid reuses its editing controls between cells. Removing each handler before
