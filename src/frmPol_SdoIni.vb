@@ -591,7 +591,35 @@ L2:
         If TypeOf (sender) Is ComboBox Then
             Exit Sub
         End If
+        ' Mono's combo cell stores the text of the list (number or name), not the id its column
+        ' holds, and keeps a row being typed in as the grid's new row until the edit ends: text
+        ' that is no account is refused, an account's id is written to both cells once the grid
+        ' is done.
+        If (e.ColumnIndex = colNumCuenta.Index Or e.ColumnIndex = colNomCuenta.Index) AndAlso "" & e.FormattedValue <> "" Then
+            Dim rows() As DataRow = dsCC.Tables("Catalogo_Cuentas").Select(If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember & " = '" & Replace(e.FormattedValue, "'", "''") & "'")
+            grdPoliza.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = If(rows.Length = 0, "Error de datos, la cuenta no existe o ya no es válida", "")
+            e.Cancel = rows.Length = 0
+            If e.Cancel Then Exit Sub
+            Dim iFila As Integer = e.RowIndex
+            BeginInvoke(New Action(Sub()
+                                       grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = rows(0).Item("IdCta")
+                                       grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = rows(0).Item("IdCta")
+                                   End Sub))
+        End If
         Call grdPoliza_Validating(sender, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Mono's combo cell shows the value it holds, not the list's text for it: the account id is
+    ''' shown as its account's number or name.
+    ''' </summary>
+    Private Sub grdPoliza_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles grdPoliza.CellFormatting
+        If e.ColumnIndex <> colNumCuenta.Index And e.ColumnIndex <> colNomCuenta.Index Then Exit Sub
+        If dsCC Is Nothing OrElse Not IsNumeric(e.Value) Then Exit Sub
+        Dim dr As DataRow = dsCC.Tables("Catalogo_Cuentas").Rows.Find(e.Value)
+        If dr Is Nothing Then Exit Sub
+        e.Value = dr(If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember)
+        e.FormattingApplied = True
     End Sub
 
     ''' <summary>
@@ -605,6 +633,17 @@ L2:
             Dim cb As ComboBox = TryCast(e.Control, ComboBox)
             ' DropDown lets the user type into the account combo instead of only choosing from it.
             cb.DropDownStyle = ComboBoxStyle.DropDown
+            ' Mono leaves the text of the last edit in the reused combo: it starts from the cell's
+            ' own text, selected, so what is typed replaces it.
+            Dim boEn As Boolean = boEnProceso
+            boEnProceso = True
+            cb.Text = "" & grdPoliza.CurrentCell.FormattedValue
+            cb.SelectAll()
+            ' Mono parses the text committed with the converter of the value the cell holds: an
+            ' id held as a number would make every account typed a data error, so it is held as
+            ' text while the cell is edited.
+            If grdPoliza.CurrentCell.Value IsNot Nothing Then grdPoliza.CurrentCell.Value = grdPoliza.CurrentCell.Value.ToString
+            boEnProceso = boEn
             If Not cb Is Nothing Then
                 RemoveHandler cb.SelectedIndexChanged, AddressOf grd_cb_SelectedIndexChanged
                 AddHandler cb.SelectedIndexChanged, AddressOf grd_cb_SelectedIndexChanged
