@@ -474,8 +474,10 @@ L2:
         iCol = grdPoliza.CurrentRow.Index
         Try
             boEnProceso = True
-            If cb.SelectedValue <> grdPoliza.Rows(iCol).Cells(colNomCuenta.Name).Value Then grdPoliza.Rows(iCol).Cells(colNomCuenta.Name).Value = cb.SelectedValue
-            If cb.SelectedValue <> grdPoliza.Rows(iCol).Cells(colNumCuenta.Name).Value Then grdPoliza.Rows(iCol).Cells(colNumCuenta.Name).Value = cb.SelectedValue
+            ' The id goes in as text: Mono parses the text of the cell being edited with the
+            ' converter of the value it holds (see grdPoliza_EditingControlShowing).
+            If cb.SelectedValue <> grdPoliza.Rows(iCol).Cells(colNomCuenta.Name).Value Then grdPoliza.Rows(iCol).Cells(colNomCuenta.Name).Value = cb.SelectedValue.ToString
+            If cb.SelectedValue <> grdPoliza.Rows(iCol).Cells(colNumCuenta.Name).Value Then grdPoliza.Rows(iCol).Cells(colNumCuenta.Name).Value = cb.SelectedValue.ToString
             boEnProceso = False
             iFilaSelect = iCol
             sCampoTab = colConcepto.Name
