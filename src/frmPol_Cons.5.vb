@@ -44,7 +44,7 @@ Partial Public Class frmPol_Cons
 
         Me.colNomCuenta.DataSource = dsCC.Tables("Catalogo_Cuentas")
         Me.colNomCuenta.DisplayMember = "NomCta"
-        Me.colNumCuenta.ValueMember = "IdCta"
+        Me.colNomCuenta.ValueMember = "IdCta"
 
         txTipoPoliza.Text = cbTipoPoliza.Text
         ' Once iCFDI or iPagos is 0 or more, the entry type is locked. The second save button
@@ -271,8 +271,10 @@ Err_Renamed:
 
             ' Both account cells get the same IdCta, so choosing by number or by name keeps the
             ' other column matched.
-            If cbX.SelectedValue <> grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value Then grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = cbX.SelectedValue
-            If cbX.SelectedValue <> grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value Then grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = cbX.SelectedValue
+            ' The id goes in as text: Mono parses the text of the cell being edited with the
+            ' converter of the value it holds (see grdPoliza_EditingControlShowing).
+            If cbX.SelectedValue <> grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value Then grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = cbX.SelectedValue.ToString
+            If cbX.SelectedValue <> grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value Then grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = cbX.SelectedValue.ToString
 
             boEnProceso = False
 
@@ -475,7 +477,35 @@ Err_Renamed:
     Private Sub grdPoliza_CellValidating(sender As System.Object, e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles grdPoliza.CellValidating
         ' Edits in combo editors are not validated through this path.
         If TypeOf sender Is ComboBox Then Exit Sub
+        ' Mono's combo cell stores the text of the list (number or name), not the id its column
+        ' holds, and keeps a row being typed in as the grid's new row until the edit ends: text
+        ' that is no account is refused, an account's id is written to both cells once the grid
+        ' is done.
+        If (e.ColumnIndex = colNumCuenta.Index Or e.ColumnIndex = colNomCuenta.Index) AndAlso "" & e.FormattedValue <> "" Then
+            Dim rows() As DataRow = dsCC.Tables("Catalogo_Cuentas").Select(If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember & " = '" & Replace(e.FormattedValue, "'", "''") & "'")
+            grdPoliza.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = If(rows.Length = 0, "Error de datos, la cuenta no existe o ya no es válida", "")
+            e.Cancel = rows.Length = 0
+            If e.Cancel Then Exit Sub
+            Dim iFila As Integer = e.RowIndex
+            BeginInvoke(New Action(Sub()
+                                       grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = rows(0).Item("IdCta")
+                                       grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = rows(0).Item("IdCta")
+                                   End Sub))
+        End If
         grdPoliza_Validating(sender, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Mono's combo cell shows the value it holds, not the list's text for it: the account id is
+    ''' shown as its account's number or name.
+    ''' </summary>
+    Private Sub grdPoliza_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles grdPoliza.CellFormatting
+        If e.ColumnIndex <> colNumCuenta.Index And e.ColumnIndex <> colNomCuenta.Index Then Exit Sub
+        If dsCC Is Nothing OrElse Not IsNumeric(e.Value) Then Exit Sub
+        Dim dr As DataRow = dsCC.Tables("Catalogo_Cuentas").Rows.Find(e.Value)
+        If dr Is Nothing Then Exit Sub
+        e.Value = dr(If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember)
+        e.FormattingApplied = True
     End Sub
 
     Private Sub grdPoliza_EditingControlShowing(sender As System.Object, e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles grdPoliza.EditingControlShowing
@@ -487,6 +517,17 @@ Err_Renamed:
 
             ' DropDown style lets the user type into the account combo.
             cbX.DropDownStyle = ComboBoxStyle.DropDown
+            ' Mono leaves the text of the last edit in the reused combo: it starts from the cell's
+            ' own text, selected, so what is typed replaces it.
+            Dim boEn As Boolean = boEnProceso
+            boEnProceso = True
+            cbX.Text = "" & grdPoliza.CurrentCell.FormattedValue
+            cbX.SelectAll()
+            ' Mono parses the text committed with the converter of the value the cell holds: an
+            ' id held as a number would make every account typed a data error, so it is held as
+            ' text while the cell is edited.
+            If grdPoliza.CurrentCell.Value IsNot Nothing Then grdPoliza.CurrentCell.Value = grdPoliza.CurrentCell.Value.ToString
+            boEnProceso = boEn
             If cbX IsNot Nothing Then
                 ' DataGridView reuses its editing controls. Removing before adding keeps each
                 ' handler attached once, however many times editing starts.
