@@ -307,4 +307,98 @@ Public Class PolizasTests
         File.Delete(sArch)
     End Sub
 
+#Region "Cuentas tecleadas, columnas de cuentas y tipo vacío bajo Mono (issue 19: 2, 3, 6)"
+    ''' <summary>Types sTexto in a grid cell and leaves it as the keyboard does: edit, text, commit; then lets the grid and its timers finish.</summary>
+    Private Shared Function Teclear(g As DataGridView, iFila As Integer, sCol As String, sTexto As String) As Boolean
+        g.CurrentCell = g.Rows(iFila).Cells(sCol)
+        g.BeginEdit(True)
+        g.EditingControl.Text = sTexto
+        Dim bTomado As Boolean = g.EndEdit()
+        If Not bTomado Then g.CancelEdit()
+        Dim t0 As Date = Now
+        While (Now - t0).TotalMilliseconds < 200
+            Application.DoEvents()
+        End While
+        Return bTomado
+    End Function
+
+    Private Shared Function Cuenta(lIdCta As Long, Optional sCampo As String = "NumCta") As String
+        Return Valor("SELECT " & sCampo & " FROM Catalogo_Cuentas WHERE (IdCta = " & lIdCta & ")")
+    End Function
+
+    Private Shared Function CuentasDe(lIdPoliza As Long) As String
+        Dim ds As New DataSet
+        Dim ad As Object = Activator.CreateInstance(cnnEMA.GetType().Assembly.GetType("System.Data.OleDb.OleDbDataAdapter"), "SELECT IdCta FROM Poliza_Movimiento WHERE (IdPoliza = " & lIdPoliza & ") ORDER BY IdMovPoliza", cnnEMA)
+        ad.Fill(ds, "T")
+        Return String.Join(",", ds.Tables("T").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString))
+    End Function
+
+    <Fact>
+    Public Sub J25_SinTipoPredefinido_AbreYCierraSinPedirlo_GuardarLoPide()
+        Empresa("TIP010101AAA")
+        pfrEM_Config_Guardar("EM_CP_Pol", "")
+        ' Opened from the menu, as an MDI child
+        Dim sMsg As String = ReportesTests.Responder(Sub() Formas.frmAP_Menu.tsmi_Pol_Alta.PerformClick())
+        Assert.Equal(-1, Formas.frmPol_Alta.cbTipoPoliza.SelectedIndex)
+        Assert.DoesNotContain("tipo de Póliza", sMsg)
+        Assert.Contains("tipo de Póliza", ReportesTests.Responder(Sub() Formas.frmPol_Alta.cmdGuardar.PerformClick()))
+        sMsg = ReportesTests.Responder(Sub() Formas.frmPol_Alta.Close())
+        Assert.DoesNotContain("tipo de Póliza", sMsg)
+        Assert.False(Application.OpenForms.OfType(Of frmPol_Alta).Any())
+    End Sub
+
+    <Fact>
+    Public Sub J25_CuentaTecleadaSeTomaAlDejarLaCelda_TextoQueNoEsCuentaNo()
+        Dim c = Empresa("TEC010101AAA")
+        Formas.frmPol_Alta.Show()
+        Formas.frmPol_Alta.cbTipoPoliza.SelectedValue = "DIA"
+        Dim g As DataGridView = Formas.frmPol_Alta.grdPoliza
+        Assert.False(Teclear(g, 0, "colNumCuenta", "999-99-999"))
+        Assert.True(Teclear(g, 0, "colNumCuenta", Cuenta(c("Act"))))
+        Assert.True(Teclear(g, 1, "colNomCuenta", Cuenta(c("Ing"), "NomCta")))
+        Assert.Equal(Cuenta(c("Ing")), g.Rows(1).Cells("colNumCuenta").Value)
+        g.Rows(0).Cells("colDebe").Value = "700.00"
+        g.Rows(1).Cells("colHaber").Value = "700.00"
+        Formas.frmPol_Alta.cmdGuardar.PerformClick()
+        Assert.Equal(c("Act") & "," & c("Ing"), CuentasDe(CLng(Valor("SELECT IdPoliza FROM Poliza WHERE (TipoPoliza = 'DIA')"))))
+        ReportesTests.Responder(Sub() Formas.frmPol_Alta.Close())
+    End Sub
+
+    <Fact>
+    Public Sub J22_J30_ColumnasDelIdMuestranLaCuentaYTomanLaTecleada()
+        Dim c = Empresa("IDC010101AAA")
+        ' J22: typed by number and by name on new lines, saved as the accounts' ids
+        Formas.frmPol_SdoIni.Show()
+        Dim g As DataGridView = Formas.frmPol_SdoIni.grdPoliza
+        Assert.True(Teclear(g, 0, "colNumCuenta", Cuenta(c("Act"))))
+        Assert.True(Teclear(g, 1, "colNomCuenta", Cuenta(c("Cap"), "NomCta")))
+        Assert.False(Teclear(g, 2, "colNumCuenta", "Caja chica"))
+        g.Rows(0).Cells("colDebe").Value = "900.00"
+        g.Rows(1).Cells("colHaber").Value = "900.00"
+        Formas.frmPol_SdoIni.cmdGuardar.PerformClick()
+        Dim lIni As Long = Valor("SELECT IdPoliza FROM Poliza WHERE (TipoPoliza = 'INI' AND FechaRegistro > #1/1/1900#)")
+        Assert.Equal(c("Act") & "," & c("Cap"), CuentasDe(lIni))
+        ' Reloaded, the columns show number and name; an account typed over a saved line replaces it
+        Assert.Equal(Cuenta(c("Cap")), g.Rows(1).Cells("colNumCuenta").FormattedValue)
+        Assert.Equal(Cuenta(c("Cap"), "NomCta"), g.Rows(1).Cells("colNomCuenta").FormattedValue)
+        Formas.frmPol_SdoIni.cmdModificar.PerformClick()
+        Assert.True(Teclear(g, 1, "colNumCuenta", Cuenta(c("Pas"))))
+        Formas.frmPol_SdoIni.cmdGuardar.PerformClick()
+        Assert.Equal(c("Act") & "," & c("Pas"), CuentasDe(lIni))
+        Formas.frmPol_SdoIni.Close()
+        ' J30: the same in the consultation
+        Dim p = Pol("DIA", 3, c("Act"), c("Ing"), 400)
+        Formas.frmPol_Cons.Show()
+        Formas.frmPol_Cons.subSelecciona(p.IdPoliza)
+        g = Formas.frmPol_Cons.grdPoliza
+        Assert.Equal(Cuenta(c("Ing")), g.Rows(1).Cells("colNumCuenta").FormattedValue)
+        Assert.Equal(Cuenta(c("Ing"), "NomCta"), g.Rows(1).Cells("colNomCuenta").FormattedValue)
+        Formas.frmPol_Cons.cmdModificar.PerformClick()
+        Assert.True(Teclear(g, 1, "colNomCuenta", Cuenta(c("Gas"), "NomCta")))
+        Formas.frmPol_Cons.cmdGuardar.PerformClick()
+        Assert.Equal(c("Act") & "," & c("Gas"), CuentasDe(p.IdPoliza))
+        Formas.frmPol_Cons.Close()
+    End Sub
+#End Region
+
 End Class
