@@ -20,15 +20,13 @@ Partial Public Class frmPol_Alta
             ' the grid's new row until the edit ends: text that is no account of the list is
             ' refused, an account is written to its row once the grid is done.
             If (e.ColumnIndex = colNumCuenta.Index OrElse e.ColumnIndex = colNomCuenta.Index) AndAlso "" & e.FormattedValue <> "" Then
-                Dim rows() As DataRow = dsCC.Tables("Catalogo_Cuentas").Select(If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember & " = '" & Replace(e.FormattedValue, "'", "''") & "'")
-                grdPoliza.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = If(rows.Length = 0, "Error de datos, la cuenta no existe o ya no es válida", "")
-                e.Cancel = rows.Length = 0
-                If e.Cancel Then Exit Sub
+                Dim drCta As DataRow = pfrPol_CuentaTecleada(grdPoliza, e, dsCC.Tables("Catalogo_Cuentas"), If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember)
+                If drCta Is Nothing Then Exit Sub
                 Dim iFila As Integer = e.RowIndex
                 BeginInvoke(New Action(Sub()
-                                           grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = rows(0).Item("NumCta")
-                                           grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = rows(0).Item("NomCta")
-                                           grdPoliza.Rows(iFila).Cells(colIdCta.Name).Value = rows(0).Item("IdCta")
+                                           grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = drCta.Item("NumCta")
+                                           grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = drCta.Item("NomCta")
+                                           grdPoliza.Rows(iFila).Cells(colIdCta.Name).Value = drCta.Item("IdCta")
                                            If grdPoliza.Rows(iFila).Cells(colIdMovPol.Index).Value Is Nothing Then grdPoliza.Rows(iFila).Cells(colIdMovPol.Index).Value = (iFila + 1) * -1
                                        End Sub))
             End If

@@ -482,14 +482,12 @@ Err_Renamed:
         ' that is no account is refused, an account's id is written to both cells once the grid
         ' is done.
         If (e.ColumnIndex = colNumCuenta.Index Or e.ColumnIndex = colNomCuenta.Index) AndAlso "" & e.FormattedValue <> "" Then
-            Dim rows() As DataRow = dsCC.Tables("Catalogo_Cuentas").Select(If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember & " = '" & Replace(e.FormattedValue, "'", "''") & "'")
-            grdPoliza.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = If(rows.Length = 0, "Error de datos, la cuenta no existe o ya no es válida", "")
-            e.Cancel = rows.Length = 0
-            If e.Cancel Then Exit Sub
+            Dim drCta As DataRow = pfrPol_CuentaTecleada(grdPoliza, e, dsCC.Tables("Catalogo_Cuentas"), If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember)
+            If drCta Is Nothing Then Exit Sub
             Dim iFila As Integer = e.RowIndex
             BeginInvoke(New Action(Sub()
-                                       grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = rows(0).Item("IdCta")
-                                       grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = rows(0).Item("IdCta")
+                                       grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = drCta.Item("IdCta")
+                                       grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = drCta.Item("IdCta")
                                    End Sub))
         End If
         grdPoliza_Validating(sender, Nothing)
@@ -501,11 +499,7 @@ Err_Renamed:
     ''' </summary>
     Private Sub grdPoliza_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles grdPoliza.CellFormatting
         If e.ColumnIndex <> colNumCuenta.Index And e.ColumnIndex <> colNomCuenta.Index Then Exit Sub
-        If dsCC Is Nothing OrElse Not IsNumeric(e.Value) Then Exit Sub
-        Dim dr As DataRow = dsCC.Tables("Catalogo_Cuentas").Rows.Find(e.Value)
-        If dr Is Nothing Then Exit Sub
-        e.Value = dr(If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember)
-        e.FormattingApplied = True
+        subPol_CuentaFormato(e, dsCC, If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember)
     End Sub
 
     Private Sub grdPoliza_EditingControlShowing(sender As System.Object, e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles grdPoliza.EditingControlShowing

@@ -248,4 +248,26 @@ Partial Module modEMA
         End Try
     End Function
 
+    ''' <summary>
+    ''' The catalogue row of an account typed in a póliza grid's account column (sCampo: NumCta or
+    ''' NomCta). Text that is no account is refused: Nothing, the cell shows the error and the edit stays.
+    ''' </summary>
+    Friend Function pfrPol_CuentaTecleada(grd As DataGridView, e As DataGridViewCellValidatingEventArgs, dtCC As DataTable, sCampo As String) As DataRow
+        Dim rows() As DataRow = dtCC.Select(sCampo & " = '" & Replace(e.FormattedValue, "'", "''") & "'")
+        grd.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = If(rows.Length = 0, "Error de datos, la cuenta no existe o ya no es válida", "")
+        e.Cancel = rows.Length = 0
+        Return If(rows.Length = 0, Nothing, rows(0))
+    End Function
+
+    ''' <summary>
+    ''' Mono's combo cell shows the value it holds, not the list's text for it: an account id is shown
+    ''' as its account's sCampo (NumCta or NomCta).
+    ''' </summary>
+    Friend Sub subPol_CuentaFormato(e As DataGridViewCellFormattingEventArgs, dsCC As DataSet, sCampo As String)
+        If dsCC Is Nothing OrElse Not IsNumeric(e.Value) Then Exit Sub
+        Dim dr As DataRow = dsCC.Tables("Catalogo_Cuentas").Rows.Find(e.Value)
+        If dr Is Nothing Then Exit Sub
+        e.Value = dr(sCampo)
+        e.FormattingApplied = True
+    End Sub
 End Module
