@@ -53,7 +53,7 @@ Partial Public Class frmPol_Cons
     Friend WithEvents cmdCreaIE_Movs As ToolStripMenuItem
     Friend WithEvents chkQuitarCFDIsinMovs As CheckBox
 
-    Private IdPolizaAct As Long = 0             'No. de la póliza actual que se presenta en pantalla
+    Private IdPolizaAct As Integer = 0          'No. de la póliza actual que se presenta en pantalla (Jet's Long Integer, Int32, as the IdPoliza the combo holds)
     Private iEstado As Integer = 0              'Indicador de estado: 0. Activo, 1. Cancelado
     Private iPolizaRegAct As Integer = 0        'No. del registro de la póliza actual
     Private boEnProceso As Boolean = False      'Indicador de que el programa está en un evento
