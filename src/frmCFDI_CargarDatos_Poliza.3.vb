@@ -182,9 +182,9 @@ Partial Public Class frmCFDI_CargarDatos_Poliza
         End If
 
         gsTexto = Me.Name & "||CargarCFDI"
-        ' The form is hidden, not closed, so it and its grid stay alive after gsTexto has been
-        ' set.
-        Me.Visible = False
+        ' Setting the result ends the modal display: the form is closed but not disposed, so it
+        ' and its grid stay alive for the caller after gsTexto has been set.
+        Me.DialogResult = DialogResult.OK
 
     End Sub
     Private Sub cmdMov_Anterior_Click(sender As Object, e As EventArgs) Handles cmdMov_Anterior.Click
@@ -280,7 +280,7 @@ Partial Public Class frmCFDI_CargarDatos_Poliza
         End If
 
         gsTexto = Me.Name & "||CargarCFDI"
-        Me.Visible = False
+        Me.DialogResult = DialogResult.OK
 
     End Sub
 
