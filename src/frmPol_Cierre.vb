@@ -376,8 +376,10 @@ L0:
             End If
         End If
 
-        ' The companion start form is closed with this one, and the menu is given back.
-        If Application.OpenForms.OfType(Of Form)().Contains(frmPol_Cierre_Ini) Then : frmPol_Cierre_Ini.Close() : End If
+        ' The companion start form is closed with this one, and the menu is given back. It is still
+        ' disabled by this form's modal display, and Mono does not close a disabled form, so it is
+        ' disposed, as closing it would.
+        If Application.OpenForms.OfType(Of Form)().Contains(frmPol_Cierre_Ini) Then : frmPol_Cierre_Ini.Dispose() : End If
 
         frmAP_Menu.tsmi_Pol_Cierre.Checked = False
         frmAP_Menu.Enabled = True
@@ -975,7 +977,9 @@ L0:
             If subCreaCierre() Then
                 Return True
             End If
-            frmPol_Cierre_Ini.Close()
+            ' Disposed rather than closed: Mono does not close the start form while this form is shown
+            ' modally over it.
+            frmPol_Cierre_Ini.Dispose()
         End If
 
         grdPoliza.SelectionMode = DataGridViewSelectionMode.CellSelect
