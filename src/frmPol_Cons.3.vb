@@ -404,6 +404,12 @@ Partial Public Class frmPol_Cons
         txTipoPoliza.Visible = True
 
         subVerificarEstado(True)
+        ' Mono leaves the grid still adding a row typed earlier into its new row, so turning
+        ' AllowUserToAddRows on again adds no new row and takes the bank line, built last, for it.
+        ' Cancelling the edit on that row gives the bank line back as a row and adds the new row.
+        grdPoliza.CurrentCell = grdPoliza.Rows(grdPoliza.NewRowIndex).Cells(colConcepto.Index)
+        grdPoliza.CancelEdit()
+        grdPoliza.CurrentCell = grdPoliza.Rows(0).Cells(colNumCuenta.Index)
         boEnProceso = False
 
         If Me.cbTipoPoliza.Text = "Egreso" Then
