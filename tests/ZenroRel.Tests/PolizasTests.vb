@@ -307,4 +307,104 @@ Public Class PolizasTests
         File.Delete(sArch)
     End Sub
 
+    ' Issue 19: under Mono a modal dialog that only hides itself leaves its owner disabled, a form
+    ' under another's modal display is not closed, and the grid stays "adding" a row typed earlier.
+
+    <Fact>
+    Public Sub J27_ElaborarPolizaDesdeCFDIs_ElDialogoTerminaYDevuelveLaVentanaPrincipal()
+        Empresa("CFD010101AAA")
+        Dim f As Date = New Date(AP_Ejercicio, Today.Month, 1)
+        Dim sUUID As String = Guid.NewGuid.ToString.ToUpper
+        Dim sArch As String = Path.Combine(Path.GetTempPath(), sUUID & ".xml")
+        File.WriteAllText(sArch, FormattableString.Invariant($"<?xml version=""1.0"" encoding=""UTF-8""?>
+<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/4"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""4.0"" Fecha=""{f:yyyy-MM-ddTHH:mm:ss}"" FormaPago=""03"" SubTotal=""500.00"" Moneda=""MXN"" Total=""580.00"" TipoDeComprobante=""I"" Exportacion=""01"" MetodoPago=""PUE"" LugarExpedicion=""01000"">
+  <cfdi:Emisor Rfc=""PRO010101AAA"" Nombre=""PROVEEDOR"" RegimenFiscal=""601""/>
+  <cfdi:Receptor Rfc=""CFD010101AAA"" Nombre=""EMPRESA"" DomicilioFiscalReceptor=""01000"" RegimenFiscalReceptor=""601"" UsoCFDI=""G03""/>
+  <cfdi:Conceptos><cfdi:Concepto ClaveProdServ=""01010101"" Cantidad=""1"" ClaveUnidad=""ACT"" Descripcion=""Servicio"" ValorUnitario=""500.00"" Importe=""500.00"" ObjetoImp=""02""/></cfdi:Conceptos>
+  <cfdi:Impuestos TotalImpuestosTrasladados=""80.00""><cfdi:Traslados><cfdi:Traslado Base=""500.00"" Impuesto=""002"" TipoFactor=""Tasa"" TasaOCuota=""0.160000"" Importe=""80.00""/></cfdi:Traslados></cfdi:Impuestos>
+  <cfdi:Complemento><tfd:TimbreFiscalDigital Version=""1.1"" UUID=""{sUUID}"" FechaTimbrado=""{f:yyyy-MM-ddTHH:mm:ss}"" RfcProvCertif=""SPR190613I52"" SelloCFD=""x"" NoCertificadoSAT=""30001000000500003456"" SelloSAT=""x""/></cfdi:Complemento>
+</cfdi:Comprobante>"))
+        Dim aCFDI(14, 0) As String
+        pfrCFDI_DatosXML2(sArch, aCFDI, 0)
+        pfrCFDI_GuardarXML(aCFDI, 0, "", True, New String() {})
+        File.Delete(sArch)
+        ' "Elaborar Póliza y Cargar Datos CFDIs" is clicked once the dialog is up
+        Dim tm As New Timer With {.Interval = 200}
+        AddHandler tm.Tick, Sub()
+                                For Each d In Application.OpenForms.OfType(Of frmCFDI_CargarDatos_Poliza)().Where(Function(x) x.Visible).ToList()
+                                    d.cmdXML.PerformClick()
+                                Next
+                            End Sub
+        Formas.frmPol_Alta.Show()
+        Dim aCFDIs(13, 0) As String, iCFDI As Integer = -1, lBanco As Long = 0
+        tm.Start()
+        Try
+            pfrCFDI_CargarDatos_Poliza("DIA", iCFDI, aCFDIs, Formas.frmPol_Alta.grdPoliza, False, "frmPol_Alta", f.Month, lBanco)
+        Finally
+            tm.Stop() : tm.Dispose()
+        End Try
+        Assert.True(Formas.frmAP_Menu.Enabled)
+        Assert.True(Formas.frmPol_Alta.grdPoliza.Rows.Cast(Of DataGridViewRow).Any(Function(r) Not r.IsNewRow AndAlso ("" & r.Cells("colConcepto").Value).Contains(sUUID)))
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmPol_Alta.Close()
+                                        Return True
+                                    End Function)
+    End Sub
+
+    <Fact>
+    Public Sub J33_CrearIngreso_TrasEscribirEnLaFilaNuevaConservaLaLineaDelBanco()
+        Dim c = Empresa("DIB010101AAA")
+        Dim ds As New DataSet
+        Assert.False(pfrCC_DataSet2(ds, "CtaEspecial = 'CL.A'"))
+        Pol("DIA", 3, CLng(ds.Tables("Catalogo_Cuentas").Rows(0)("IdCta")), c("Ing"), 3000)
+        Formas.frmPol_Cons.Show()
+        Formas.frmPol_Cons.subSelecciona(CLng(Valor("SELECT IdPoliza FROM Poliza WHERE (TipoPoliza = 'DIA')")))
+        ' A note typed into the new row and saved with the cell still there, as a user does
+        Formas.frmPol_Cons.cmdModificar.PerformClick()
+        Dim g As DataGridView = Formas.frmPol_Cons.grdPoliza
+        g.CurrentCell = g.Rows(g.NewRowIndex).Cells("colConcepto")
+        g.BeginEdit(True)
+        g.EditingControl.Text = "nota"
+        Formas.frmPol_Cons.cmdGuardar.PerformClick()
+        Responder(DialogResult.OK, Function()
+                                       Formas.frmPol_Cons.cmdCreaIE_1Mov.PerformClick()
+                                       Return True
+                                   End Function)
+        Formas.frmPol_Cons.cmdGuardar.PerformClick()
+        Assert.Equal(3000.0, CDbl(Valor("SELECT Sum(Debe) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'ING')")), 2)
+        Formas.frmPol_Cons.Close()
+    End Sub
+
+    <Fact>
+    Public Sub J35_J36_PasarSaldosDesdeLaPolizaDeCierreRecienGuardada()
+        Dim c = Empresa("CIS010101AAA")
+        Assert.False(pfrEM_CambiaEjercicio(Today.Year - 1, True))
+        Pol("ING", 6, c("Act"), c("Ing"), 5000)
+        pfrEM_Config_Guardar("CIE_PSaldo", "NInc")
+        Formas.frmPol_Cierre_Ini.Show()
+        Formas.frmPol_Cierre_Ini.chkMostarTodasCtas.Checked = True
+        Formas.frmPol_Cierre_Ini.cbCC_Num_Util.SelectedValue = CInt(c("U"))
+        Formas.frmPol_Cierre_Ini.cbCC_Num_Perd.SelectedValue = CInt(c("Cap"))
+        ' The closing póliza is saved, then its balances passed from the same closing screen (from
+        ' the message loop, so that the timer goes on answering the questions)
+        Dim bEn As Boolean = False
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmPol_Cierre_Ini.cmdGuardar.PerformClick()
+                                        Return True
+                                    End Function,
+                  Sub()
+                      If bEn OrElse Not Application.OpenForms.OfType(Of frmPol_Cierre).Any(Function(f) f.Visible) Then Exit Sub
+                      bEn = True
+                      If Formas.frmPol_Cierre.cmdGuardar.Visible Then
+                          Formas.frmPol_Cierre.cmdGuardar.PerformClick()
+                          bEn = False
+                      Else
+                          Formas.frmPol_Cierre.BeginInvoke(New Action(Sub() Formas.frmPol_Cierre.cmdPol_Exporta.PerformClick()))
+                      End If
+                  End Sub)
+        Assert.Equal(Today.Year, AP_Ejercicio)
+        Assert.Equal(5000.0, CDbl(Valor("SELECT Sum(Debe) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'INI')")), 2)
+        If Formas.frmPol_SdoIni.Visible Then Formas.frmPol_SdoIni.Close()
+    End Sub
+
 End Class
