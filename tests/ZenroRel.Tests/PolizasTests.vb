@@ -368,9 +368,9 @@ Public Class PolizasTests
         Formas.frmPol_Cons.cmdGuardar.PerformClick()
         Responder(DialogResult.OK, Function()
                                        Formas.frmPol_Cons.cmdCreaIE_1Mov.PerformClick()
+                                       Formas.frmPol_Cons.cmdGuardar.PerformClick()
                                        Return True
                                    End Function)
-        Formas.frmPol_Cons.cmdGuardar.PerformClick()
         Assert.Equal(3000.0, CDbl(Valor("SELECT Sum(Debe) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'ING')")), 2)
         Formas.frmPol_Cons.Close()
     End Sub
