@@ -403,9 +403,13 @@ ErrUbic:
                         .Cells("colIdMovPol").Value = 0
                         .Cells("colIdXML").Value = -(iCFDI + 1)
                         If grdPoliza.Columns.Contains("colIdCta") And aGrd(0, iRen) <> "" Then .Cells("colIdCta").Value = aGrd(0, iRen)
-                        If aGrd(1, iRen) <> "" Then
+                        If aGrd(1, iRen) <> "" And grdPoliza.Columns.Contains("colIdCta") Then
                             .Cells("colNumCuenta").Value = aGrd(1, iRen)
                             .Cells("colNomCuenta").Value = aGrd(2, iRen)
+                        ElseIf aGrd(1, iRen) <> "" Then
+                            ' A grid with no colIdCta (frmPol_Cons) holds the account's id in both columns.
+                            .Cells("colNumCuenta").Value = CInt(aGrd(0, iRen))
+                            .Cells("colNomCuenta").Value = CInt(aGrd(0, iRen))
                         End If
                         .Cells("colConcepto").Value = sConcepto
                         Dim sImporte As String = Format(aImp(iRen), "0.00")

@@ -47,6 +47,7 @@ Public Class ImportacionesTests
         Assert.Equal(ReportesTests.Cta("100-00-000"), CLng(f.cbCC_Nom.SelectedValue))
         f.cbCC_Num.SelectedIndex = f.cbCC_Num.FindStringExact("102-01-000")
         Assert.Equal("102-01-000", f.txCC_Num.Text)
+        Assert.Equal("No aplica", f.txISR_Determina.Text)
         f.cbCC_Nom.SelectedIndex = f.cbCC_Nom.FindStringExact("Capital fijo")
         Assert.Equal("301-01-000", f.txCC_Num.Text)
         f.subSelecciona(ReportesTests.Cta("601-84-000"))

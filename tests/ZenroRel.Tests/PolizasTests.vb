@@ -181,6 +181,8 @@ Public Class PolizasTests
         Pol("DIA", 5, c("Act"), c("Ing"), 10)
         Formas.frmPol_Cons.Show()
         Formas.frmPol_Cons.subSelecciona(p1.IdPoliza)
+        ' The selector shows the póliza on screen
+        Assert.Equal(CLng(p1.IdPoliza), CLng(Formas.frmPol_Cons.cbPoliza.SelectedValue))
         Formas.frmPol_Cons.cmdModificar.PerformClick()
         Formas.frmPol_Cons.txConceptoPoliza.Text = "Modificada"
         Formas.frmPol_Cons.cmdGuardar.PerformClick()
