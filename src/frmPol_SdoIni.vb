@@ -593,19 +593,9 @@ L2:
         If TypeOf (sender) Is ComboBox Then
             Exit Sub
         End If
-        ' Mono's combo cell stores the text of the list (number or name), not the id its column
-        ' holds, and keeps a row being typed in as the grid's new row until the edit ends: text
-        ' that is no account is refused, an account's id is written to both cells once the grid
-        ' is done.
-        If (e.ColumnIndex = colNumCuenta.Index Or e.ColumnIndex = colNomCuenta.Index) AndAlso "" & e.FormattedValue <> "" Then
-            Dim drCta As DataRow = pfrPol_CuentaTecleada(grdPoliza, e, dsCC.Tables("Catalogo_Cuentas"), If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember)
-            If drCta Is Nothing Then Exit Sub
-            Dim iFila As Integer = e.RowIndex
-            BeginInvoke(New Action(Sub()
-                                       grdPoliza.Rows(iFila).Cells(colNumCuenta.Name).Value = drCta.Item("IdCta")
-                                       grdPoliza.Rows(iFila).Cells(colNomCuenta.Name).Value = drCta.Item("IdCta")
-                                   End Sub))
-        End If
+        ' A typed account becomes its id; text that is no account is refused.
+        subPol_CuentaTecleadaId(grdPoliza, e, dsCC, colNumCuenta, colNomCuenta)
+        If e.Cancel Then Exit Sub
         Call grdPoliza_Validating(sender, Nothing)
     End Sub
 
@@ -614,8 +604,7 @@ L2:
     ''' shown as its account's number or name.
     ''' </summary>
     Private Sub grdPoliza_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles grdPoliza.CellFormatting
-        If e.ColumnIndex <> colNumCuenta.Index And e.ColumnIndex <> colNomCuenta.Index Then Exit Sub
-        subPol_CuentaFormato(e, dsCC, If(e.ColumnIndex = colNumCuenta.Index, colNumCuenta, colNomCuenta).DisplayMember)
+        subPol_CuentaFormato(e, dsCC, colNumCuenta, colNomCuenta)
     End Sub
 
     ''' <summary>

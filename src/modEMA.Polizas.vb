@@ -260,14 +260,32 @@ Partial Module modEMA
     End Function
 
     ''' <summary>
-    ''' Mono's combo cell shows the value it holds, not the list's text for it: an account id is shown
-    ''' as its account's sCampo (NumCta or NomCta).
+    ''' In a grid whose account columns hold the account id (Saldos Iniciales, Consulta), Mono's combo
+    ''' cell stores the text of the list (number or name) and keeps a row being typed in as the grid's
+    ''' new row until the edit ends: text that is no account is refused (e.Cancel), an account's id is
+    ''' written to both cells once the grid is done.
     ''' </summary>
-    Friend Sub subPol_CuentaFormato(e As DataGridViewCellFormattingEventArgs, dsCC As DataSet, sCampo As String)
+    Friend Sub subPol_CuentaTecleadaId(grd As DataGridView, e As DataGridViewCellValidatingEventArgs, dsCC As DataSet, colNum As DataGridViewComboBoxColumn, colNom As DataGridViewComboBoxColumn)
+        If (e.ColumnIndex <> colNum.Index And e.ColumnIndex <> colNom.Index) OrElse "" & e.FormattedValue = "" Then Exit Sub
+        Dim drCta As DataRow = pfrPol_CuentaTecleada(grd, e, dsCC.Tables("Catalogo_Cuentas"), If(e.ColumnIndex = colNum.Index, colNum, colNom).DisplayMember)
+        If drCta Is Nothing Then Exit Sub
+        Dim iFila As Integer = e.RowIndex
+        grd.BeginInvoke(New Action(Sub()
+                                       grd.Rows(iFila).Cells(colNum.Name).Value = drCta.Item("IdCta")
+                                       grd.Rows(iFila).Cells(colNom.Name).Value = drCta.Item("IdCta")
+                                   End Sub))
+    End Sub
+
+    ''' <summary>
+    ''' Mono's combo cell shows the value it holds, not the list's text for it: an account id in the
+    ''' account columns is shown as its account's number or name.
+    ''' </summary>
+    Friend Sub subPol_CuentaFormato(e As DataGridViewCellFormattingEventArgs, dsCC As DataSet, colNum As DataGridViewComboBoxColumn, colNom As DataGridViewComboBoxColumn)
+        If e.ColumnIndex <> colNum.Index And e.ColumnIndex <> colNom.Index Then Exit Sub
         If dsCC Is Nothing OrElse Not IsNumeric(e.Value) Then Exit Sub
         Dim dr As DataRow = dsCC.Tables("Catalogo_Cuentas").Rows.Find(e.Value)
         If dr Is Nothing Then Exit Sub
-        e.Value = dr(sCampo)
+        e.Value = dr(If(e.ColumnIndex = colNum.Index, colNum, colNom).DisplayMember)
         e.FormattingApplied = True
     End Sub
 End Module
