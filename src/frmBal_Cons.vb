@@ -11,6 +11,7 @@ Public Class frmBal_Cons
     Private fPeriodo As Date
     Private boAltaCta As Boolean
     Private boPendiente As Boolean = False
+    Private boEjercicioHabilitado As Boolean
     Private Sub cb_GotFocus(sender As Object, e As EventArgs) Handles cbCC_Num.GotFocus, cbCC_Nom.GotFocus, cbPeriodo.GotFocus
         Dim cb As ComboBox, ctr As Label, sNom As String
         cb = sender
@@ -232,12 +233,14 @@ Public Class frmBal_Cons
             End If
         End If
         frmAP_Menu.tsmi_Bal_Cons.Checked = False
+        frmAP_Menu.cbEjercicio.Enabled = boEjercicioHabilitado
     End Sub
     Private Sub frm_GotFocus(sender As Object, e As EventArgs) Handles Me.GotFocus
         If boPendiente And iEstado = eTabla.Listar Then Call subCtrIni()
     End Sub
     Private Sub frm_Load(sender As Object, e As EventArgs) Handles Me.Load
         iEstado = eTabla.Listar
+        boEjercicioHabilitado = frmAP_Menu.cbEjercicio.Enabled
         ' A gsTexto starting with "Alta_Cuenta_Balanza" opens the form straight into adding an
         ' account. subCtrIni reads the period from the rest of the text.
         boAltaCta = Mid(gsTexto, 1, Len("Alta_Cuenta_Balanza")) = "Alta_Cuenta_Balanza"

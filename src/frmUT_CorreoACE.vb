@@ -160,6 +160,7 @@ Public Class frmUT_CorreoACE
                 Dim stNN, stNU As String
                 ' stNN is read after this call as the folder prefix for the copy.
                 pfaUbic("Ubic_Resp", stNN, False)
+                pfwPath_DirVerif(stNN)
 
                 ' Archivo a adjuntar
                 stNU = stNN + pfwPath_Archivo(txAdjunto2.Text, True)
