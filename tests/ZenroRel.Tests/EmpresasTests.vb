@@ -125,6 +125,15 @@ Public Class EmpresasTests
         Assert.True(ds.Tables("CC_F04").Select("CtaEspecial = 'BAN.A' AND Afectable = True").Length > 0)
         ' The job itself: load the SAT chart into the new company's empty catalog
         Entorno.AbrirEmpresaNueva("CAT010101AAA")
+        ' J18/J23: every account of both templates carries a code of the company's SAT list
+        Dim dsSAT As DataSet = Nothing
+        Assert.False(pfrCSAT_DataSet(dsSAT))
+        For Each sTabla As String In {"CC_F01", "CC_F04"}
+            pfrEMS_CC_DataSet(da, ds, sTabla)
+            For Each r As DataRow In ds.Tables(sTabla).Rows
+                Assert.True(dsSAT.Tables("Cuentas_SAT").Select("CodAgrup = '" & CStr(r("CodAgrup")) & "'").Length > 0, sTabla & " " & CStr(r("NumCta")) & " " & CStr(r("CodAgrup")))
+            Next
+        Next
         Formas.frmEM_Consulta.Show()
         Formas.frmEM_Consulta.tc1.SelectedTab = Formas.frmEM_Consulta.tp2
         Application.DoEvents()
