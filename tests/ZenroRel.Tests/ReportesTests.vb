@@ -239,11 +239,12 @@ Public Class ReportesTests
         Assert.Equal(600.0, CDbl(ds.Tables(0).Rows(0)("IVA_16_Importe")), 2)
     End Sub
 
-    ''' <summary>J39: a new line takes the nature of the account chosen and its final balance follows it; a second line for the same account and month is refused with its own message only.</summary>
+    ''' <summary>J39: a new line takes the nature of the account chosen and its final balance follows it; a second line for the same account and month is refused with its own message only; closing gives the year box back as it was (J90).</summary>
     <Fact>
     Public Sub J39_CapturaDeBalanza_NaturalezaDeLaCuentaElegida_YDuplicadoSoloConSuMensaje()
         Datos(False)
         AP_Empresa_Contab = False
+        Dim boEjercicio As Boolean = Formas.frmAP_Menu.cbEjercicio.Enabled
         Dim f As frmBal_Cons = Menu("tsmi_Bal_Cons", "frmBal_Cons")
         Dim sNaturaleza As String, sMensajes As String
         Try
@@ -264,6 +265,8 @@ Public Class ReportesTests
         Assert.Equal(4000.0, CDbl(ds.Tables("Balanza_Movimientos").Rows(0)("SaldoFin")), 2)
         Assert.Contains("ya ha sido asignada", sMensajes)
         Assert.DoesNotContain("Error #", sMensajes)
+        Assert.True(boEjercicio)
+        Assert.Equal(boEjercicio, Formas.frmAP_Menu.cbEjercicio.Enabled)
     End Sub
 
     <Fact>
