@@ -158,16 +158,24 @@ Public Class RegistroTests
     <Fact>
     Public Sub J88_CorreoASoporteConAdjunto()
         Dim log As New StringBuilder, p As Process = Correo(log), sAdjunto As String = Path.Combine(Path.GetTempPath(), "adjunto_soporte.txt")
-        Entorno.Preparar()
+        Entorno.AbrirEmpresaNueva()
+        Dim sEmpresa As String = AP_DBu_EMA
+        ' As on a fresh installation, the company copy's default folder (Respaldos\Contabilidad\) does not exist
+        Dim sResp As String = (AP_Ubicacion & "Respaldos\Contabilidad").Replace("\", "/")
+        If Directory.Exists(sResp) Then Directory.Delete(sResp, True)
         File.WriteAllText(sAdjunto, "archivo de prueba")
         Try
             Formas.frmAP_Menu.tsmi_AY_CorreoACE.PerformClick()
             Dim frm As frmUT_CorreoACE = Formas.frmUT_CorreoACE
             frm.txAsunto.Text = "Consulta de prueba" : frm.txMensaje.Text = "Hola soporte" : frm.txAdjunto1.Text = sAdjunto
+            ' Adjuntar la empresa actual: a copy of the company file goes along and the company is open again afterwards
+            GetType(Control).GetMethod("OnClick", NP).Invoke(frm.chkEM_Adjuntar, {EventArgs.Empty})
             Assert.Equal("", Mensajes(Sub() frm.cmdCorreo.PerformClick()))
             Threading.Thread.Sleep(500)
             Assert.Contains("Subject: Consulta de prueba", log.ToString())
             Assert.Contains("filename=adjunto_soporte.txt", log.ToString().Replace("""", ""))
+            Assert.Contains("filename=" & pfwPath_Archivo(sEmpresa, False) & "_", log.ToString().Replace("""", ""))
+            Assert.Equal(sEmpresa, AP_DBu_EMA)
             frm.Close()
         Finally
             p.Kill()
