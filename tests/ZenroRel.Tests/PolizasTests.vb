@@ -503,4 +503,18 @@ Public Class PolizasTests
         If Formas.frmPol_SdoIni.Visible Then Formas.frmPol_SdoIni.Close()
     End Sub
 
+    ''' <summary>J49 on a company made from the predefined chart: the withheld VAT comes from the chart's own 216.10 account.</summary>
+    <Fact>
+    Public Sub J49_DeterminacionIVA_ConElCatalogoPredefinido_TomaElIVARetenido()
+        Dim c = Empresa("IVR010101AAA")
+        pfrEM_Campo_Guardar("IdCta_CP_IVA_AP", Valor("SELECT IdCta FROM Catalogo_Cuentas WHERE (CodAgrup = '118.01')"))
+        pfrEM_Campo_Guardar("IdCta_CP_IVA_TP", Valor("SELECT IdCta FROM Catalogo_Cuentas WHERE (CodAgrup = '208.01')"))
+        Pol("DIA", AP_Ejercicio_Periodo, c("Gas"), CLng(Valor("SELECT IdCta FROM Catalogo_Cuentas WHERE (CodAgrup = '216.10')")), 160)
+        Dim f As frmIVA_Determina = ReportesTests.Menu("tsmi_IVA_Determina", "frmIVA_Determina")
+        Assert.True(f IsNot Nothing AndAlso f.Visible, ReportesTests.sUltimos)
+        Assert.Equal("IVA Retenido", f.grdDetermina.Rows(2).Cells("colDet_Concepto").Value)
+        Assert.Equal(-160.0, CDbl(f.grdDetermina.Rows(2).Cells("colDet_Importe").Value))
+        ReportesTests.Responder(Sub() f.Close())
+    End Sub
+
 End Class
