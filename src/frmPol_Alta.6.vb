@@ -68,13 +68,7 @@ Partial Public Class frmPol_Alta
             ' DropDown style lets the user type an account number or name instead of only picking
             ' one.
             obComb.DropDownStyle = ComboBoxStyle.DropDown
-            ' Mono leaves the text of the last edit in the reused combo: it starts from the cell's
-            ' own text, selected, so what is typed replaces it.
-            Dim boEn As Boolean = boEnProceso
-            boEnProceso = True
-            obComb.Text = "" & grdPoliza.CurrentCell.FormattedValue
-            obComb.SelectAll()
-            boEnProceso = boEn
+            subPol_CuentaEditor(obComb, grdPoliza.CurrentCell, boEnProceso, False)
 
             If obComb IsNot Nothing Then
                 ' The grid reuses its editing controls between cells. Removing each handler before

@@ -500,17 +500,7 @@ Err_Renamed:
 
             ' DropDown style lets the user type into the account combo.
             cbX.DropDownStyle = ComboBoxStyle.DropDown
-            ' Mono leaves the text of the last edit in the reused combo: it starts from the cell's
-            ' own text, selected, so what is typed replaces it.
-            Dim boEn As Boolean = boEnProceso
-            boEnProceso = True
-            cbX.Text = "" & grdPoliza.CurrentCell.FormattedValue
-            cbX.SelectAll()
-            ' Mono parses the text committed with the converter of the value the cell holds: an
-            ' id held as a number would make every account typed a data error, so it is held as
-            ' text while the cell is edited.
-            If grdPoliza.CurrentCell.Value IsNot Nothing Then grdPoliza.CurrentCell.Value = grdPoliza.CurrentCell.Value.ToString
-            boEnProceso = boEn
+            subPol_CuentaEditor(cbX, grdPoliza.CurrentCell, boEnProceso, True)
             If cbX IsNot Nothing Then
                 ' DataGridView reuses its editing controls. Removing before adding keeps each
                 ' handler attached once, however many times editing starts.

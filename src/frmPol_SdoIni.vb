@@ -618,17 +618,7 @@ L2:
             Dim cb As ComboBox = TryCast(e.Control, ComboBox)
             ' DropDown lets the user type into the account combo instead of only choosing from it.
             cb.DropDownStyle = ComboBoxStyle.DropDown
-            ' Mono leaves the text of the last edit in the reused combo: it starts from the cell's
-            ' own text, selected, so what is typed replaces it.
-            Dim boEn As Boolean = boEnProceso
-            boEnProceso = True
-            cb.Text = "" & grdPoliza.CurrentCell.FormattedValue
-            cb.SelectAll()
-            ' Mono parses the text committed with the converter of the value the cell holds: an
-            ' id held as a number would make every account typed a data error, so it is held as
-            ' text while the cell is edited.
-            If grdPoliza.CurrentCell.Value IsNot Nothing Then grdPoliza.CurrentCell.Value = grdPoliza.CurrentCell.Value.ToString
-            boEnProceso = boEn
+            subPol_CuentaEditor(cb, grdPoliza.CurrentCell, boEnProceso, True)
             If Not cb Is Nothing Then
                 RemoveHandler cb.SelectedIndexChanged, AddressOf grd_cb_SelectedIndexChanged
                 AddHandler cb.SelectedIndexChanged, AddressOf grd_cb_SelectedIndexChanged

@@ -288,4 +288,21 @@ Partial Module modEMA
         e.Value = dr(If(e.ColumnIndex = colNum.Index, colNum, colNom).DisplayMember)
         e.FormattingApplied = True
     End Sub
+
+    ''' <summary>
+    ''' Starts an account edit in the grid's reused combo (the pólizas forms' EditingControlShowing).
+    ''' Mono leaves the text of the last edit in the combo: it starts from the cell's own text,
+    ''' selected, so what is typed replaces it, with the form's boEnProceso set meanwhile. With
+    ''' boIdComoTexto the id the cell holds is held as text while the cell is edited: Mono parses the
+    ''' committed text with the converter of the value the cell holds, and an id held as a number
+    ''' would make every account typed a data error.
+    ''' </summary>
+    Friend Sub subPol_CuentaEditor(cb As ComboBox, celda As DataGridViewCell, ByRef boEnProceso As Boolean, boIdComoTexto As Boolean)
+        Dim boEn As Boolean = boEnProceso
+        boEnProceso = True
+        cb.Text = "" & celda.FormattedValue
+        cb.SelectAll()
+        If boIdComoTexto AndAlso celda.Value IsNot Nothing Then celda.Value = celda.Value.ToString
+        boEnProceso = boEn
+    End Sub
 End Module
