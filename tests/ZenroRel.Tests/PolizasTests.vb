@@ -203,19 +203,13 @@ Public Class PolizasTests
         Assert.Equal(3, CInt(Valor("SELECT Count(*) FROM Poliza_Movimiento WHERE (IdPoliza = " & p2.IdPoliza & ")")))
     End Sub
 
-    <Fact>
-    Public Sub J35_J36_PolizaDeCierreSaldaLasCuentasDeResultadosYPasaSaldos()
-        Dim c = Empresa("CIE010101AAA")
-        ' The previous year, so that J36 can carry its balances to this one
-        Assert.False(pfrEM_CambiaEjercicio(Today.Year - 1, True))
-        Pol("ING", 6, c("Act"), c("Ing"), 5000)
-        Pol("EGR", 7, c("Gas"), c("Act"), 1200)
+    ''' <summary>J35 from frmPol_Cierre_Ini (result to the U/Cap accounts); frmPol_Cierre opens modally with the closing póliza built: it is saved, then alGuardada runs once on the saved screen.</summary>
+    Private Shared Sub GuardarCierre(c As Dictionary(Of String, Long), alGuardada As Action)
         pfrEM_Config_Guardar("CIE_PSaldo", "NInc")
         Formas.frmPol_Cierre_Ini.Show()
         Formas.frmPol_Cierre_Ini.chkMostarTodasCtas.Checked = True
         Formas.frmPol_Cierre_Ini.cbCC_Num_Util.SelectedValue = CInt(c("U"))
         Formas.frmPol_Cierre_Ini.cbCC_Num_Perd.SelectedValue = CInt(c("Cap"))
-        ' frmPol_Cierre opens modally with the closing póliza built: save it, then close it
         Dim bEn As Boolean = False
         Responder(DialogResult.Yes, Function()
                                         Formas.frmPol_Cierre_Ini.cmdGuardar.PerformClick()
@@ -224,9 +218,24 @@ Public Class PolizasTests
                   Sub()
                       If bEn OrElse Not Application.OpenForms.OfType(Of frmPol_Cierre).Any(Function(f) f.Visible) Then Exit Sub
                       bEn = True
-                      If Formas.frmPol_Cierre.cmdGuardar.Visible Then Formas.frmPol_Cierre.cmdGuardar.PerformClick() Else Formas.frmPol_Cierre.Close()
-                      bEn = False
+                      If Formas.frmPol_Cierre.cmdGuardar.Visible Then
+                          Formas.frmPol_Cierre.cmdGuardar.PerformClick()
+                          bEn = False
+                      Else
+                          alGuardada()
+                      End If
                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J35_J36_PolizaDeCierreSaldaLasCuentasDeResultadosYPasaSaldos()
+        Dim c = Empresa("CIE010101AAA")
+        ' The previous year, so that J36 can carry its balances to this one
+        Assert.False(pfrEM_CambiaEjercicio(Today.Year - 1, True))
+        Pol("ING", 6, c("Act"), c("Ing"), 5000)
+        Pol("EGR", 7, c("Gas"), c("Act"), 1200)
+        ' frmPol_Cierre opens modally with the closing póliza built: save it, then close it
+        GuardarCierre(c, Sub() Formas.frmPol_Cierre.Close())
         Assert.True(AP_Cierre_Ejercicio)
         Dim sSuma As String = "SELECT Sum(Debe) - Sum(Haber) FROM Poliza_Movimiento WHERE (IdPoliza > 0 AND IdCta = "
         Assert.Equal(0.0, CDbl(Valor(sSuma & c("Ing") & ")")), 2)
@@ -476,28 +485,9 @@ Public Class PolizasTests
         Dim c = Empresa("CIS010101AAA")
         Assert.False(pfrEM_CambiaEjercicio(Today.Year - 1, True))
         Pol("ING", 6, c("Act"), c("Ing"), 5000)
-        pfrEM_Config_Guardar("CIE_PSaldo", "NInc")
-        Formas.frmPol_Cierre_Ini.Show()
-        Formas.frmPol_Cierre_Ini.chkMostarTodasCtas.Checked = True
-        Formas.frmPol_Cierre_Ini.cbCC_Num_Util.SelectedValue = CInt(c("U"))
-        Formas.frmPol_Cierre_Ini.cbCC_Num_Perd.SelectedValue = CInt(c("Cap"))
         ' The closing póliza is saved, then its balances passed from the same closing screen (from
         ' the message loop, so that the timer goes on answering the questions)
-        Dim bEn As Boolean = False
-        Responder(DialogResult.Yes, Function()
-                                        Formas.frmPol_Cierre_Ini.cmdGuardar.PerformClick()
-                                        Return True
-                                    End Function,
-                  Sub()
-                      If bEn OrElse Not Application.OpenForms.OfType(Of frmPol_Cierre).Any(Function(f) f.Visible) Then Exit Sub
-                      bEn = True
-                      If Formas.frmPol_Cierre.cmdGuardar.Visible Then
-                          Formas.frmPol_Cierre.cmdGuardar.PerformClick()
-                          bEn = False
-                      Else
-                          Formas.frmPol_Cierre.BeginInvoke(New Action(Sub() Formas.frmPol_Cierre.cmdPol_Exporta.PerformClick()))
-                      End If
-                  End Sub)
+        GuardarCierre(c, Sub() Formas.frmPol_Cierre.BeginInvoke(New Action(Sub() Formas.frmPol_Cierre.cmdPol_Exporta.PerformClick())))
         Assert.Equal(Today.Year, AP_Ejercicio)
         Assert.Equal(5000.0, CDbl(Valor("SELECT Sum(Debe) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'INI')")), 2)
         If Formas.frmPol_SdoIni.Visible Then Formas.frmPol_SdoIni.Close()
