@@ -20,7 +20,17 @@ Partial Public Module modDef
     Public AP_DBu_EMA As String = ""                ' Archivo del ejercicio abierto
     Public AP_DBus_EMA As String = ""               ' Archivo de la empresa (SEM)
     Public AP_DBuc_EMA As String = ""               ' Archivo de CFDIs
-    Public AP_Empresa_Contab As Boolean
+    ' The trial balance comes from the pólizas (frmBal_Balanza) unless the year holds only a
+    ' captured or imported trial balance and no póliza (frmBal_Cons). It is asked when the menu is
+    ' used, so an import or a new póliza counts at once.
+    Public ReadOnly Property AP_Empresa_Contab As Boolean
+        Get
+            Dim dsContab As New DataSet
+            Call New OleDb.OleDbDataAdapter("SELECT Count(*) FROM Poliza", cnnEMA).Fill(dsContab, "Pol")
+            Call New OleDb.OleDbDataAdapter("SELECT Count(*) FROM Balanza_Movimientos", cnnEMA).Fill(dsContab, "Bal")
+            Return dsContab.Tables("Pol").Rows(0)(0) > 0 OrElse dsContab.Tables("Bal").Rows(0)(0) = 0
+        End Get
+    End Property
     Public AP_CC_Config As Boolean                  ' Catálogo de cuentas configurado
 
     ' ---- Formato del catálogo de cuentas

@@ -269,12 +269,6 @@ Partial Module modEMA
         ' These values are stored only after every check has passed.
         modDef.AP_DBg_EMA = sGUID
         modDef.AP_DBu_EMA = sArchivo
-        ' The trial balance comes from the pólizas (frmBal_Balanza) unless the year holds only a
-        ' captured or imported trial balance and no póliza (frmBal_Cons).
-        Dim dsContab As New DataSet
-        Call New OleDb.OleDbDataAdapter("SELECT Count(*) FROM Poliza", cnnEMA).Fill(dsContab, "Pol")
-        Call New OleDb.OleDbDataAdapter("SELECT Count(*) FROM Balanza_Movimientos", cnnEMA).Fill(dsContab, "Bal")
-        modDef.AP_Empresa_Contab = dsContab.Tables("Pol").Rows(0)(0) > 0 OrElse dsContab.Tables("Bal").Rows(0)(0) = 0
 
         sCBEstado = pfrEM_Config("VerCodAgrp")
         If sCBEstado = "" OrElse Not IsNumeric(sCBEstado) Then

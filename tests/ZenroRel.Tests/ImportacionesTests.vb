@@ -62,7 +62,7 @@ Public Class ImportacionesTests
 
     <Fact>
     Public Sub J56_J39_BalanzaDeTexto_YSuCaptura()
-        Dim sRFC As String = ReportesTests.Datos(False)
+        ReportesTests.Datos(False)
         Dim sFecha As String = DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 1).ToString("dd/MM/yyyy")
         Dim aCtas() As String = {}, fPeriodo As Date
         Assert.False(pfrIMP_TXT_Balanza(Archivo("Balanza de comprobacion," & sFecha, "102-01-000,Bancos,0,500,0,500", "301-01-000,Capital,0,0,500,-500"), aCtas, ",", fPeriodo))
@@ -72,15 +72,16 @@ Public Class ImportacionesTests
                                     Formas.frmIMP_Bal_Datos.Show()
                                     Formas.frmIMP_Bal_Datos.cmdImportar.PerformClick()
                                 End Sub)
-        ' J39: a year with a trial balance and no póliza opens the capture form
-        Dim sArchivo As String = AP_DBus_EMA
-        Assert.False(pfrEMA_Cerrar(True, "-"))
-        Assert.False(pfrSEM_Abrir(sArchivo, "", "", AP_Ejercicio, sRFC, False, False, False, "", "", "", False, 0, 0, 0))
-        Assert.False(AP_Empresa_Contab)
-        AP_CC_Config = True
-        Dim f As Form = ReportesTests.Menu("tsmi_Bal_Cons", "frmBal_Cons")
+        ' J39 straight after the import: a year with a trial balance and no póliza opens the capture
+        ' form on the imported figures, and leaving it keeps them
+        Dim f As frmBal_Cons = ReportesTests.Menu("tsmi_Bal_Cons", "frmBal_Cons")
         Assert.True(f IsNot Nothing, ReportesTests.sUltimos)
-        ReportesTests.Responder(Sub() f.Close())
+        Dim sCuenta As String = f.txCC_Num.Text, sSaldo As String = f.txSdoFinal.Text
+        ReportesTests.Responder(Sub() f.cmdSalir.PerformClick())
+        Assert.Equal("102-01-000 $  500.00", sCuenta & " " & sSaldo)
+        Dim ad As Object = Nothing, ds As DataSet = Nothing
+        Assert.False(pfrBal_Mov_DataSet(ad, ds, "SELECT * FROM Balanza_Movimientos WHERE (IdCta = " & ReportesTests.Cta("102-01-000") & ")"))
+        Assert.Equal(500.0, CDbl(ds.Tables("Balanza_Movimientos").Rows(0)("SaldoFin")), 2)
     End Sub
 
     ''' <summary>The same two pólizas (number 7, a 100.00 charge to Bancos against Capital) in each format.</summary>

@@ -243,11 +243,13 @@ Public Class ReportesTests
     <Fact>
     Public Sub J39_CapturaDeBalanza_NaturalezaDeLaCuentaElegida_YDuplicadoSoloConSuMensaje()
         Datos(False)
-        AP_Empresa_Contab = False
+        ' A year with a trial balance row and no póliza
+        Activator.CreateInstance(cnnEMA.GetType().Assembly.GetType("System.Data.OleDb.OleDbCommand"), "INSERT INTO Balanza_Movimientos (IdBalanza, IdCta, SaldoIni, Debe, Haber, SaldoFin) VALUES (" & pfrBal_Verif(DateSerial(AP_Ejercicio, 1, 1), 0) & ", " & Cta("102-01-000") & ", 0, 0, 0, 0)", cnnEMA).ExecuteNonQuery()
         Dim boEjercicio As Boolean = Formas.frmAP_Menu.cbEjercicio.Enabled
         Dim f As frmBal_Cons = Menu("tsmi_Bal_Cons", "frmBal_Cons")
         Dim sNaturaleza As String, sMensajes As String
         Try
+            f.cmdNuevo.PerformClick()
             f.txHaber.Text = "$ 4,000.00"
             f.cbCC_Num.SelectedIndex = f.cbCC_Num.FindStringExact("201-01-000")
             sNaturaleza = f.txAcredora.Text
