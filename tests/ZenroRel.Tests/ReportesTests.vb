@@ -239,12 +239,33 @@ Public Class ReportesTests
         Assert.Equal(600.0, CDbl(ds.Tables(0).Rows(0)("IVA_16_Importe")), 2)
     End Sub
 
+    ''' <summary>A year with a trial balance row for the account and no póliza.</summary>
+    Private Shared Sub RenglonDeBalanza(lIdCta As Long)
+        Dim cmd As Object = Activator.CreateInstance(cnnEMA.GetType().Assembly.GetType("System.Data.OleDb.OleDbCommand"), "INSERT INTO Balanza_Movimientos (IdBalanza, IdCta, SaldoIni, Debe, Haber, SaldoFin) VALUES (?, ?, 0, 0, 0, 0)", cnnEMA)
+        cmd.Parameters.AddWithValue("IdBalanza", pfrBal_Verif(DateSerial(AP_Ejercicio, 1, 1), 0))
+        cmd.Parameters.AddWithValue("IdCta", lIdCta)
+        cmd.ExecuteNonQuery()
+    End Sub
+
+    ''' <summary>J39 on trial balance rows that list nothing (their account is gone): the form opens on a new line, and Deshacer closes it and gives the year box back.</summary>
+    <Fact>
+    Public Sub J39_SinRenglonesQueListar_DeshacerCierra()
+        Datos(False)
+        RenglonDeBalanza(0)
+        Dim f As frmBal_Cons = Menu("tsmi_Bal_Cons", "frmBal_Cons")
+        Assert.True(f IsNot Nothing, sUltimos)
+        Dim sMensajes As String = Responder(Sub() f.cmdDeshacer.PerformClick())
+        Dim boAbierta As Boolean = Application.OpenForms.Cast(Of Form)().Contains(f)
+        If boAbierta Then Responder(Sub() f.Close())
+        Assert.False(boAbierta, sMensajes)
+        Assert.True(Formas.frmAP_Menu.cbEjercicio.Enabled)
+    End Sub
+
     ''' <summary>J39: a new line takes the nature of the account chosen and its final balance follows it; a second line for the same account and month is refused with its own message only; closing gives the year box back as it was (J90).</summary>
     <Fact>
     Public Sub J39_CapturaDeBalanza_NaturalezaDeLaCuentaElegida_YDuplicadoSoloConSuMensaje()
         Datos(False)
-        ' A year with a trial balance row and no póliza
-        Activator.CreateInstance(cnnEMA.GetType().Assembly.GetType("System.Data.OleDb.OleDbCommand"), "INSERT INTO Balanza_Movimientos (IdBalanza, IdCta, SaldoIni, Debe, Haber, SaldoFin) VALUES (" & pfrBal_Verif(DateSerial(AP_Ejercicio, 1, 1), 0) & ", " & Cta("102-01-000") & ", 0, 0, 0, 0)", cnnEMA).ExecuteNonQuery()
+        RenglonDeBalanza(Cta("102-01-000"))
         Dim boEjercicio As Boolean = Formas.frmAP_Menu.cbEjercicio.Enabled
         Dim f As frmBal_Cons = Menu("tsmi_Bal_Cons", "frmBal_Cons")
         Dim sNaturaleza As String, sMensajes As String
