@@ -135,11 +135,11 @@ Public Class frmBal_Cons
         End If
 
         ' Cancelling a new entry shows the last stored row. With no stored rows the form closes,
-        ' since there is nothing to list; SalirSinGrabar keeps the empty period box's check from
+        ' since there is nothing to list; boEnProceso keeps the empty period box's check from
         ' stopping that close.
         If iEstado = eTabla.Nuevo Then
             If dsEMA_Bal.Tables("Balanza_Datos").Rows.Count < 1 Then
-                iEstado = eTabla.SalirSinGrabar
+                iEstado = eTabla.Listar : boEnProceso = True
                 Me.Close()
                 Exit Sub
             Else

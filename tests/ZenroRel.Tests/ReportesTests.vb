@@ -247,7 +247,7 @@ Public Class ReportesTests
         cmd.ExecuteNonQuery()
     End Sub
 
-    ''' <summary>J39 on trial balance rows that list nothing (their account is gone): the form opens on a new line, and Deshacer closes it and gives the year box back.</summary>
+    ''' <summary>J39 on trial balance rows that list nothing (their account is gone): the form opens on a new line, and Deshacer closes it alone (the company stays open) and gives the year box back.</summary>
     <Fact>
     Public Sub J39_SinRenglonesQueListar_DeshacerCierra()
         Datos(False)
@@ -259,6 +259,7 @@ Public Class ReportesTests
         If boAbierta Then Responder(Sub() f.Close())
         Assert.False(boAbierta, sMensajes)
         Assert.True(Formas.frmAP_Menu.cbEjercicio.Enabled)
+        Assert.NotEqual("", AP_DBg_EMA)
     End Sub
 
     ''' <summary>J39: a new line takes the nature of the account chosen and its final balance follows it; a second line for the same account and month is refused with its own message only; closing gives the year box back as it was (J90).</summary>
