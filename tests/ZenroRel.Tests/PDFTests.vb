@@ -34,7 +34,7 @@ Public Class PDFTests
     End Function
 
     ''' <summary>The program's OleDb stand-in types (naming them here would be ambiguous with System.Data's).</summary>
-    Private Shared Function Jet(sTipo As String, sSQL As String) As Object
+    Friend Shared Function Jet(sTipo As String, sSQL As String) As Object
         Return Activator.CreateInstance(cnnEMA.GetType().Assembly.GetType("System.Data.OleDb." & sTipo), sSQL, cnnEMA)
     End Function
 

@@ -241,7 +241,7 @@ Public Class ReportesTests
 
     ''' <summary>A year with a trial balance row for the account and no póliza.</summary>
     Private Shared Sub RenglonDeBalanza(lIdCta As Long)
-        Dim cmd As Object = Activator.CreateInstance(cnnEMA.GetType().Assembly.GetType("System.Data.OleDb.OleDbCommand"), "INSERT INTO Balanza_Movimientos (IdBalanza, IdCta, SaldoIni, Debe, Haber, SaldoFin) VALUES (?, ?, 0, 0, 0, 0)", cnnEMA)
+        Dim cmd As Object = PDFTests.Jet("OleDbCommand", "INSERT INTO Balanza_Movimientos (IdBalanza, IdCta, SaldoIni, Debe, Haber, SaldoFin) VALUES (?, ?, 0, 0, 0, 0)")
         cmd.Parameters.AddWithValue("IdBalanza", pfrBal_Verif(DateSerial(AP_Ejercicio, 1, 1), 0))
         cmd.Parameters.AddWithValue("IdCta", lIdCta)
         cmd.ExecuteNonQuery()
