@@ -306,6 +306,7 @@ Partial Public Class frmAP_Menu
 
         End If
 L1:     If Err.Number <> 0 Then wsMsg = wsMsg & vbNewLine & "Error # " & Err.Number & "; " & Err.Description
+        Me.Enabled = True
         MsgBox(wsMsg, MsgBoxStyle.Information, "ZenroRel")
         Dim wbResult As Boolean = False
         Exit Sub
@@ -532,14 +533,11 @@ L1:     If Err.Number <> 0 Then wsMsg = wsMsg & vbNewLine & "Error # " & Err.Num
     End Sub
     Private Sub lbActualiza_Click(sender As System.Object, e As System.EventArgs) Handles lbActualiza.Click
 
-        Dim LinkLabel1 As New LinkLabel
-        LinkLabel1.LinkVisited = True
-
         Dim wsURL As String = "http://www.producto.example/zenrorel.html"
         ' The wait cursor covers the time Process.Start takes to launch the browser.
-        Me.Cursor = Cursors.WaitCursor : LinkLabel1.Cursor = Cursors.WaitCursor
+        Me.Cursor = Cursors.WaitCursor : lbActualiza.Cursor = Cursors.WaitCursor
         pfw_Archivo_Abrir(wsURL)
-        Me.Cursor = Cursors.Default : LinkLabel1.Cursor = Cursors.Default
+        Me.Cursor = Cursors.Default : lbActualiza.Cursor = Cursors.Default
 
     End Sub
 #End Region
