@@ -88,6 +88,7 @@ L_Err:
 
         RegKeyHKLM_N = Registry.LocalMachine.OpenSubKey("SOFTWARE\DalraVia\ZenroRel_2026", True)
         RegKeyHKLM_O = Registry.LocalMachine.OpenSubKey("SOFTWARE\DalraVia\ZenroRel_100", False)
+        Try
 
         ' Without the older key there is nothing to copy, so True is returned.
         If RegKeyHKLM_O Is Nothing Then
@@ -139,7 +140,7 @@ L_Err:
                                        "", _
                                        RegKeyHKLM_O.GetValue(L_Choose))
 
-            RegKeyHKLM_N.SetValue(L_Choose, L_Valor)
+            If L_Valor IsNot Nothing Then RegKeyHKLM_N.SetValue(L_Choose, L_Valor)
         Next
 
         RegKeyHKLM_N.SetValue("Ubicacion", L_Ubicacion)
@@ -152,6 +153,10 @@ L_Err:
 
         ' True means the copied location is empty.
         Return String.IsNullOrEmpty(AP_Ubicacion)
+        Finally
+            If RegKeyHKLM_N IsNot Nothing Then RegKeyHKLM_N.Close()
+            If RegKeyHKLM_O IsNot Nothing Then RegKeyHKLM_O.Close()
+        End Try
     End Function
 
     Private Sub subAppCreaAccesoDirecto()
