@@ -11,6 +11,7 @@ Public Class frmBal_Balanza
     Private iMostrar As Integer = 3
     '
     Private boPendiente As Boolean = False
+    Private fntNegrita As Font
     '
     Private aDatosMostrar() As String
     '
@@ -20,9 +21,9 @@ Public Class frmBal_Balanza
     Private Sub cb_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbMostrar.GotFocus, cbPeriodo.GotFocus
         '
         If boPendiente Then
-            ' This path passes True, so a deferred reload here also rebuilds the option lists and
-            ' re-reads the saved settings.
-            Call subCargarDatos(True)
+            ' This path passes False, so a deferred reload here keeps the current option lists and
+            ' selections.
+            Call subCargarDatos(False)
         End If
         '
         Dim new_cb As ComboBox = CType(sender, ComboBox)
@@ -346,21 +347,22 @@ Public Class frmBal_Balanza
     Private Sub grdBal_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles grdBal.CellFormatting
         '
         If grdBal.DataSource Is Nothing Then Exit Sub
+        If fntNegrita Is Nothing Then fntNegrita = New Font(grdBal.Font, FontStyle.Bold)
         '
         If grdBal.Rows(e.RowIndex).Cells("TipoCta").Value = "-1" Then
             If e.ColumnIndex = grdBal.Columns("NomCta").Index Or e.ColumnIndex = grdBal.Columns("SdoIni_Deudor").Index Or e.ColumnIndex = grdBal.Columns("SdoIni_Acreed").Index Or e.ColumnIndex = grdBal.Columns("Debe").Index Or e.ColumnIndex = grdBal.Columns("Haber").Index Or e.ColumnIndex = grdBal.Columns("SdoFin_Deudor").Index Or e.ColumnIndex = grdBal.Columns("SdoFin_Acreed").Index Then
-                e.CellStyle.Font = New Font(grdBal.Font, FontStyle.Bold)
+                e.CellStyle.Font = fntNegrita
                 e.CellStyle.BackColor = Color.Cyan
                 If e.ColumnIndex = grdBal.Columns("NomCta").Index Then e.CellStyle.Alignment = DataGridViewContentAlignment.BottomRight
                 '
             End If
         ElseIf grdBal.Rows(e.RowIndex).Cells("TipoCta").Value = "0" Then
-            e.CellStyle.Font = New Font(grdBal.Font, FontStyle.Bold)
+            e.CellStyle.Font = fntNegrita
             '
         Else
             If e.ColumnIndex = grdBal.Columns("NomCta").Index Then
                 If grdBal.Rows(e.RowIndex).Cells("TipoCta").Value = 0 Or grdBal.Rows(e.RowIndex).Cells("TipoCta").Value = 1 Then
-                    e.CellStyle.Font = New Font(grdBal.Font, FontStyle.Bold)
+                    e.CellStyle.Font = fntNegrita
                     '
                 End If
             End If
@@ -636,12 +638,14 @@ Public Class frmBal_Balanza
             MsgBox("No se puede localizar la Balanza para el período: " &
                        modACE_Comun.pffFecha(dtPeriodo.Value, "FMA", True), vbInformation, Me.Text)
             '
+            grdBal.Visible = True
+            boEnProceso = False
             Return True
         End If
         '
         ' Cargar Balanza de Comprobación
         '
-        If pfrBal_Generar(iPeriodo, IdBalanza) Then Return True
+        If pfrBal_Generar(iPeriodo, IdBalanza) Then grdBal.Visible = True : boEnProceso = False : Return True
         '
         Call pfrEF_GeneraMovPeriodo(iPeriodo)
 
@@ -653,7 +657,7 @@ Public Class frmBal_Balanza
             Dim iPerSig As Integer
             For iPerSig = 1 To iPer - 1
                 IdBalanza = pfrBal_Verif(New Date(AP_Ejercicio, iPeriodo + iPerSig, 1), iPeriodo + iPerSig)
-                If pfrBal_Generar(iPeriodo + iPerSig, IdBalanza) Then Return True
+                If pfrBal_Generar(iPeriodo + iPerSig, IdBalanza) Then grdBal.Visible = True : boEnProceso = False : Return True
                 Call pfrEF_GeneraMovPeriodo(iPeriodo + iPerSig)
             Next
         End If
@@ -683,9 +687,9 @@ Public Class frmBal_Balanza
         End If
         '
         If iMostrar = 0 And chkOrdSubCta.Checked Then
-            If pfrEF_Balanza_OrdSubCta(aBal, iPeriodo, sCriterio, iCantCtas, iPer) Then Return True
+            If pfrEF_Balanza_OrdSubCta(aBal, iPeriodo, sCriterio, iCantCtas, iPer) Then grdBal.Visible = True : boEnProceso = False : Return True
         Else
-            If pfrEF_Balanza(aBal, iPeriodo, iNiv, sCriterio, iCantCtas, bo_Opcion, iPer) Then Return True
+            If pfrEF_Balanza(aBal, iPeriodo, iNiv, sCriterio, iCantCtas, bo_Opcion, iPer) Then grdBal.Visible = True : boEnProceso = False : Return True
         End If
         grdBal.DataSource = aBal
         ' Empty cells also display as "-", which matches the near-zero amounts.
@@ -785,6 +789,8 @@ Mal_Cont1:
                "Error # " & Err.Number & "; " & Err.Description,
                    vbCritical,
                    Me.Text)
+        grdBal.Visible = True
+        boEnProceso = False
         Return True
         Exit Function
         '
