@@ -33,7 +33,7 @@ Public Class frmBal_XML
     ''' <remarks></remarks>
     Private Sub cb_GotFocus(sender As Object, e As EventArgs) Handles cbMostrar.GotFocus, cbPeriodo.GotFocus
         If boPendiente Then
-            subCargarDatos(True)
+            subCargarDatos(False)
         End If
         Dim cb As ComboBox = CType(sender, ComboBox)
         Dim Lbl As Label
@@ -231,6 +231,7 @@ Public Class frmBal_XML
     ''' <remarks></remarks>
     Private Sub cmdXML_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdXML.Click
         Dim sProceso As String = "Datos iniciales" 'Texto del proceso que se está ejecutando para mostrar en caso de error
+        Dim sFile_Key As String = ""
         Try
             If txEM_RFC.Text = "" Then
                 MsgBox("Para poder generar el archivo XML de la Balanza de comprobación es necesario que se capture el RFC de la empresa", MsgBoxStyle.Information, Me.Text)
@@ -257,7 +258,7 @@ Public Class frmBal_XML
                 End If
             End If
             ' Verificar si el timbrado del catálogo de cuentas está activado y obtener los datos del certificado
-            Dim sCSD_NumSerie As String = "", sCSD_NumCertificado As String = "", sCSD_NumParamDig As String = "", sFile_Key As String = ""
+            Dim sCSD_NumSerie As String = "", sCSD_NumCertificado As String = "", sCSD_NumParamDig As String = ""
             If chkTimbradoCont.Checked And AP_TimbradoContabilidad Then
                 ' A True return stops generation. The four certificate strings are only filled
                 ' when stamping is ticked and allowed.
@@ -280,6 +281,7 @@ Public Class frmBal_XML
                     If IsDBNull(grdXML.Rows(i1).Cells("CodAgrup").Value) Then
                         sProceso = "La cuenta """ & grdXML.Rows(i1).Cells("NumCta").Value & "; " & grdXML.Rows(i1).Cells("NomCta").Value & """" & " No tiene asignada una Código Agrupador del SAT y no puede ser exportada"
                         MsgBox(sProceso, MsgBoxStyle.Critical, Me.Text)
+                        pfCSD_BorrarTemp(sFile_Key)
                         Exit Sub
                     End If
                     sRenglon = grdXML.Rows(i1).Cells("CodAgrup").Value
@@ -317,6 +319,7 @@ Public Class frmBal_XML
             Next i1
             If iCtas < 1 Then
                 MsgBox("No se ha seleccionado ningún registro para poder generar el archivo XML", MsgBoxStyle.Critical, Me.Text)
+                pfCSD_BorrarTemp(sFile_Key)
                 Exit Sub
             End If
             ReDim Preserve aCtas(iCtas - 1)
@@ -341,6 +344,7 @@ Public Class frmBal_XML
             pfaUbic("Ubic_XMLBalanza", sDirSav, False)
             dlg.InitialDirectory = sDirSav ' Directorio predeterminado = la última ubicación guardada
             If dlg.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                pfCSD_BorrarTemp(sFile_Key)
                 Exit Sub
             End If
             sPer = dlg.FileName ' Datos del nombre y ubicación del archivo seleccionado
@@ -348,6 +352,12 @@ Public Class frmBal_XML
                 pfw_Archivo_Eliminar(sPer)
                 If My.Computer.FileSystem.FileExists(sPer) Then
                     If MsgBox("El archivo ya existe, debe de eliminar el archivo existente antes de crear un nuevo XML" & vbCrLf & "¿ Desea eliminar el archivo actual ?", MsgBoxStyle.Critical + MsgBoxStyle.YesNo, Me.Text) = MsgBoxResult.No Then
+                        pfCSD_BorrarTemp(sFile_Key)
+                        Exit Sub
+                    End If
+                    pfw_Archivo_Eliminar(sPer)
+                    If My.Computer.FileSystem.FileExists(sPer) Then
+                        pfCSD_BorrarTemp(sFile_Key)
                         Exit Sub
                     End If
                 End If
@@ -369,6 +379,7 @@ Public Class frmBal_XML
             Exit Sub
         Catch ex As Exception
             MsgBox("Error al generar el archvo XML de la Balanza de comprobación" & vbCrLf & sProceso & vbCrLf & ex.Message, MsgBoxStyle.Critical, Me.Text)
+            pfCSD_BorrarTemp(sFile_Key)
         End Try
     End Sub
     Private Sub dtPeriodo_GotFocus(sender As Object, e As EventArgs) Handles dtPeriodo.GotFocus, dtFechaModBal.GotFocus
@@ -419,7 +430,7 @@ Public Class frmBal_XML
     End Sub
     Private Sub frm_Load(sender As Object, e As EventArgs) Handles Me.Load
         boCerrarForm = False
-        ' Stays True when the first load fails, and the form then closes from VisibleChanged.
+        ' Set while the first load runs. When it fails, the form closes from VisibleChanged.
         boEnProceso = True
         chkTimbradoCont.Checked = AP_TimbradoContabilidad
         chkTimbradoCont.Visible = AP_TimbradoContabilidad
@@ -500,7 +511,7 @@ Public Class frmBal_XML
     ''' <summary>
     ''' Returns True whenever the load stops (no balance found, a helper returned True or a runtime
     ''' error) and False only after the grid is filled. Every True return after boEnProceso is set
-    ''' leaves it True, which keeps the combo and date handlers idle.
+    ''' clears it again, so the combo and date handlers stay active.
     ''' </summary>
     Private Function subCargarDatos(boInicio As Boolean) As Boolean
         On Error GoTo subError
@@ -549,7 +560,7 @@ Public Class frmBal_XML
                 dtPeriodo.Value = dt1
             Else
                 If Now.Year = iEject Then
-                    dtPeriodo.Value = DateSerial(iEject, Now.Month - 1, 1)
+                    dtPeriodo.Value = dt1
                 Else
                     If Now.Year > iEject Then
                         dtPeriodo.Value = DateSerial(iEject, IIf(iEject > 2014, 1, 7), 1)
@@ -565,6 +576,7 @@ Public Class frmBal_XML
 
             Dim iCC_Ini As Integer = 1, iCC_Fin As Integer = 3
             If pfrCC_Niveles(iCC_Ini, iCC_Fin) Then
+                boEnProceso = False
                 Return True
             End If
 
@@ -669,9 +681,11 @@ Public Class frmBal_XML
         If IdBalanza = 0 Then
 
             MsgBox("No se puede localizar la Balanza para el período: " & pffFecha(dtPeriodo.Value, "FMA", True), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Me.Text)
+            boEnProceso = False
             Return True
         End If
         If pfrBal_Generar(iPeriodo, IdBalanza) Then
+            boEnProceso = False
             Return True
         End If
         pfrEF_GeneraMovPeriodo(iPeriodo)
@@ -694,10 +708,12 @@ Public Class frmBal_XML
 
         If boBalanza_Cero = False Then
             If pfrEF_XML_Balanza(cn, iPeriodo, iMostrar_Neg, sMostrar, iCantCtas) Then
+                boEnProceso = False
                 Return True
             End If
         Else
             If pfrEF_XML_Balanza_Ceros(cn, iPeriodo, iMostrar_Neg, sMostrar, iCantCtas) Then
+                boEnProceso = False
                 Return True
             End If
         End If
@@ -780,6 +796,7 @@ Public Class frmBal_XML
         Return False
 subError:
         MsgBox("Error al cargar los datos de la Balanza de comprobación" & vbCrLf & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
+        boEnProceso = False
         Return True
     End Function
     Private Sub subVerificarEstado()
