@@ -265,7 +265,7 @@ Partial Public Class frmCC_Consulta
         If iEstado > 0 Then
             ' Asks for confirmation only while editing (state above 0). Answering No cancels the
             ' close.
-            If MsgBox("No se han guardado las modificaciones realizadas a la pantalla de Catálogo de Cuentas" & vbNewLine & "¿ Desea salir sin guardar las modificaciones realizadas ?", vbYesNo Or vbCritical Or vbQuestion, Me.Text) <> vbYes Then
+            If MsgBox("No se han guardado las modificaciones realizadas a la pantalla de Catálogo de Cuentas" & vbNewLine & "¿ Desea salir sin guardar las modificaciones realizadas ?", vbYesNo Or vbQuestion, Me.Text) <> vbYes Then
                 e.Cancel = True
                 Exit Sub
             End If
@@ -553,7 +553,7 @@ Partial Public Class frmCC_Consulta
 
         ' A True return from these loaders signals failure, and subCtrIni then returns True as
         ' well.
-        If pfrCC_DataSet(adapterEMA_CC, dsEMA_CC) Then subCtrIni = True : lbActualizando.Visible = False : Exit Function
+        If pfrCC_DataSet(adapterEMA_CC, dsEMA_CC) Then subCtrIni = True : boEnProceso = False : lbActualizando.Visible = False : Exit Function
 
         ' Cargar los datos del catalogo de Cuentas
         If dsEMA_CC Is Nothing Then
@@ -581,7 +581,7 @@ Partial Public Class frmCC_Consulta
 
         ' Cargar datos del Catalogo de Cuentas del SAT
         Dim dsDatosTemp1 As New DataSet
-        If pfrCSAT_DataSet(dsDatosTemp1) Then subCtrIni = True : Exit Function
+        If pfrCSAT_DataSet(dsDatosTemp1) Then subCtrIni = True : boEnProceso = False : lbActualizando.Visible = False : Exit Function
 
         cbCC_CASAT1.DisplayMember = "CodAgrup"
         cbCC_CASAT1.ValueMember = "CodAgrup"
@@ -593,13 +593,13 @@ Partial Public Class frmCC_Consulta
 
         ' Cargar El catalogo de Cuentas especiales
         Dim dsDatosTemp2 As New DataSet
-        If pfrCCEsp_DataSet(dsDatosTemp2, True) Then subCtrIni = True : Exit Function
+        If pfrCCEsp_DataSet(dsDatosTemp2, True) Then subCtrIni = True : boEnProceso = False : lbActualizando.Visible = False : Exit Function
 
         cbCC_CtaEspecial1.DisplayMember = "NomCtaEspecial"
         cbCC_CtaEspecial1.ValueMember = "IdCtaEspecial"
         cbCC_CtaEspecial1.DataSource = dsDatosTemp2.Tables("Catalogo_CtaEspeciales")
 
-        If pfrCC_DataSet(adapterEMA_CC, dsEMA_CC) Then subCtrIni = True : Exit Function
+        If pfrCC_DataSet(adapterEMA_CC, dsEMA_CC) Then subCtrIni = True : boEnProceso = False : lbActualizando.Visible = False : Exit Function
 
         cbCC_Num.DisplayMember = "NumCta"
         cbCC_Num.ValueMember = "IdCta"
@@ -612,7 +612,7 @@ Partial Public Class frmCC_Consulta
         pfrEM_ISR_Determina(cbISR_Determina)
 
         Dim dsPV_Tipo As New DataSet
-        If pfrSAT_IVA_PV_Tipos_DataSet(dsPV_Tipo, True, True) Then subCtrIni = True : Exit Function
+        If pfrSAT_IVA_PV_Tipos_DataSet(dsPV_Tipo, True, True) Then subCtrIni = True : boEnProceso = False : lbActualizando.Visible = False : Exit Function
         cbPV_TipoTercero.DisplayMember = "PV_Tipo"
         cbPV_TipoTercero.ValueMember = "IdTipoProv"
         cbPV_TipoTercero.DataSource = dsPV_Tipo.Tables("SAT_IVA_PV_Tipos")
@@ -620,7 +620,7 @@ Partial Public Class frmCC_Consulta
 
         Dim dsTemp As New DataSet
 
-        If pfrSAT_IVA_Paises_DataSet(dsTemp) Then subCtrIni = True : lbActualizando.Visible = False : Exit Function
+        If pfrSAT_IVA_Paises_DataSet(dsTemp) Then subCtrIni = True : boEnProceso = False : lbActualizando.Visible = False : Exit Function
 
         cbPV_Pais1.DisplayMember = "Clave"
         cbPV_Pais1.ValueMember = "Clave"
@@ -643,7 +643,7 @@ Partial Public Class frmCC_Consulta
         panBAN.Left = 0
         panBAN.Top = panCC.Top + panCC.Height
         Dim dsTempBancos As New DataSet
-        If pfrSAT_Bancos_DataSet(dsTempBancos, True) Then subCtrIni = True : lbActualizando.Visible = False : Exit Function
+        If pfrSAT_Bancos_DataSet(dsTempBancos, True) Then subCtrIni = True : boEnProceso = False : lbActualizando.Visible = False : Exit Function
 
         cbBAN_Datos1.DisplayMember = "Clave"
         cbBAN_Datos1.ValueMember = "Clave"
@@ -698,7 +698,9 @@ ErrorSub:
 
         subCtrIni = False
 
-        Resume
+        If Err.Number <> 0 Then Resume SalidaError
+SalidaError:
+        boEnProceso = False
         lbActualizando.Visible = False
         subCtrIni = True
     End Function
