@@ -179,7 +179,7 @@ Partial Public Class frmCC_Consulta
                 dsS = New DataSet
                 sbFiltro = "Catalogo_Cuentas.Afectable = True AND Catalogo_Cuentas.TipoCuenta = 'Ing'"
                 If pfrCC_DataSet4(dsS, sbFiltro, True, False) Then
-                    lbActualizando.Visible = False
+                    boEnProceso = False : lbActualizando.Visible = False
                     Return True
                 Else
                     With dsS.Tables("Catalogo_Cuentas")
@@ -197,7 +197,7 @@ Partial Public Class frmCC_Consulta
                 dsS = New DataSet
                 sbFiltro = "Catalogo_Cuentas.Afectable = True AND Catalogo_Cuentas.TipoCuenta In('Gas', 'Cos')"
                 If pfrCC_DataSet4(dsS, sbFiltro, True, False) Then
-                    lbActualizando.Visible = False
+                    boEnProceso = False : lbActualizando.Visible = False
                     Return True
                 Else
                     With dsS.Tables("Catalogo_Cuentas")
@@ -318,6 +318,8 @@ Partial Public Class frmCC_Consulta
         Return False
 ErrPoint:
         If Err.Number <> 0 Then sbError = sbError + vbCrLf + "Error # " + CStr(Err.Number) + "; " + Err.Description
+        boEnProceso = False
+        lbActualizando.Visible = False
         MsgBox(sbError, vbCritical, Me.Text)
         Return True
         Resume
