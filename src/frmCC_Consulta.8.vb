@@ -564,6 +564,10 @@ Salir:
             cbCC_CASAT1.SelectedIndex = l
         Else
             l = cbCC_CASAT1.FindStringExact(sCodAgrup)
+            If l >= 0 Then
+                cbCC_CASAT1.SelectedIndex = l
+                sCodAgrup2 = sCodAgrup
+            End If
         End If
 
         If l >= 0 Then
