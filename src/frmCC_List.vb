@@ -3,7 +3,8 @@ Imports Microsoft.VisualBasic.Strings
 
 ''' <summary>
 ''' Account list screen. boEnProceso blocks event-driven reloads while the form loads, and
-''' boPendiente defers a reload requested by another form until this one is activated or focused.
+''' boPendiente defers a reload requested by another form until this one is activated or focused
+''' (under Mono only its controls get the focus when an MDI child is activated again).
 ''' </summary>
 Public Class frmCC_List
 
@@ -233,10 +234,10 @@ Public Class frmCC_List
         Dim boCambio, BoCodAgrup40 As Boolean
         Call pfrCC_CambiarCodAgrupCtasZonaFront(boCambio)
         Call pfrCC_CuentasZonaFront2(BoCodAgrup40, IdCta401, IdCta402)
-        ' After adding, both buttons follow BoCodAgrup40 alone. At load, button 1 also needs a
-        ' parent id and button 2 follows boRenumerar.
+        ' After adding, button 1 follows BoCodAgrup40 alone. At load, button 1 also needs a
+        ' parent id. Button 2 follows the renumber flag in both places.
         cmdZonaFront1.Visible = BoCodAgrup40
-        cmdZonaFront2.Visible = BoCodAgrup40
+        cmdZonaFront2.Visible = boCambio
 
     End Sub
 
@@ -259,7 +260,7 @@ Public Class frmCC_List
         frmAP_Menu.tsmi_CC_List.Checked = False
     End Sub
 
-    Private Sub frm_GotFocus(sender As Object, e As EventArgs) Handles MyBase.GotFocus
+    Private Sub frm_GotFocus(sender As Object, e As EventArgs) Handles MyBase.GotFocus, grdCC.GotFocus, cbSelect.GotFocus, dtSelect.GotFocus
         If boPendiente Then
             subCargarDatos()
         End If
