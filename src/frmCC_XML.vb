@@ -16,7 +16,8 @@ Public Class frmCC_XML
     ''' <summary>
     ''' boEnProceso stops the filter controls from reloading the grid while values are being
     ''' assigned in code. boPendiente is set by subActualiza, and the reload waits for the next
-    ''' GotFocus.
+    ''' Activated, or the next focus on the grid or a filter control (Mono raises no Activated
+    ''' when an MDI child is activated again).
     ''' </summary>
     Private boEnProceso, boPendiente As Boolean
 
@@ -232,7 +233,7 @@ Public Class frmCC_XML
                 End If
             Next
             ' With nothing ticked, no file is written.
-            If lNumRegs < 1 Then MsgBox("No se ha seleccionado ningún registro para poder generar el archivo XML", MsgBoxStyle.Critical, Me.Text) : Exit Sub
+            If lNumRegs < 1 Then MsgBox("No se ha seleccionado ningún registro para poder generar el archivo XML", MsgBoxStyle.Critical, Me.Text) : pfCSD_BorrarTemp(sArch_Temp) : Exit Sub
             ReDim Preserve sNoCuenta(lNumRegs - 1)
 
             dtPeriodo = Me.dtPeriodo.Value
@@ -254,7 +255,7 @@ Public Class frmCC_XML
                 ' updated below from the chosen path.
                 pfaUbic("Ubic_XMLCatCtas", sDir)
                 .InitialDirectory = sDir
-                If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+                If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then pfCSD_BorrarTemp(sArch_Temp) : Exit Sub
 
                 sArchivo = .FileName
             End With
@@ -264,7 +265,8 @@ Public Class frmCC_XML
                 pfw_Archivo_Eliminar(sArchivo)
                 If My.Computer.FileSystem.FileExists(sArchivo) Then
                     If MsgBox("El archivo ya existe, debe de eliminar el archivo existente antes de crear un nuevo XML" _
-                              & vbCrLf & "¿ Desea eliminar el archivo actual ?", vbYesNo + MsgBoxStyle.Critical, Me.Text) = vbNo Then Exit Sub
+                              & vbCrLf & "¿ Desea eliminar el archivo actual ?", vbYesNo + MsgBoxStyle.Critical, Me.Text) = vbNo Then pfCSD_BorrarTemp(sArch_Temp) : Exit Sub
+                    My.Computer.FileSystem.DeleteFile(sArchivo)
                 End If
             End If
 
@@ -289,6 +291,7 @@ Public Class frmCC_XML
             Me.Close()
         Catch ex As Exception
             MsgBox("Error al generar el archvo XML del Catálogo de Cuentas" & vbCrLf & ex.Message, MsgBoxStyle.Critical, Me.Text)
+            pfCSD_BorrarTemp(sArch_Temp)
         End Try
     End Sub
     Private Sub dtSelect_ValueChanged(sender As Object, e As EventArgs) Handles dtSelect.ValueChanged
@@ -301,7 +304,7 @@ Public Class frmCC_XML
     Private Sub frm_Close(sender As Object, e As EventArgs) Handles MyBase.Closing
         frmAP_Menu.tsmi_CC_XML.Checked = False
     End Sub
-    Private Sub frm_GotFocus(sender As Object, e As EventArgs) Handles MyBase.GotFocus
+    Private Sub frm_GotFocus(sender As Object, e As EventArgs) Handles MyBase.Activated, grdXML.GotFocus, cbSelect.GotFocus, dtSelect.GotFocus, dtPeriodo.GotFocus, txEM_RFC.GotFocus
         ' Runs the reload that subActualiza put off.
         If boPendiente Then subCargarDatos()
     End Sub
@@ -485,8 +488,8 @@ ERR_Disp:
     End Sub
 
     ''' <summary>
-    ''' Called from outside to mark the list as stale. The reload happens on the next GotFocus, not
-    ''' here.
+    ''' Called from outside to mark the list as stale. The reload happens on the next Activated or
+    ''' focus on the grid or a filter control, not here.
     ''' </summary>
     Public Sub subActualiza()
         boPendiente = True
