@@ -368,7 +368,7 @@ Partial Public Class frmCFDI_CargarDatos_Poliza
         End If
 
         'no esta el codigo..
-        If cb.Name <> colNumCtaAsoc.Name Then Exit Sub
+        If grdCFDIs.CurrentCell Is Nothing OrElse grdCFDIs.CurrentCell.ColumnIndex <> colNumCtaAsoc.Index Then Exit Sub
 
 
         ' Only the account number column gets a second lookup with the code in the form pfrEMA_CCF
@@ -600,8 +600,8 @@ Partial Public Class frmCFDI_CargarDatos_Poliza
         If tb.Name = txFechaInicio.Name Or tb.Name = txFechaTermino.Name Then
             sRefer = sRefer & ","
             sRefer = sRefer & "/- "   '  diagonal , guion, o espacio
-            sRefer = sRefer & "ABCDEFGHIJKLMNOPQRSTVWXYZ"
-            sRefer = sRefer & ("ABCDEFGHIJKLMNOPQRSTVWXYZ").ToLower
+            sRefer = sRefer & "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+            sRefer = sRefer & ("ABCDEFGHIJKLMNOPQRSTUVWXYZ").ToLower
         End If
         ' Backspace, Enter, Ctrl+C, Ctrl+V and Ctrl+X (character codes 8, 13, 3, 22 and 24) always
         ' pass. Any other character must appear in sRefer.
