@@ -709,7 +709,7 @@ Partial Public Class frmCFDI_CargarDatos_Poliza
         grdCFDIs.Visible = True
 
         '26-dic-2022
-        If cmdXML.Enabled = False And Not boSoloCFDI Then cmdXML.Enabled = iCantCargaCFDI > 0
+        If cmdXML.Enabled = True And Not boSoloCFDI Then cmdXML.Enabled = iCantCargaCFDI > 0
 
         txFechaInicio.Visible = (iCB_Periodo = 102)
         txFechaTermino.Visible = (iCB_Periodo = 102)
