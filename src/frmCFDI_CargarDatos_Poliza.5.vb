@@ -233,7 +233,7 @@ Partial Public Class frmCFDI_CargarDatos_Poliza
 
                         iCantCargaCFDIs += 1
                     Else
-                        MsgBox("No se puede localizar el CFDI " & grdCFDIs.Rows(iReng).Cells(colNumCtaAsoc.Name).Value, MsgBoxStyle.Critical, Me.Text)
+                        MsgBox("No se puede localizar el CFDI " & grdCFDIs.Rows(iReng).Cells(colUUID.Name).Value, MsgBoxStyle.Critical, Me.Text)
                     End If
                 End If
             Next
