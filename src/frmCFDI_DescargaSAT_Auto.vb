@@ -15,7 +15,7 @@ Public Class frmCFDI_DescargaSAT_Auto
 
     Private Sub chkAutoDescarga_CheckedChanged(sender As Object, e As EventArgs) Handles chkAutoDescarga.CheckedChanged
         If enProceso Then Exit Sub
-        pfrEM_Config_Guardar("SATSolAut", If(chkAutoDescarga.Checked, "Si", "Man"))
+        pfrEM_Config_Guardar("SATDesAut", If(chkAutoDescarga.Checked, "Si", "Man"))
     End Sub
 
     ''' <summary>
@@ -31,7 +31,7 @@ Public Class frmCFDI_DescargaSAT_Auto
 
     Private Sub chkDescargaAuto_CheckedChanged(sender As Object, e As EventArgs) Handles chkDescargaAuto.CheckedChanged
         If enProceso Then Exit Sub
-        pfrEM_Config_Guardar("SATDesAut", If(chkDescargaAuto.Checked, "Si", "Man"))
+        pfrEM_Config_Guardar("SATSolAut", If(chkDescargaAuto.Checked, "Si", "Man"))
     End Sub
 
     Private Sub cmdCancelar_Click(sender As Object, e As EventArgs) Handles cmdCancelar.Click
@@ -187,7 +187,7 @@ Public Class frmCFDI_DescargaSAT_Auto
                 End If
 
                 Dim upMonth As Integer = 12
-                If AP_Ejercicio <= 2026 And Now.Year <= AP_Ejercicio Then upMonth = Now.Month - 1
+                If Now.Year <= AP_Ejercicio Then upMonth = Now.Month - 1
                 For i = 1 To upMonth
                     subDescargaAutomatica(i, rfcSolicitante, cer, sUbicacion, False)
                 Next
@@ -336,7 +336,7 @@ Public Class frmCFDI_DescargaSAT_Auto
 
         ' Seconds until the next check, turned into milliseconds for the menu timer. For example,
         ' a re-check 90 minutes away gives 5400 s and 5,400,000 ms.
-        Dim iSeg As Integer = CInt((Actualizacion - Now).TotalSeconds)
+        Dim iSeg As Integer = Math.Max(1, CInt((Actualizacion - Now).TotalSeconds))
         frmAP_Menu.timerDescargasSAT.Interval = iSeg * 1000
         frmAP_Menu.timerDescargasSAT.Enabled = True
         frmAP_Menu.ts1.Text = ""
