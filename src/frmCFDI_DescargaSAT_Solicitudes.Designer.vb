@@ -60,7 +60,7 @@ Partial Class frmCFDI_DescargaSAT_Solicitudes
         DataGridViewCellStyle15.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle15.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
         Me.grdSolicitudes.DefaultCellStyle = DataGridViewCellStyle15
-        Me.grdSolicitudes.Location = New System.Drawing.Point(-110, 103)
+        Me.grdSolicitudes.Location = New System.Drawing.Point(14, 103)
         Me.grdSolicitudes.Name = "grdSolicitudes"
         Me.grdSolicitudes.ReadOnly = True
         DataGridViewCellStyle16.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
