@@ -344,6 +344,7 @@ ErrorVerificar:
         End If
         nsmgr.AddNamespace("xsi", "http://www.w3.org/2001/XMLSchema-instance")
         nsmgr.AddNamespace("nomina", "http://www.sat.gob.mx/nomina")
+        nsmgr.AddNamespace("nomina12", "http://www.sat.gob.mx/nomina12")
         nsmgr.AddNamespace("notariospublicos", "http://www.sat.gob.mx/notariospublicos")
         nsmgr.AddNamespace("implocal", "http://www.sat.gob.mx/implocal")
         nsmgr.AddNamespace("tfd", "http://www.sat.gob.mx/TimbreFiscalDigital")
@@ -384,6 +385,7 @@ ErrorVerificar:
 
             nsmgr.AddNamespace("xsi", "http://www.w3.org/2001/XMLSchema-instance")
             nsmgr.AddNamespace("nomina", "http://www.sat.gob.mx/nomina")
+            nsmgr.AddNamespace("nomina12", "http://www.sat.gob.mx/nomina12")
             nsmgr.AddNamespace("notariospublicos", "http://www.sat.gob.mx/notariospublicos")
             nsmgr.AddNamespace("implocal", "http://www.sat.gob.mx/implocal")
             nsmgr.AddNamespace("tfd", "http://www.sat.gob.mx/TimbreFiscalDigital")
@@ -429,6 +431,8 @@ ErrorVerificar:
             If xmlCompNomina Is Nothing Then _
                 xmlCompNomina = xmlArchivo.SelectSingleNode("nomina:Nomina", nsmgr)
         End If
+        If xmlCompNomina Is Nothing Then _
+            xmlCompNomina = xmlArchivo.SelectSingleNode("//nomina12:Nomina", nsmgr)
 
         ' ----:1 Verificar si tiene complemento NotariosPublicos
         Dim xmlCompNotarios As System.Xml.XmlNode = xmlArchivo.SelectSingleNode("//notariospublicos:NotariosPublicos", nsmgr)
@@ -452,7 +456,7 @@ ErrorVerificar:
         txComplementos.Text = ""
         If Not xmlCompNomina Is Nothing Then txComplementos.Text = "Nómina"
         If Not xmlCompNotarios Is Nothing Then txComplementos.Text = txComplementos.Text + IIf(txComplementos.Text = "", "", ", ") + "Notarios"
-        If Not xmlCompImpueLocal Is Nothing Then txComplementos.Text = txComplementos.Text + IIf(txComplementos.Text = "", "", ", ") + "Terceros"
+        If Not xmlCompImpueLocal Is Nothing Then txComplementos.Text = txComplementos.Text + IIf(txComplementos.Text = "", "", ", ") + "Impuestos Locales"
 
 
         ' Cargar Datos
