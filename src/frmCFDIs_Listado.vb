@@ -101,7 +101,7 @@ Public Class frmCFDIs_Listado
     End Sub
 
     Private Sub cb_GotFocus(sender As Object, e As EventArgs) Handles cbTipoDocs.GotFocus, cbPeriodo.GotFocus, cbMostrarRFC.GotFocus
-        If boPendiente Then subCargarDatos(True)
+        If boPendiente Then subCargarDatos(False)
 
         Dim oCB As ComboBox = CType(sender, ComboBox)
         ' The label is found by name: "cb" is replaced with "lb", for example cbPeriodo becomes
@@ -474,6 +474,7 @@ Errores:
         If grd.Rows.Count <= 0 Then Exit Sub
         If boEnProceso Then Exit Sub
 
+        If e.RowIndex < 0 Then Exit Sub
         Dim iIdPol As Integer = CInt(grd.Rows(e.RowIndex).Cells("colIdPol").Value)
 
         If iIdPol <= 0 Then Exit Sub
@@ -490,7 +491,7 @@ Errores:
         frmPol_Cons.subSelecciona(iIdPol)
     End Sub
     Private Sub grdCFDIs_Scroll(sender As Object, e As EventArgs) Handles grdCFDIs.Scroll
-        subVerifMovsPoliza(0, False)
+        If aMov(0) <> "-" Then subVerifMovsPoliza(0, False)
     End Sub
 
     Private Sub tmr1_Tick(sender As Object, e As EventArgs) Handles tmr1.Tick
@@ -645,20 +646,23 @@ Errores:
                     sPanel = "pan" & iMovPanel.ToString("00")
                     Dim oPanel As Panel = CType(panGrd.Controls(sPanel), Global.System.Windows.Forms.Panel)
                     panGrd.Controls.Remove(oPanel)
+                    If oPanel IsNot Nothing Then oPanel.Dispose()
                 End If
             Next
         End If
 
         'Recorro paneles / movimientos 
-        For Each oPanel In panGrd.Controls.OfType(Of Panel)
+        For Each oPanel In panGrd.Controls.OfType(Of Panel).ToList()
             oPanel.Visible = False
             panGrd.Controls.Remove(oPanel)
+            oPanel.Dispose()
         Next
 
-        For Each octrl As Control In panGrd.Controls
+        For Each octrl As Control In panGrd.Controls.OfType(Of Control).ToList()
             If Mid(octrl.Name, 1, 3) = "pan" Then
                 octrl.Visible = False
                 panGrd.Controls.Remove(octrl)
+                octrl.Dispose()
             End If
         Next
 
@@ -717,13 +721,13 @@ Errores:
         ' Code 199 has already moved the picker to 31 December, so it is not set back to the first
         ' of a month.
         If iCB_Periodo <> 199 Then
-            dtPeriodo.Value = New Date(AP_Ejercicio, iPeriodo, 1)
+            dtPeriodo.Value = New Date(AP_Ejercicio, Math.Min(iPeriodo, 12), 1)
         End If
 
-        Dim dtFecIni As New Date(iEjer, iPeriodo, 1)
+        Dim dtFecIni As New Date(iEjer, Math.Min(iPeriodo, 12), 1)
         ' dtFecFin is the last day of the end month. The UUID filter turns it into an exclusive
         ' bound by adding one day.
-        Dim dtFecFin As New Date(iEjer, iMesUlt, Date.DaysInMonth(iEjer, iMesUlt))
+        Dim dtFecFin As New Date(iEjer, Math.Min(iMesUlt, 12), Date.DaysInMonth(iEjer, Math.Min(iMesUlt, 12)))
 
         ReDim aCFDI(15, 0) : ReDim aEstadoCFDI(0)
 
@@ -748,6 +752,7 @@ Errores:
 
         If pfrCFDIs_Datos_RFCs(asRFCs, dtFecIni, dtFecFin, -1, iCFDI_Dh, oTipo, 0, sRFC, osHistorial) Then
             subQuitarActualizar(True)
+            boEnProceso = False
             Return True
         End If
 
@@ -777,6 +782,7 @@ Errores:
 
         If pfrCFDIs_Datos(aCFDI, aEstadoCFDI, iCantCargaCFDI, dtFecIni, dtFecFin, -1, iCFDI_Dh, oTipo, 0, sRFC, CS_QuitarGuiones(sMostrarRFC), sEs.ToString, False) Then
             subQuitarActualizar(True)
+            boEnProceso = False
             Return True
         End If
 
@@ -903,6 +909,8 @@ Errores:
         Dim boAyuda As Boolean = False
         If boAyuda Then Resume
 
+        subQuitarActualizar(True)
+        boEnProceso = False
         Return True
     End Function
     Private Sub subVerificarEstado()
@@ -932,6 +940,7 @@ Errores:
         Dim oPanel As Panel = CType(panGrd.Controls(sPanel), System.Windows.Forms.Panel)
         oPanel.Visible = False
         panGrd.Controls.Remove(oPanel)
+        oPanel.Dispose()
 
         subVerifMovsPoliza(iRow, True)
     End Sub
@@ -1115,7 +1124,7 @@ Errores:
         Else
             oPanel = panGrd.Controls(sPanel)
             If aVisMovs(iMov) Then
-                If Not (grdCFDIs.FirstDisplayedScrollingRowIndex >= iRow And grdCFDIs.Rows(iRow).Visible) Then
+                If Not (grdCFDIs.FirstDisplayedScrollingRowIndex <= iRow And grdCFDIs.Rows(iRow).Visible) Then
                     aVisMovs(iMov) = False
                 End If
             End If
