@@ -27,9 +27,9 @@ Public Class frmEF_AnalisisCtas
     Dim fInicio, fTerminacion As Date
 
     Private Sub cb_GotFocus(sender As Object, e As EventArgs) Handles cbPeriodo.GotFocus
-        ' Unlike the other handlers, this reload passes True, which also resets the date limits,
-        ' the selected period and the mode from the saved setting.
-        If boPendiente Then subCargarDatos(True)
+        ' Like the other handlers, this reload passes False, so the date limits, the selected
+        ' period and the mode are kept.
+        If boPendiente Then subCargarDatos(False)
 
         Dim cbControl = DirectCast(sender, ComboBox)
         ' The label name comes from the combo name, so "cbPeriodo" gives "lbPeriodo". A trailing 1
