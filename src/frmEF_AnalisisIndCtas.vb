@@ -28,6 +28,7 @@ Public Class frmEF_AnalisisIndCtas
    ''' Holds the cbPeriodo code, which is decoded into a period range in subCargarDatos.
    ''' </summary>
    Private iCB_Periodo As Integer = 0
+   Private fntNegrita As Font
 
    Public Sub subActualiza()
       boPendiente = True
@@ -39,7 +40,7 @@ Public Class frmEF_AnalisisIndCtas
    ''' </summary>
    Private Sub cb_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbCC_Nom.GotFocus, cbCC_Num.GotFocus, cbMostrar.GotFocus, cbPeriodo.GotFocus
       If boPendiente Then
-         subCargarDatos(True)
+         subCargarDatos(False)
       End If
       Dim cb As ComboBox = sender
       Dim cbLabel As String = "lb" & Mid(cb.Name, 3)
@@ -385,16 +386,17 @@ Public Class frmEF_AnalisisIndCtas
    ''' </summary>
    Private Sub grdEF_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles grdEF.CellFormatting
       If grdEF.DataSource Is Nothing Then Exit Sub
+      If fntNegrita Is Nothing Then fntNegrita = New Font(grdEF.Font, FontStyle.Bold)
       If chkSaldos.Checked Then
          If e.ColumnIndex = grdEF.Columns.Item(sCampoDesc).Index Or e.ColumnIndex = grdEF.Columns("TDebe").Index Or e.ColumnIndex = grdEF.Columns("THaber").Index Or e.ColumnIndex = grdEF.Columns("Saldo").Index Then
             If grdEF.Rows(e.RowIndex).Cells("TipoMov").Value = 2 Then
-               e.CellStyle.Font = New Font(grdEF.Font, FontStyle.Bold)
+               e.CellStyle.Font = fntNegrita
                e.CellStyle.BackColor = System.Drawing.Color.Cyan
                If e.ColumnIndex = grdEF.Columns.Item(sCampoDesc).Index Then
                   e.CellStyle.Alignment = DataGridViewContentAlignment.BottomRight
                End If
             ElseIf grdEF.Rows(e.RowIndex).Cells("TipoMov").Value = 1 And (e.ColumnIndex = grdEF.Columns.Item(sCampoDesc).Index Or e.ColumnIndex = grdEF.Columns("Saldo").Index) Then
-               e.CellStyle.Font = New Font(grdEF.Font, FontStyle.Bold)
+               e.CellStyle.Font = fntNegrita
                e.CellStyle.BackColor = System.Drawing.Color.Cyan
             End If
          End If
@@ -521,7 +523,7 @@ Public Class frmEF_AnalisisIndCtas
             If drCta_Actual Is Nothing Then
                posc = 0
                cbCC_Num.SelectedIndex = 0
-            ElseIf drCta_Actual.Length < 0 Then
+            ElseIf drCta_Actual.Length <= 0 Then
                posc = 0
                cbCC_Num.SelectedIndex = 0
             Else
@@ -587,6 +589,7 @@ Public Class frmEF_AnalisisIndCtas
          End If
       Else
          iCB_Periodo = iPeriodo
+         cbPeriodo.SelectedValue = iCB_Periodo
          iPeriodoHasta = iPeriodo
 
       End If
@@ -1093,15 +1096,15 @@ FinCarga:
 
    ''' <summary>
    ''' While the grid has no current row, On Error Resume Next leaves cmov at 0. The next and last
-   ''' limits use iCantCtas, the query row count.
+   ''' limits use the grid row count.
    ''' </summary>
    Private Sub subVerificarEstado()
       On Error Resume Next
       Dim cmov As Integer = grdEF.CurrentRow.Index
       cmdMov_Primero.Enabled = cmov > 0
       cmdMov_Anterior.Enabled = cmov > 0
-      cmdMov_Siguiente.Enabled = cmov < iCantCtas - 1
-      cmdMov_Ultimo.Enabled = cmov < iCantCtas - 1
+      cmdMov_Siguiente.Enabled = cmov < grdEF.Rows.Count - 1
+      cmdMov_Ultimo.Enabled = cmov < grdEF.Rows.Count - 1
       ' cbPeriodo and dtPeriodo share the same position, so exactly one of them is shown at a
       ' time.
       cbPeriodo.Visible = boCB_Periodo
