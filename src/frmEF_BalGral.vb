@@ -15,9 +15,8 @@ Public Class frmEF_BalGral
     ''' "lbPeriodo". A trailing 1 or 2 is dropped so that numbered combos share one label.
     ''' </summary>
     Private Sub cb_GotFocus(sender As Object, e As System.EventArgs) Handles cbPeriodo.GotFocus
-        ' Passes True, so the fiscal year range and both selectors are set up again before the
-        ' pending reload.
-        If boPendiente Then Call subCargarDatos(True)
+        ' Passes False, so the pending reload keeps the current period and the selector in use.
+        If boPendiente Then Call subCargarDatos(False)
         Dim cb As System.Windows.Forms.ComboBox = sender
         Dim sNomLabel As String = "lb" & Mid(cb.Name, 3)
         If Mid(sNomLabel, sNomLabel.Length) = "1" Or Mid(sNomLabel, sNomLabel.Length) = "2" Then
@@ -282,7 +281,7 @@ Public Class frmEF_BalGral
             fecha = DateSerial(iEjercicio, AP_Ejercicio_Periodo, 1)
             If fecha < dtPeriodo.MinDate Then fecha = dtPeriodo.MinDate
             '-----------------------------------
-            dtPeriodo.Value = DateSerial(iEjercicio, AP_Ejercicio_Periodo, 1)
+            dtPeriodo.Value = fecha
             '-----------------------------------
             Call pfaCB_Periodo(cbPeriodo, iEjercicio, 3)
             iCB_Periodo = iPeriodo
@@ -305,8 +304,8 @@ Public Class frmEF_BalGral
         dsCta = New DataSet
         dsTipoCta = New DataSet
         '-----------------------------------
-        If pfrCC_DataSet3(dsCta, "") Then Return True
-        If pfrCC_TipoCtaDiff_DataSet(dsTipoCta, "") Then Return True
+        If pfrCC_DataSet3(dsCta, "") Then boEnProceso = False : Return True
+        If pfrCC_TipoCtaDiff_DataSet(dsTipoCta, "") Then boEnProceso = False : Return True
         '-----------------------------------
         grdEF.DefaultCellStyle.NullValue = ""
         grdEF.AllowUserToAddRows = False
@@ -348,7 +347,7 @@ Public Class frmEF_BalGral
                 Call subCreaRenglon(sNomRenglon, 0, 4, iTipoCuenta = 1)
             End If
             '--------------------------------------------------
-            If pfrEF_DataSet(dsMovs, iPeriodo, "TipoCuenta = '" & sTipoCuenta & "'") Then Return True
+            If pfrEF_DataSet(dsMovs, iPeriodo, "TipoCuenta = '" & sTipoCuenta & "'") Then boEnProceso = False : Return True
             '---------------------------------------------------------------------------------
             Dim sFiltro As String = "TipoCuenta = '" & sTipoCuenta & "'"
             '----------------------------------------------------
@@ -496,6 +495,7 @@ Public Class frmEF_BalGral
 ' like any other failed load.
 Err_Form:
         Call MsgBox("Error al cargar los datos de la Balanza de comprobación" & vbNewLine & "Error # " & Err.Number & "; " & Err.Description, vbCritical, Me.Text)
+        boEnProceso = False
         subCargarDatos = False
         Return True
 Resume
