@@ -18,7 +18,7 @@ Public Class frmEF_EdoPerGan
 
     Private Sub cb_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbPeriodo.GotFocus
         If boPendiente Then
-            Call subCargarDatos(True)
+            Call subCargarDatos(False)
         End If
 
         Dim tx As System.Windows.Forms.ComboBox = sender
@@ -294,14 +294,16 @@ Public Class frmEF_EdoPerGan
 
         boEnProceso = True
         ' Unless the fiscal year is closed, balances are checked first. Each path that returns
-        ' True leaves the grid untouched and boEnProceso still True.
+        ' True leaves the grid untouched and clears boEnProceso.
         If AP_Cierre_Ejercicio = False Then
             If AP_MesRecalculo >= 1 Or pfrPol_VerifSaldos() = True Then
                 If pfrPol_RecalcSaldos(AP_MesRecalculo) = True Then
+                    boEnProceso = False
                     Return True
                 Else
                     If pfrPol_VerifSaldos(True) = True Then
                         Call pfrCC_Afectables(True, Me.Name)
+                        boEnProceso = False
                         Return True
                     End If
                 End If
@@ -365,8 +367,8 @@ Public Class frmEF_EdoPerGan
         dsCC = New DataSet
         dsTCD = New DataSet
 
-        If pfrCC_DataSet3(dsCC, "") = True Then Return True
-        If pfrCC_TipoCtaDiff_DataSet(dsTCD, "") = True Then Return True
+        If pfrCC_DataSet3(dsCC, "") = True Then boEnProceso = False : Return True
+        If pfrCC_TipoCtaDiff_DataSet(dsTCD, "") = True Then boEnProceso = False : Return True
 
         grdEF.DefaultCellStyle.NullValue = ""
         grdEF.AllowUserToAddRows = False                'para que no me permita añadir filas el usuario
@@ -419,7 +421,7 @@ Public Class frmEF_EdoPerGan
             End If
 
 
-            If pfrEF_DataSet(dsTB, iPeriodo, sSQL) = True Then Return True
+            If pfrEF_DataSet(dsTB, iPeriodo, sSQL) = True Then boEnProceso = False : Return True
             ' drSC lists the accounts that match the section filter. Each one found by IdCta in
             ' the balances is added after the hierarchy as a direct account.
             Dim drSC() As DataRow = dsTCD.Tables("Catalogo_Saldo").Select(sSQL)
@@ -576,8 +578,10 @@ _SaltarTitulos:
         Return False
 
 HayError:
-        ' The error path returns False, so frm_Load keeps the form open after the message.
+        ' The error path returns True, so frm_Load closes the form after the message.
         MsgBox("Error al cargar los datos de la Balanza de comprobación" & vbCrLf & "Error # " & Err.Number & "; " & Err.Description, vbCritical, Me.Text)
+        boEnProceso = False
+        subCargarDatos = True
         Exit Function
         Resume
     End Function
