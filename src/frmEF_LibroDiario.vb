@@ -27,17 +27,18 @@ Public Class frmEF_LibroDiario
     ''' The value selected in cbPeriodo; 199 stands for period 13.
     ''' </summary>
     Private iCB_Periodo As Integer = 0
+    Private fntNegrita As Font
 
 #Region "--- Funciones de los controles del formulario"
 
     ''' <summary>
     ''' The label name comes from the control name: cbPeriodo gives lbPeriodo. A trailing 1 or 2 is
-    ''' dropped so paired combos share one label. A pending reload here runs with boInicio True,
-    ''' which also resets the period from AP_Ejercicio_Periodo.
+    ''' dropped so paired combos share one label. A pending reload here runs with boInicio False,
+    ''' so the chosen period is kept.
     ''' </summary>
     Private Sub cb_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbPeriodo.GotFocus
 
-        If boPendiente Then Call subCargarDatos(True)
+        If boPendiente Then Call subCargarDatos(False)
 
         Dim cb As ComboBox = CType(sender, ComboBox)
         Dim sNombre As String = "lb" & VB.Mid(cb.Name, 3)
@@ -348,6 +349,7 @@ Public Class frmEF_LibroDiario
         If grdEF.DataSource Is Nothing Then Exit Sub
         If e Is Nothing Then Exit Sub
         If e.ColumnIndex = -1 Then Exit Sub
+        If fntNegrita Is Nothing Then fntNegrita = New Font(grdEF.Font, FontStyle.Bold)
 
         ' Sum rows are bold on cyan only in the label and amount columns, with the label
         ' right-aligned next to the amounts. Header rows are bold on cyan across the whole row.
@@ -358,13 +360,13 @@ Public Class frmEF_LibroDiario
             e.ColumnIndex = grdEF.Columns("THaber").Index
             ) Then
             With e.CellStyle
-                .Font = New Font(grdEF.Font, FontStyle.Bold)
+                .Font = fntNegrita
                 .BackColor = System.Drawing.Color.Cyan
                 If e.ColumnIndex = grdEF.Columns(sCampoDesc).Index Then .Alignment = DataGridViewContentAlignment.BottomRight
             End With
         ElseIf grdEF.Rows(e.RowIndex).Cells("TipoMov").Value = 1 Then
             With e.CellStyle
-                .Font = New Font(grdEF.Font, FontStyle.Bold)
+                .Font = fntNegrita
                 .BackColor = System.Drawing.Color.Cyan
                 If e.ColumnIndex = grdEF.Columns("NumCta").Index Or e.ColumnIndex = grdEF.Columns("NomCta").Index Then
                     .Alignment = DataGridViewContentAlignment.MiddleLeft
@@ -414,7 +416,7 @@ Public Class frmEF_LibroDiario
         On Error GoTo Err_Renamed
 
         ' Keeps the change handlers from reloading while the picker and combo values are set
-        ' below. On an early Return True it stays set, so those handlers stay inert.
+        ' below. On an early Return True during the first load it stays set, so those handlers stay inert.
         boEnProceso = True
 
         ' Verificar si saldos acumulados están OK, y en caso de no estarlo, actualizarlos.
@@ -423,9 +425,15 @@ Public Class frmEF_LibroDiario
             ' pfrPol_VerifSaldos(False) forces a recalculation. A failed recalc or a failing
             ' second check aborts the load.
             If AP_MesRecalculo >= 1 OrElse pfrPol_VerifSaldos(False) Then
-                If pfrPol_RecalcSaldos(AP_MesRecalculo) Then Return True
+                If pfrPol_RecalcSaldos(AP_MesRecalculo) Then
+                    boPendiente = False
+                    boEnProceso = boInicio
+                    Return True
+                End If
                 If pfrPol_VerifSaldos(True) Then
                     Call pfrCC_Afectables(True, Me.Name)
+                    boPendiente = False
+                    boEnProceso = boInicio
                     Return True
                 End If
             End If
@@ -495,7 +503,7 @@ Public Class frmEF_LibroDiario
 
         ' A True result means the query failed and the load is abandoned. Rows are filtered by
         ' "Poliza.Periodo = " plus iPeriodo.
-        If pfrPolMovCC_AnalisisInd_DataSet(DataSetBD, 0, "Poliza.Periodo = " & iPeriodo, False, True, False, True, oCCs, Saldos, 0L, iPeriodo, True) Then Return True
+        If pfrPolMovCC_AnalisisInd_DataSet(DataSetBD, 0, "Poliza.Periodo = " & iPeriodo, False, True, False, True, oCCs, Saldos, 0L, iPeriodo, True) Then boEnProceso = boInicio : Return True
 
         ' This counts source movement rows, not grid rows, which also hold headers, sums and
         ' blanks. It is the number txTotCtas shows.
@@ -772,12 +780,11 @@ Public Class frmEF_LibroDiario
 
 Err_Renamed:
 
-        ' Resume Next continues with the statement after the one that failed, so loading goes on
-        ' after the message.
+        ' After the message the load is abandoned and reported as failed.
         MsgBox("Error al cargar los datos de la Balanza de comprobación" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description,
                MsgBoxStyle.Critical, Me.Text)
-        Resume Next
+        Err.Clear()
 
         boEnProceso = False     ' Se informa al formulario que el proceso ha terminado
 
@@ -794,8 +801,8 @@ Err_Renamed:
         Dim i As Integer = grdEF.CurrentRow.Index
         cmdMov_Primero.Enabled = (i > 0)
         cmdMov_Anterior.Enabled = (i > 0)
-        cmdMov_Siguiente.Enabled = (i < iCantCtas - 1)
-        cmdMov_Ultimo.Enabled = (i < iCantCtas - 1)
+        cmdMov_Siguiente.Enabled = (i < grdEF.Rows.Count - 1)
+        cmdMov_Ultimo.Enabled = (i < grdEF.Rows.Count - 1)
 
         cbPeriodo.Visible = boCB_Periodo
         dtPeriodo.Visible = Not boCB_Periodo
