@@ -17,14 +17,15 @@ Public Class frmEF_LibroMayor
     Private boCB_Periodo As Boolean = False
     Private iCB_Periodo As Integer = 0
     Private dsEMA_CC As DataSet
+    Private fntNegrita As Font
 
     ''' <summary>
-    ''' A pending reload here passes True, so it also resets the picker range, rebuilds the period
-    ''' list and rereads the saved list/picker choice.
+    ''' A pending reload here passes False, so the picker range, the period list and the saved
+    ''' list/picker choice are kept.
     ''' </summary>
     Private Sub cb_GotFocus(sender As Object, e As EventArgs) Handles cbPeriodo.GotFocus
 
-        If boPendiente Then subCargarDatos(True)
+        If boPendiente Then subCargarDatos(False)
 
         Dim ocb As ComboBox
         ocb = sender
@@ -367,12 +368,14 @@ Public Class frmEF_LibroMayor
 
         If grdEF.DataSource Is Nothing Then Exit Sub
 
+        If fntNegrita Is Nothing Then fntNegrita = New Font(grdEF.Font, FontStyle.Bold)
+
         If e.ColumnIndex >= grdEF.Columns.Item("FechaPoliza").Index Then
 
             If grdEF.Rows(e.RowIndex).Cells("TipoMov").Value = 2 And
                 (e.ColumnIndex <> grdEF.Columns.Item("FechaPoliza").Index And
                 e.ColumnIndex <> grdEF.Columns.Item("Poliza").Index) Then
-                e.CellStyle.Font = New Font(grdEF.Font, FontStyle.Bold)
+                e.CellStyle.Font = fntNegrita
 
                 If e.ColumnIndex = grdEF.Columns.Item(sCampoDesc).Index Then
                     e.CellStyle.Alignment = DataGridViewContentAlignment.BottomRight
@@ -380,13 +383,13 @@ Public Class frmEF_LibroMayor
             ElseIf grdEF.Rows(e.RowIndex).Cells("TipoMov").Value = 4 And
                 (e.ColumnIndex <> grdEF.Columns.Item("FechaPoliza").Index And
                 e.ColumnIndex <> grdEF.Columns.Item("Poliza").Index) Then
-                e.CellStyle.Font = New Font(grdEF.Font, FontStyle.Bold)
+                e.CellStyle.Font = fntNegrita
 
                 If e.ColumnIndex = grdEF.Columns.Item(sCampoDesc).Index Then
                     e.CellStyle.Alignment = DataGridViewContentAlignment.BottomRight
                 End If
             ElseIf grdEF.Rows(e.RowIndex).Cells("TipoMov").Value = 1 Then
-                e.CellStyle.Font = New Font(grdEF.Font, FontStyle.Bold)
+                e.CellStyle.Font = fntNegrita
 
                 If e.ColumnIndex = grdEF.Columns.Item(sCampoDesc).Index Then
                     e.CellStyle.Alignment = DataGridViewContentAlignment.BottomRight
@@ -396,7 +399,7 @@ Public Class frmEF_LibroMayor
                 End If
 
             ElseIf grdEF.Rows(e.RowIndex).Cells("TipoMov").Value = 3 Then
-                e.CellStyle.Font = New Font(grdEF.Font, FontStyle.Bold)
+                e.CellStyle.Font = fntNegrita
 
                 If e.ColumnIndex = grdEF.Columns.Item(sCampoDesc).Index Then
                     e.CellStyle.Alignment = DataGridViewContentAlignment.BottomRight
@@ -504,12 +507,12 @@ Public Class frmEF_LibroMayor
 
             If AP_MesRecalculo >= 1 OrElse pfrPol_VerifSaldos(False) Then
                 If pfrPol_RecalcSaldos(AP_MesRecalculo) Then
-                    Return True
+                    GoTo L_subCargarDatos_Exit
 
                 Else
                     If pfrPol_VerifSaldos(True) Then
                         Call pfrCC_Afectables(True, Me.Name)
-                        Return True
+                        GoTo L_subCargarDatos_Exit
                     End If
                 End If
             End If
@@ -565,8 +568,11 @@ Public Class frmEF_LibroMayor
             If dt < dtPeriodo.MinDate Then
                 dt = dtPeriodo.MinDate
             End If
+            If dt > dtPeriodo.MaxDate Then
+                dt = dtPeriodo.MaxDate
+            End If
 
-            dtPeriodo.Value = DateSerial(iAnoEmpresa, AP_Ejercicio_Periodo, 1)
+            dtPeriodo.Value = dt
 
             If pfrCC_DataSet2(dsEMA_CC, "") Then Return True
 
@@ -609,7 +615,7 @@ Public Class frmEF_LibroMayor
         acAnalítica = New ArrayList
         acCC = New ArrayList
 
-        If pfrPolMovCC_AnalisisInd_DataSet(dsBase, 0, "Poliza.Periodo = " & iPeriodo, True, True, True, False, acAnalítica, acCC, 0, iPeriodo, True) Then Return True
+        If pfrPolMovCC_AnalisisInd_DataSet(dsBase, 0, "Poliza.Periodo = " & iPeriodo, True, True, True, False, acAnalítica, acCC, 0, iPeriodo, True) Then GoTo L_subCargarDatos_Exit
 
         ' This counts source movement rows only. The grid also gets opening, total and blank rows
         ' around them.
@@ -1103,8 +1109,8 @@ L_subCargarDatos_Exit:
 
         cmdMov_Primero.Enabled = (iRen > 0)
         cmdMov_Anterior.Enabled = (iRen > 0)
-        cmdMov_Siguiente.Enabled = (iRen < iCantCtas - 1)
-        cmdMov_Ultimo.Enabled = (iRen < iCantCtas - 1)
+        cmdMov_Siguiente.Enabled = (iRen < grdEF.Rows.Count - 1)
+        cmdMov_Ultimo.Enabled = (iRen < grdEF.Rows.Count - 1)
 
         ' The list and the picker sit at the same spot, so exactly one of them is visible.
         cbPeriodo.Visible = boCB_Periodo
