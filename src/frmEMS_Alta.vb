@@ -51,7 +51,7 @@ Public Class frmEMS_Alta
         End If
         Dim iPos As Integer = cbTmp.FindStringExact(sTmp00)
         If iPos >= 0 Then
-            cbTmp.SelectedItem = iPos
+            cbTmp.SelectedIndex = iPos
             Exit Sub
         End If
         MsgBox("No se puede localizar la cuenta: " & sTmp00, vbCritical, Me.Text)
