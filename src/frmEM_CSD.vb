@@ -217,13 +217,15 @@ Public Class frmEM_CSD
             Dim CmdB As New OleDb.OleDbCommandBuilder(Adap3)
             Row = Ds3.Tables("EM_CSD").Rows.Find(IdCSD_Act)
             Row.BeginEdit()
-            For Each Ctrl As Control In Panel1.Controls
+            For Each Ctrl As Control In TabPage2.Controls
                 If Ctrl.GetType Is GetType(TextBox) Then
                     With CType(Ctrl, TextBox)
                         If .Name = txCSD_Val_Ini.Name Then
                             Row.Item(.Tag) = CSD_Inicio
                         ElseIf .Name = txCSD_Val_Fin.Name Then
                             Row.Item(.Tag) = CSD_Fin
+                        ElseIf .Name = txCSD_Tipo.Name Then
+                            ' The type keeps its stored short code; the box shows the long label.
                         Else
                             If .Tag <> "" Then Row.Item(.Tag) = .Text
                         End If
@@ -249,6 +251,7 @@ Public Class frmEM_CSD
         ' A True result means loading failed, and the form is closed.
         If subCtrIni() Then
             Me.Close()
+            Exit Sub
         End If
         frmEM_CSD_Resize(Me, e)
         frmAP_Menu.tsmi_EM_CSD.Checked = True
