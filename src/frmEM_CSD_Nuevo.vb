@@ -93,6 +93,7 @@ Salir:
         FileStr = New FileStream(txCSD_Cer.Text, FileMode.Open, FileAccess.Read)
         FileRdr = New BinaryReader(FileStr)
         ByData = FileRdr.ReadBytes(FileLen)     'Con todos los datos binarios del archivo
+        FileRdr.Close()
         'Los guarda por separado para poder ser leidos directamente mas tarde,
         '      en formato UTF-Y sin asignar los caracteres#0, ya que ciertos 
         '      formatos de SQL no pueden recibir este caracter
@@ -112,6 +113,7 @@ Salir:
         FileStr = New FileStream(txCSD_Key.Text, FileMode.Open, FileAccess.Read)
         FileRdr = New BinaryReader(FileStr)
         ByData = FileRdr.ReadBytes(FileLen)     'Con todos los datos binarios del archivo
+        FileRdr.Close()
         '      en formato UTF-Y sin asignar los caracteres#0, ya que ciertos 
         '      formatos de SQL no pueden recibir este caracter
 
