@@ -202,7 +202,7 @@ Partial Public Class frmEM_Consulta
                             MsgBox("No es posible modificar la configuración del Catálogo de Cuentas mientras se encuentre abierta la pantalla de la ""Consulta del Catálogo de Cuentas"", favor de cerrar la pantalla e intentar nuevamente", MsgBoxStyle.Critical, Me.Text)
                             dtrEMA_EM.CancelEdit()
                             dtrSEM_EM.CancelEdit()
-                            Return False
+                            Return True
                         End If
                     Next
                 End If
