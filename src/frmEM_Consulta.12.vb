@@ -109,6 +109,8 @@ Partial Public Class frmEM_Consulta
         If cbCta_Ingresos1.SelectedValue <> IdCtaIng Then
             cbCta_Ingresos1.SelectedValue = IdCtaIng
             txCta_Ingresos1.Text = cbCta_Ingresos1.Text
+        ElseIf txCta_Ingresos1.Text <> cbCta_Ingresos1.Text Then
+            txCta_Ingresos1.Text = cbCta_Ingresos1.Text
         End If
 
         ' Because the first combo already moved this one, this usually takes the ElseIf, which
@@ -142,6 +144,8 @@ Partial Public Class frmEM_Consulta
 
         If cbCta_Costos1.SelectedValue <> IdCtaPV_Cost Then
             cbCta_Costos1.SelectedValue = IdCtaPV_Cost
+            txCta_Costos1.Text = cbCta_Costos1.Text
+        ElseIf txCta_Costos1.Text <> cbCta_Costos1.Text Then
             txCta_Costos1.Text = cbCta_Costos1.Text
         End If
 
