@@ -77,6 +77,10 @@ Partial Public Class frmEM_Consulta
                         txCC_CarBloq.Text = ""
                         txCC_CarTot.Text = "200"
                         cbCC_ManejoBloq.SelectedIndex = cbCC_ManejoBloq.Items.Count - 1
+                        Dim K As Integer
+                        For K = 0 To chlCC_ManejoBloq.Items.Count - 1
+                            chlCC_ManejoBloq.SetItemChecked(K, (K = cbCC_ManejoBloq.SelectedIndex))
+                        Next K
                 End Select
                 If I > 0 Then
                     Dim Elementos() As String
@@ -234,7 +238,7 @@ Partial Public Class frmEM_Consulta
         I = c.FindStringExact(Codigo)
 
         If I >= 0 Then
-            c.SelectedItem = I
+            c.SelectedIndex = I
             Exit Sub
         End If
 
@@ -256,14 +260,16 @@ Partial Public Class frmEM_Consulta
                     DatoNombre = c.GetItemText(c.Items.Item(I))
                     Select Case MsgBox("¿ La cuenta que esta buscando es: " & DatoNombre & " ?", vbOKCancel Or vbInformation Or vbAbortRetryIgnore, Me.Text)
                         Case vbYes
-                            c.SelectedItem = I
+                            c.SelectedIndex = I
                             Exit Sub
                         Case vbCancel
                             ' Cancel keeps focus in the combo so the user can correct the text.
                             e.Cancel = True
                             Exit Sub
                         Case Else
-                            I = c.FindStringExact(Codigo, I + 1)
+                            Dim Anterior As Integer = I
+                            I = c.FindStringExact(CodigoCCF, I)
+                            If I <= Anterior Then I = -1
                     End Select
                 End While
         End Select
