@@ -154,7 +154,7 @@ Partial Public Class frmEM_Consulta
         r_From.BeginEdit()
         r_To.BeginEdit()
         r_From("CantCuentas") = ds.Tables("Catalogo_Cuentas").Rows.Count
-        r_To("CC_Formato") = ds.Tables("Catalogo_Cuentas").Rows.Count
+        r_To("CantCuentas") = ds.Tables("Catalogo_Cuentas").Rows.Count
         r_From.EndEdit()
         r_To.EndEdit()
 
@@ -186,6 +186,7 @@ Partial Public Class frmEM_Consulta
         sTXT_Error = "Error al verificar el Catálogo de Cuentas. Paso 1.65"
         TXT = "SELECT * FROM Catalogo_Cuentas WHERE ((NumCta = '213-00-000' AND CodAgrup = '212') OR (NumCta = '213-00-000' AND CodAgrup = '213'))"
         Adapter = New OleDbDataAdapter(TXT, cnnEMA)
+        ds = New DataSet
         Adapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
         Adapter.Fill(ds, "Catalogo_Cuentas")
         If ds.Tables("Catalogo_Cuentas").Rows.Count > 1 Then
