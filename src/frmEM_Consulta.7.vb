@@ -269,7 +269,7 @@ ErrorErrorValidate:
             ' This collapses doubled commas in a single pass only, so "3,,,2" becomes "3,,2". The
             ' empty entry left behind is caught further down and reset to 3.
             suBus = Replace(suBus, ",,", ",", , , CompareMethod.Text)
-            If (txCC_Bloq.Text = "") Or (txCC_Bloq.Text = ",") Then
+            If (suBus = "") Or (suBus = ",") Then
                 Dim suCadena As String = ""
                 For lnCiclo As Long = 1 To lnQ
                     Dim nom As String = "txCC_CarBloq" & Format(lnCiclo, "0")
@@ -463,7 +463,15 @@ SalidaErrorValidate:
         If txEM_CP.Text <> "" Then
             ' A value of zero clears the field. Any other number is zero-padded to five digits, so
             ' "123" becomes "00123".
-            Dim lnNum As Long = CLng(txEM_CP.Text)
+            Dim lnNum As Long
+            Try
+                lnNum = CLng(txEM_CP.Text)
+            Catch ex As Exception
+                MsgBox("El valor: """ & txEM_CP.Text & """ no es un dato válido para el código postal, favor de verificar...", MsgBoxStyle.Critical, Me.Text)
+                e.Cancel = True
+                boEnProceso = False
+                Return
+            End Try
             If lnNum = 0 Then
                 txEM_CP.Text = ""
             Else
