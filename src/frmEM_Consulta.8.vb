@@ -350,7 +350,7 @@ Partial Public Class frmEM_Consulta
                     '06/Jul/2018 Datos 4
 
                     If pfrCC_DataSet4(dsCmb, "Catalogo_Cuentas.Afectable = True AND " &
-                                      "(Catalogo_Cuentas.CtaEspecial = 'BAN.A' OR Catalogo_Cuentas.CtaEspecial = 'CAJ.A')", True, False) Then Return False
+                                      "(Catalogo_Cuentas.CtaEspecial = 'BAN.A' OR Catalogo_Cuentas.CtaEspecial = 'CAJ.A')", True, False) Then Return True
 
                     ' Only affectable accounts marked as bank (BAN.A) or cash (CAJ.A) appear here.
                     cbCP_BancoAsoc.DisplayMember = "NomCta"
