@@ -14,15 +14,28 @@ Public Class frmIMP_CatCtas
         Next
     End Sub
     Private Sub cmdSelecc_Todos_Click(sender As Object, e As EventArgs) Handles cmdSelecc_Todos.Click
+        boEnProceso = True
         For nRen = 0 To grdIMP.Rows.Count - 1
             ' -1 is the VB integer value of True; 0 clears the mark.
             grdIMP.Rows(nRen).Cells("importar").Value = -1
         Next
+        boEnProceso = False
+        subContarCtasImp()
+    End Sub
+    Private Sub subContarCtasImp()
+        lCtasImp = 0
+        For nRen = 0 To grdIMP.Rows.Count - 1
+            If grdIMP.Rows(nRen).Cells(1).Value <> 0 Then lCtasImp += 1
+        Next
+        txCtasImp.Text = lCtasImp
     End Sub
     Private Sub cmdSelecc_Quitar_Click(sender As Object, e As EventArgs) Handles cmdSelecc_Quitar.Click
+        boEnProceso = True
         For nRen = 0 To grdIMP.Rows.Count - 1
             grdIMP.Rows(nRen).Cells("importar").Value = 0
         Next
+        boEnProceso = False
+        subContarCtasImp()
     End Sub
     Private Sub cmdImportar_Click(sender As Object, e As EventArgs) Handles cmdImportar.Click
         On Error GoTo Error_Manejador
@@ -322,11 +335,11 @@ Termina:
         End If
     End Sub
     Private Sub frmIMP_CatCtas_Resize(sender As Object, e As EventArgs) Handles Me.Resize
-        chkMod.Left = grdIMP.Left + grdIMP.Width - chkMod.Width
         ' The grid's left offset is used as the margin on both sides and at the bottom. Example:
         ' Left 12 gives the panel width minus 24.
         grdIMP.Width = Panel2.Width - grdIMP.Left * 2
         grdIMP.Height = Panel2.Height - grdIMP.Top - grdIMP.Left
+        chkMod.Left = grdIMP.Left + grdIMP.Width - chkMod.Width
     End Sub
     Private Sub frmIMP_CatCtas_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If boCerrarForm Then Me.Close()
@@ -352,6 +365,7 @@ Termina:
                 grdIMP.Rows(nRen).Cells(iColActiva).Value = Not boSeleccionado
             Next
             boEnProceso = False
+            subContarCtasImp()
         End If
     End Sub
     Private Sub grdIMP_CellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs) Handles grdIMP.CellValidating
