@@ -418,7 +418,7 @@ Public Class frmIMP_CatCuentas
 
         boEnProceso = False
 
-        Return False
+        Return subCtrIni
 
 Err_Renamed:
         MsgBox("Error al configurar la pantalla : " & Me.Text & vbNewLine &
