@@ -161,10 +161,10 @@ Public Class frmIMP_PolizasDatos
 
     Private Sub frmIMP_CatCtas_Resize(sender As Object, e As EventArgs) Handles Me.Resize
 
-        chkMod.Left = grdIMP.Left + grdIMP.Width - chkMod.Width
         ' The margin equals grdIMP.Left on both sides. For example, with Left 12 and a panel width
         ' of 1010, the width becomes 986.
         grdIMP.Width = Panel2.Width - (grdIMP.Left * 2)
+        chkMod.Left = grdIMP.Left + grdIMP.Width - chkMod.Width
         grdIMP.Height = Panel2.Height - grdIMP.Top - grdIMP.Left
 
     End Sub
@@ -247,8 +247,8 @@ Public Class frmIMP_PolizasDatos
             Exit Sub
         End If
 
-        iCol = grdIMP.CurrentCell.ColumnIndex
-        iRow = grdIMP.CurrentCell.RowIndex
+        iCol = e.ColumnIndex
+        iRow = e.RowIndex
 
         ' Only changes to the Importar check column in column 1 are validated and counted.
         If iCol <> 1 Then
