@@ -220,7 +220,7 @@ Public Class frmINV_Deduccion
                         'Guarda la póliza
                         If pfrPol_Guardar(oPol, oMovPol) Then
                             Enabled = True
-                            MsgBox("Se " & If(iPolizasCreadas > 0, " crearon " & iPolizasCreadas & " pólizas", " creó 1 póliza") & " exitosamente", vbInformation + vbOKOnly, Text)
+                            MsgBox("Se " & If(iPolizasCreadas <> 1, " crearon " & iPolizasCreadas & " pólizas", " creó 1 póliza") & " exitosamente", vbInformation + vbOKOnly, Text)
                             If iPolizasCreadas > 0 Then pfaActualiza("Poliza", Name)
                             Enabled = True
                             Exit Sub
@@ -396,6 +396,8 @@ Public Class frmINV_Deduccion
                 sLCuenta = sLCuenta & " debido a que no existe la Cuenta de Gastos a la cual se generaría el abono del movimiento"
             ElseIf grdINV.Rows(e.RowIndex).Cells("MesesUso").Value = 0 Then
                 sLCuenta = sLCuenta & " debido a que no existen meses completos de uso"
+            Else
+                Exit Sub
             End If
 
             MsgBox(sLCuenta, vbCritical + vbOKOnly, Text)
@@ -448,7 +450,7 @@ Public Class frmINV_Deduccion
             ElseIf txName.Name = txNumPoliza.Name Then
                 ' Typing stops at 18 digits as counted by CS_SoloNumeros, the same limit that
                 ' Validating enforces.
-                If CS_SoloNumeros(txName.Text).Length > 18 Then
+                If CS_SoloNumeros(txName.Text).Length >= 18 Then
                     Beep()
                     e.Handled = True
                 End If
