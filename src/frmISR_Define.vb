@@ -99,7 +99,7 @@ Public Class frmISR_Define
         frmAP_Menu.tsmi_ISR_Define.Checked = False
     End Sub
     Private Sub frm_GotFocus(Sender As Object, e As EventArgs) Handles Me.GotFocus
-        If boPendiente Then subCargarDatos()
+        If boPendiente Then subCargarDatos(True)
     End Sub
     Private Sub frm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         boEnProceso = True
@@ -109,6 +109,7 @@ Public Class frmISR_Define
             ' The form is not closed here. VisibleChanged closes it when boCerrarForm is set, and
             ' boEnProceso stays True.
             boCerrarForm = True
+            boEnProceso = True
         Else
             frmAP_Menu.tsmi_ISR_Define.Checked = True
             boEnProceso = False
@@ -147,12 +148,12 @@ Public Class frmISR_Define
         cb.SelectedIndex = cb.FindStringExact(grdCC.CurrentCell.Value)
     End Sub
     Private Sub grdCC_GotFocus(Sender As Object, e As EventArgs) Handles grdCC.GotFocus
-        If boPendiente Then subCargarDatos()
+        If boPendiente Then subCargarDatos(True)
     End Sub
     Private Sub grdCC_SelectionChanged(sender As Object, e As EventArgs) Handles grdCC.SelectionChanged
         If boEnProceso Then Exit Sub
         ' Applies any reload that subActualiza asked for before the buttons are updated.
-        If boPendiente Then subCargarDatos()
+        If boPendiente Then subCargarDatos(True)
         subVerificarEstado()
     End Sub
 
@@ -181,7 +182,7 @@ Public Class frmISR_Define
                             " AND (Catalogo_Cuentas.TipoCuenta In('Ing', 'Cos', 'Gas') OR Catalogo_Cuentas.ISR_Integra > 0)"
         End If
         Dim dts As New DataSet
-        If pfrCC_List_ISR_Define_DataSet(dts, strFiltroSQL) Then Return True
+        If pfrCC_List_ISR_Define_DataSet(dts, strFiltroSQL) Then GoTo L_subCargaTablas_Fin
         'Inicializa la consulta
         grdCC.AutoGenerateColumns = False
         grdCC.Rows.Clear()
@@ -245,6 +246,7 @@ L_subCargaTablas_Err:
                "Error # " + CStr(Err.Number) + "; " + Err.Description, MsgBoxStyle.Critical, Me.Text)
         Resume L_subCargaTablas_Fin
 L_subCargaTablas_Fin:
+        boEnProceso = False
         Return True
     End Function
     Private Sub subVerificarEstado(Optional boVerifTodo As Boolean = False)
@@ -262,6 +264,7 @@ L_subCargaTablas_Fin:
             cmdDeshacer.Visible = boModificando
             cmdGuardar.Visible = boModificando
             cmdModificar.Visible = Not boModificando
+            chkCC_MostrarTodo.Enabled = Not boModificando
             ' In edit mode the read-only text column is swapped for the combo column that shares
             ' its header.
             grdCC.Columns.Item("Tipo_Determina").Visible = Not boModificando
