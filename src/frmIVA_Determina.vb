@@ -25,7 +25,7 @@ Public Class frmIVA_Determina
     ' Control de ComboBox
     Private Sub cb_GotFocus(sender As Object, e As EventArgs) Handles cbPeriodo.GotFocus
         ' Valida si es necesario cargar la página
-        If boPendiente Then subCargarDatos(True)
+        If boPendiente Then subCargarDatos(False)
 
         Dim x As ComboBox = DirectCast(sender, ComboBox)
 
@@ -114,7 +114,7 @@ Public Class frmIVA_Determina
         Dim sSubTitulo As String = lbPeriodo.Text & " " & cbPeriodo.Text
 
         '---MANDAR HOJA ACTIVA PARA EXPORTAR
-        Dim sTemp As String = tabIVA.SelectedTab.Name
+        Dim sTemp As String = If(tabIVA.SelectedTab Is Nothing, "", tabIVA.SelectedTab.Name)
         If sTemp = tabDetermina.Name Then
             ' Determinación IVA
             pfcEX_Excel({Text, sSubTitulo}, grdDetermina, New String() {}, 0, "", False, True, False)
@@ -212,6 +212,7 @@ Public Class frmIVA_Determina
         If boError Then
             ' The close itself happens in frm_VisibleChanged, once the form becomes visible.
             boCerrarForm = True
+            boEnProceso = True
         Else
 
             ' Actualiza menú
@@ -860,6 +861,8 @@ Public Class frmIVA_Determina
             MsgBox(sMsg, MsgBoxStyle.Critical, Text)
             subVerificarEstado()
             Return True
+        Finally
+            boEnProceso = False
         End Try
 
         boEnProceso = False
@@ -1062,8 +1065,7 @@ Public Class frmIVA_Determina
 
     ''' <summary>
     ''' Only sets the flag; the reload runs when the form, a grid, the tab control or cbPeriodo next
-    ''' gets focus. From cbPeriodo it reloads with boInicio True, which resets the period to
-    ''' AP_Ejercicio_Periodo; the other handlers keep the current selection.
+    ''' gets focus, and keeps the current selection.
     ''' </summary>
     Public Sub subActualiza()
         ' La forma está pendiente de actualizar
