@@ -246,7 +246,8 @@ Public Class frmIVA_Resumen
 
 			Dim dtFecha As DateTime = DateSerial(iAño, AP_Ejercicio_Periodo, 1)
 			If dtFecha < dtPeriodo.MinDate Then dtFecha = dtPeriodo.MinDate
-			dtPeriodo.Value = DateSerial(iAño, AP_Ejercicio_Periodo, 1)
+			If dtFecha > dtPeriodo.MaxDate Then dtFecha = dtPeriodo.MaxDate
+			dtPeriodo.Value = dtFecha
 
 			pfaCB_Periodo(cbPeriodo, iAño, 5)
 			iCB_Periodo = AP_Ejercicio_Periodo
@@ -301,7 +302,7 @@ Public Class frmIVA_Resumen
 
 		Dim dsPol As New DataSet
 		' On failure the grid is not rebound and keeps whatever it showed before.
-		If pfrPol_List_DataSet(dsPol, stFiltro) Then Return True
+		If pfrPol_List_DataSet(dsPol, stFiltro) Then boEnProceso = boInicio : Return True
 
 		' Rebinding regenerates the columns, so the hiding, widths and formats below are reapplied
 		' on every load.
@@ -345,6 +346,7 @@ Public Class frmIVA_Resumen
 Err_Carga:
 		MsgBox("Error al cargar los datos de la Balanza de comprobación" & vbNewLine &
 		       "Error # " & Err.Number & "; " & Err.Description, vbCritical, Me.Text)
+		boEnProceso = boInicio
 		Return True
 		Resume
 
