@@ -71,6 +71,7 @@ Public Class frmOpT_Exporta
                         ' with boEnProceso still True so this handler ignores that change.
                         If subGuardarMenores() Then
                             cbPeriodo.SelectedValue = iCB_Periodo
+                            boEnProceso = False
                             Exit Sub
                         Else
                             boModifiado = False
@@ -110,7 +111,7 @@ Public Class frmOpT_Exporta
         On Error GoTo L0
         Dim iCtasCuantos As Integer = grdOpT.Rows.Count
         If iCtasCuantos = 0 Then
-            MsgBox("No existe nada a exportar", MsgBoxStyle.Critical Or MsgBoxStyle.AbortRetryIgnore, CType(Me, System.Windows.Forms.Form).Text)
+            MsgBox("No existe nada a exportar", MsgBoxStyle.Critical, CType(Me, System.Windows.Forms.Form).Text)
             Exit Sub
         End If
 
@@ -720,7 +721,7 @@ L0:
         dataAdapter_Movs_2_Acum.Dispose()
         dataAdapter_Movs_2_Acum = Nothing
 
-        Dim iMes As Integer = iCB_Periodo
+        Dim iMes As Integer = If(boCB_Periodo, iCB_Periodo, iPeriodo)
         Dim dImporte As Double = 0
         ' On failure boModifiado stays True, so Save and Undo remain visible.
         If pfrSAT_OpTercerosAcumMenores_Crea(iMes, dImporte) Then Return True
