@@ -284,7 +284,7 @@ Public Class frmOpT_Listado
         If aModficaciones IsNot Nothing AndAlso Not aModficaciones(0) = -1 Then
             If MsgBox("¿ Desea guardar la modificaciones realizadas a las Operaciones con Terceros ?",
                         MsgBoxStyle.Critical + MsgBoxStyle.YesNo, Me.Text) = MsgBoxResult.Yes Then
-                If subGuardar() = True Then e.Cancel = True
+                If subGuardar() = True Then e.Cancel = True : Exit Sub
             End If
         End If
         frmAP_Menu.tsmi_OpT_Listado.Checked = False
@@ -304,6 +304,7 @@ Public Class frmOpT_Listado
         boCerrarForm = False
         If subCargarDatos(True) = True Then
             boCerrarForm = True
+            boEnProceso = True
         Else
             frmAP_Menu.tsmi_OpT_Listado.Checked = True
             Dim iFm_Ancho As Long
@@ -644,7 +645,7 @@ Public Class frmOpT_Listado
         boPendiente = False
         boEnProceso = True
         byEstado = 0
-        If pfrSAT_OpTerceros_Crea() Then Return True
+        If pfrSAT_OpTerceros_Crea() Then boEnProceso = False : Return True
         '    Limpia los datos para manipular la tabla
         ReDim aModficaciones(0)
         aModficaciones(0) = -1
@@ -704,7 +705,7 @@ Public Class frmOpT_Listado
         ' Accounts whose IdTipoProv is 'NA' never appear, whatever the period.
         Campos = Campos & " AND Catalogo_Cuentas.IdTipoProv <> 'NA'"
         Dim dsOpT As DataSet = New DataSet
-        If pfrSAT_OpTerceros_Listado_DataSet(dsOpT, chkVerIVA.Checked, Campos) Then Return True
+        If pfrSAT_OpTerceros_Listado_DataSet(dsOpT, chkVerIVA.Checked, Campos) Then boEnProceso = False : Return True
         grdOpT.DataSource = dsOpT.Tables("SAT_Operaciones_Terceros")
         grdOpT.DefaultCellStyle.NullValue = "-"
         grdOpT.AllowUserToAddRows() = False
@@ -834,17 +835,18 @@ Public Class frmOpT_Listado
             End Select
         Next iRen
         grdOpT.Select()
-        ' Only when there is more than one row is the first row's NumCta cell made current and
-        ' iMov set to 0. Otherwise iMov stays -1, and Eliminar does nothing until a row is
-        ' selected.
-        If grdOpT.RowCount > 1 Then
+        ' When there is at least one row, the first row's NumCta cell is made current, and once
+        ' loading ends the selection handler sets iMov and takes the row snapshot. On an empty
+        ' grid iMov stays -1, and Eliminar does nothing.
+        If grdOpT.RowCount > 0 Then
             grdOpT.CurrentCell() = grdOpT.Item(iPrimNom, 0)
-            iMov = 0
         End If
         subVerificarEstado()
         boEnProceso = False
+        If grdOpT.RowCount > 0 Then grdOpT_SelectionChanged(grdOpT, EventArgs.Empty)
         Return False
 SalirError:
+        boEnProceso = False
         MsgBox("Error al cargar los datos de la Balanza de comprobación" &
                 vbCrLf & "Error # " & Err.Number & "; " & Err.Description,
                 MsgBoxStyle.Critical, Me.Text)
@@ -885,12 +887,14 @@ SalirError:
         dtPeriodo.Enabled = If(byEstado = 0, True, False)
     End Sub
     ''' <summary>
-    ''' This keeps a list of distinct modified row indices. A single -1 entry means the list is
+    ''' This keeps a list of distinct modified row indices of the bound table, so sorting the grid
+    ''' does not change them. A single -1 entry means the list is
     ''' empty and is replaced by the first row added. Repeated rows are ignored. Example: rows 3, 5,
     ''' 3 give {3, 5}.
     ''' </summary>
     Private Sub subVerificarModificaciones(ByVal iIndexRow As Int32)
         'Inserta el número de Q se modificó
+        iIndexRow = CType(grdOpT.DataSource, DataTable).Rows.IndexOf(CType(grdOpT.Rows(iIndexRow).DataBoundItem, DataRowView).Row)
         Dim iLen As Integer = aModficaciones.Length
         If iLen = 1 Then    'Si solo hay un arreglo
             If aModficaciones(0) = -1 Then
@@ -948,6 +952,8 @@ SalirError:
         Dim daOpT As New OleDb.OleDbDataAdapter
         Dim dsOpT As New DataSet
         If pfrSAT_OpTerceros_DataSet(daOpT, dsOpT, Campos) Then Return True
+        ' The grid goes back to the table's order, so the stored row numbers match the grid rows.
+        CType(grdOpT.DataSource, DataTable).DefaultView.Sort = ""
         'Guarda las modificaciones
         For i As Int32 = 0 To aModficaciones.Length - 1
             Dim Id As Long = grdOpT.Rows(aModficaciones(i)).Cells("IdMovOpT").Value
@@ -955,16 +961,16 @@ SalirError:
             ' rows.
             Dim cbr As New OleDb.OleDbCommandBuilder(daOpT)
             'Cambio los datos nulos por 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value = 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value = 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value = 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value = 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value = 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value = 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value = 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value = 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value = 0
-            If Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value = 0
+            If IsDBNull(grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value) OrElse Double.IsNaN(grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value) Then grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value = 0
             ' An IdMovOpT of -1 marks a row not yet in the table. It is added with no policy link,
             ' Mes is taken from Fecha, and it is flagged as manual and verified.
             If Id = -1 Then
@@ -993,6 +999,7 @@ SalirError:
                 dsRenglon.Item("Verificado") = -1
                 dsRenglon.EndEdit()
                 dsOpT.Tables("SAT_Operaciones_Terceros").Rows.Add(dsRenglon)
+                daOpT.Update(dsOpT, "SAT_Operaciones_Terceros")
                 daOpT.Fill(dsOpT, "SAT_Operaciones_Terceros")
             Else
                 ' Rows.Find looks the row up by IdMovOpT, so it relies on the table filled by
