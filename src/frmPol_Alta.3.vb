@@ -25,7 +25,7 @@ Partial Public Class frmPol_Alta
             cmdSAT_Pago.Visible = cbTipoPoliza.Text = "Egreso"
             Exit Sub
         End If
-        If cbCajaBanco.Items.Count < 0 Then Exit Sub
+        If cbCajaBanco.Items.Count = 0 Then Exit Sub
         ' The cash-flow option is not saved, and Mono validates every child when the form closes:
         ' its prompt text must not stop the close.
         If cbCajaBanco.Name = cbFlujo.Name Then Exit Sub
