@@ -169,9 +169,8 @@ fin:
         MsgBox("Error al guardar los datos de Póliza y generar la Póliza de Egresos" + vbNewLine + "Error # " + Err.Number.ToString + "; " + Err.Description,
                vbCritical, Text)
         boEnProceso = False
-        ' Resume Next continues at the statement after the one that failed, so the remaining steps
-        ' still run after the message.
-        Resume Next
+        ' The procedure ends after the message, so the remaining steps do not run.
+        Exit Sub
     End Sub
 #Region "Movimientos de una póliza"
     Private Sub cmdMov_Anterior_Click(sender As System.Object, e As System.EventArgs) Handles cmdMov_Anterior.Click
@@ -184,7 +183,7 @@ fin:
         If iRen = 0 Then Exit Sub
         iRen = iRen - 1
         ' Row movement keeps the current column.
-        grdPoliza.Rows(iRen).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iRen).Cells(iCol)
         subVerificarEstado()
     End Sub
     Private Sub cmdMov_Elim_Click(sender As System.Object, e As System.EventArgs) Handles cmdMov_Elim.Click
@@ -195,7 +194,7 @@ fin:
         ' A row with no account number is deleted without asking for confirmation.
         If grdPoliza.Rows.Count < 1 Then Exit Sub
         If IsNothing(grdPoliza.CurrentRow) Then
-            grdPoliza.Rows(0).Selected = True
+            grdPoliza.CurrentCell = grdPoliza.Rows(0).Cells(colNumCuenta.Index)
         End If
         iRen = grdPoliza.CurrentRow.Index
         If iRen > grdPoliza.Rows.Count - 1 Then iRen = 0
@@ -262,7 +261,7 @@ fin:
         iRen = grdPoliza.CurrentCell.RowIndex
         If iRen = 0 Then Exit Sub
         iRen = 0
-        grdPoliza.Rows(iRen).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iRen).Cells(iCol)
         subVerificarEstado()
     End Sub
     Private Sub cmdMov_Siguiente_Click(sender As System.Object, e As System.EventArgs) Handles cmdMov_Siguiente.Click
@@ -274,7 +273,7 @@ fin:
         iRen = grdPoliza.CurrentCell.RowIndex
         If iRen = grdPoliza.Rows.Count - 1 Then Exit Sub
         iRen = iRen + 1
-        grdPoliza.Rows(iRen).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iRen).Cells(iCol)
         subVerificarEstado()
     End Sub
     Private Sub cmdMov_Nuevo_Click(sender As System.Object, e As System.EventArgs) Handles cmdMov_Nuevo.Click
@@ -304,7 +303,7 @@ fin:
         iRen = grdPoliza.CurrentCell.RowIndex
         If iRen = grdPoliza.Rows.Count - 1 Then Exit Sub
         iRen = grdPoliza.Rows.Count - 1
-        grdPoliza.Rows(iRen).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iRen).Cells(iCol)
         subVerificarEstado()
     End Sub
 
