@@ -80,7 +80,8 @@ Partial Public Class frmPol_Alta
         If CtaID = 0 And iPagos >= 0 And sMonto <> 0 Then
             'Referencia el numero de pago
             'Referenciar el numero de la cuenta
-            If grdPoliza.Rows(Fila).Cells(colIdMovCompl_Pago.Name).Value.ToString <> "" Then
+            If grdPoliza.Rows(Fila).Cells(colIdMovCompl_Pago.Name).Value.ToString <> "" And _
+                grdPoliza.Rows(Fila).Cells(colIdMovCompl_Pago.Name).Value.ToString <> "-1" Then
                 N_Pago = grdPoliza.Rows(Fila).Cells(colIdMovCompl_Pago.Name).Value
                 ' N_Pago indexes aPagos directly, so the cell must hold a position inside that
                 ' array.
