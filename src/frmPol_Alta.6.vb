@@ -429,7 +429,7 @@ Partial Public Class frmPol_Alta
                 Beep()
                 MsgBox("El caracter: """ & e.KeyChar & """ no es válido para el campo actual", MsgBoxStyle.Information, Text)
                 e.Handled = True
-            ElseIf oTx.Name = txNumPoliza.Name AndAlso CS_SoloNumeros(oTx.Text).Length > 18 Then
+            ElseIf oTx.Name = txNumPoliza.Name AndAlso Char.IsDigit(e.KeyChar) AndAlso CS_SoloNumeros(oTx.Text).Length - CS_SoloNumeros(oTx.SelectedText).Length >= 18 Then
                 Beep()
                 e.Handled = True
             End If
@@ -533,7 +533,7 @@ Partial Public Class frmPol_Alta
                 Exit Sub
             End If
 
-            iNumPol = CLng(txNumPoliza.Text)
+            iNumPol = CLng(sNumPol)
         End If
 
         ' The number is redisplayed with group separators, e.g. 12345 becomes "12,345" in the
