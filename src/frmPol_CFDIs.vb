@@ -239,7 +239,7 @@ L2:
         sUUID = grdCFDIs.Rows(X).Cells(colUUID.Name).Value
         iPos = Array.IndexOf(aMov, sUUID)
         If iPos >= 0 Then
-          sPanel = "pan" & iPos.ToString("00")
+          sPanel = "pan" & X.ToString("00")
           objPan = panGrd.Controls(sPanel)
           panGrd.Controls.Remove(objPan)
         End If
@@ -401,6 +401,13 @@ L2:
     If boInicio Then
       sTipoPoliza = sArgum(2)
       txPoliza.Text = sArgum(2)
+      For iRow = 0 To grdCFDIs.Rows.Count - 1
+        Dim panOld As Panel = panGrd.Controls("pan" & iRow.ToString("00"))
+        If panOld IsNot Nothing Then
+          panGrd.Controls.Remove(panOld)
+          subDesecharPanel(panOld)
+        End If
+      Next
       ReDim aMov(0)
       ReDim aVisMovs(0)
     End If
@@ -542,9 +549,18 @@ L3:
     Dim pan As Panel = panGrd.Controls(sPanel)
     pan.Visible = False
     panGrd.Controls.Remove(pan)
+    ' The panel may hold the control whose event is still running, so it is released afterwards.
+    Me.BeginInvoke(New Action(Of Panel)(AddressOf subDesecharPanel), pan)
 
     subVerifMovsPoliza(iRow, True)
 
+  End Sub
+
+  Private Sub subDesecharPanel(pan As Panel)
+    For Each ctl As Control In pan.Controls
+      If ctl.BackgroundImage IsNot Nothing Then ctl.BackgroundImage.Dispose()
+    Next
+    pan.Dispose()
   End Sub
 
   Private Sub subVerifMovsPoliza(iRow As Integer, boRecargar As Boolean)
