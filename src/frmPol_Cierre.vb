@@ -184,7 +184,7 @@ Public Class frmPol_Cierre
         Dim iRow As Integer = grdPoliza.CurrentCell.RowIndex
         If iRow = 0 Then Exit Sub
         iRow = 0
-        grdPoliza.Rows(iRow).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iRow).Cells(iCol)
 
         subVerificarEstado(False)
     End Sub
@@ -195,7 +195,7 @@ Public Class frmPol_Cierre
         Dim iRow As Integer = grdPoliza.CurrentCell.RowIndex
         If iRow = 0 Then Exit Sub
         iRow -= 1
-        grdPoliza.Rows(iRow).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iRow).Cells(iCol)
 
         subVerificarEstado(False)
     End Sub
@@ -206,7 +206,7 @@ Public Class frmPol_Cierre
         Dim iRow As Integer = grdPoliza.CurrentCell.RowIndex
         If iRow = grdPoliza.Rows.Count - 1 Then Exit Sub
         iRow += 1
-        grdPoliza.Rows(iRow).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iRow).Cells(iCol)
 
         subVerificarEstado(False)
     End Sub
@@ -217,7 +217,7 @@ Public Class frmPol_Cierre
         Dim iRow As Integer = grdPoliza.CurrentCell.RowIndex
         If iRow = grdPoliza.Rows.Count - 1 Then Exit Sub
         iRow = grdPoliza.Rows.Count - 1
-        grdPoliza.Rows(iRow).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iRow).Cells(iCol)
 
         subVerificarEstado(False)
     End Sub
@@ -268,7 +268,7 @@ Public Class frmPol_Cierre
 
         Dim sCad As String = "IdPoliza = " & drPol.Item("IdPoliza")
         Dim iPer As Integer = 13
-        If pfrPolMov_DataSet(adPolMov, dsPolMov, sCad) Then Close()
+        If pfrPolMov_DataSet(adPolMov, dsPolMov, sCad) Then Close() : Exit Sub
         Dim cm1CBPM As New OleDbCommandBuilder(adPolMov)
 
         ' Each movement is reset to IdPoliza 0 with zero amounts and saved at once. An error jumps
@@ -852,7 +852,7 @@ L0:
 
             txConceptoPoliza.Text = drPol.Item("Concepto")
 
-            If drPol.Item("FechaRegistro") <= pffFecha_Busq(DateSerial(1900, 1, 1), False) Then
+            If drPol.Item("FechaRegistro") > DateSerial(1900, 1, 1) Then
                 boUs1 = False
                 boUs2 = False
                 sUs = ""
@@ -1349,7 +1349,7 @@ L0:
                         If sIdCtaAsoc <> 0 Then
                             drCC2 = dsCC.Tables("Catalogo_Cuentas").Rows.Find(sIdCtaAsoc)
                             If Not drCC2 Is Nothing Then
-                                dr = dsCC.Tables("Catalogo_Cuentas").Select("NumCta = '" & drCC2.Item("NumCta") & "'")
+                                dr = dsCC2.Tables("Catalogo_Cuentas").Select("NumCta = '" & drCC2.Item("NumCta") & "'")
                                 If dr Is Nothing Or dr.Length = 0 Then
                                     sIdCtaAsoc = 0
                                 Else
@@ -1367,7 +1367,7 @@ L0:
                             Exit Sub
                         End If
 
-                        dr = dsCC.Tables("Catalogo_Cuentas").Select("NumCta = '" & drCC2.Item("NumCta") & "'")
+                        dr = dsCC2.Tables("Catalogo_Cuentas").Select("NumCta = '" & drCC2.Item("NumCta") & "'")
                         If dr Is Nothing Or dr.Length = 0 Then
                             subCerrarConError("No se puede localizar la Cuenta de Acumulable """ & drCC2.Item("NumCta") & """  " & drCC2.Item("NomCta") & " en el ejercicio " & AP_Ejercicio & vbCrLf & _
                                               "Esa cuenta es necesaria para crear la Cuenta Afectable " & Chr(34) & aBal(i).NumCta & Chr(34) & "  " & aBal(i).NomCta & " en el ejercicio " & AP_Ejercicio)
