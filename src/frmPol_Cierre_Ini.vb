@@ -297,7 +297,7 @@ L0:
             Msj &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         End If
         MsgBox(Msj, MsgBoxStyle.Critical, Me.Text)
-        Resume Next
+        Err.Clear()
         Return True
     End Function
 
@@ -315,7 +315,7 @@ L0:
         If chkMostarTodasCtas.Checked = False Then
             strSQL = "CodAgrup = '305.01' AND " & strSQL
         End If
-        If pfrCC_DataSet2(ds, strSQL) Then Return True
+        If pfrCC_DataSet2(ds, strSQL) Then boEnProceso = False : Return True
 
         cbCC_Num_Util.DataSource = Nothing
         cbCC_Nom_Util.DataSource = Nothing
@@ -371,7 +371,7 @@ L0:
         If chkMostarTodasCtas.Checked = False Then
             strSQL = "CodAgrup = '305.02' AND " & strSQL
         End If
-        If pfrCC_DataSet2(ds, strSQL) Then Return True
+        If pfrCC_DataSet2(ds, strSQL) Then boEnProceso = False : Return True
 
         cbCC_Num_Perd.DisplayMember = "NumCta"
         cbCC_Num_Perd.ValueMember = "IdCta"
@@ -467,7 +467,7 @@ L0:
         Exit Sub
 L0:
         MsgBox("Error al dar formato a la pantalla." & vbCrLf & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
-        Resume Next
+        Err.Clear()
         boEnProceso = boEnPro
         Close()
     End Sub
