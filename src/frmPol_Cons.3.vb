@@ -75,7 +75,6 @@ Partial Public Class frmPol_Cons
         If cbMostrarPeriodo.SelectedValue = iPeriodoAct Then Exit Sub
 
         boEnProceso = True
-        iPeriodoAct = cbMostrarPeriodo.SelectedValue
 
         ' Entries of type 'INI' and those dated on or before 1/1/1900 are always excluded. Index 0
         ' shows all periods; any other index adds its period value to the filter.
@@ -85,10 +84,17 @@ Partial Public Class frmPol_Cons
         End If
 
         'Reordena Variable Datos
-        If pfrPol_DataSet(adapterPol, dsPol, sFiltro) Then Exit Sub
+        If pfrPol_DataSet(adapterPol, dsPol, sFiltro) Then
+            boEnProceso = False
+            Exit Sub
+        End If
 
         Dim dsCB As New DataSet
-        If pfrPol_cbPoliza_DataSet(dsCB, sFiltro) Then Exit Sub
+        If pfrPol_cbPoliza_DataSet(dsCB, sFiltro) Then
+            boEnProceso = False
+            Exit Sub
+        End If
+        iPeriodoAct = cbMostrarPeriodo.SelectedValue
 
         cbPoliza.DataSource = dsCB.Tables("Poliza")
         cbPoliza.DisplayMember = "Poliza"
@@ -610,14 +616,14 @@ ErrorHandler:
         ' Already at the first row, so there is nothing to move to.
         If iFil = 0 Then Exit Sub
         iFil = iFil - 1
-        grdPoliza.Rows(iFil).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iFil).Cells(iCol)
         subVerificarEstado(False)
     End Sub
     Private Sub cmdMov_Elim_Click(sender As Object, e As EventArgs) Handles cmdMov_Elim.Click
         If Me.grdPoliza.Rows.Count < 1 Then Exit Sub
 
         If IsNothing(grdPoliza.CurrentRow) Then
-            grdPoliza.Rows(0).Selected = True
+            grdPoliza.CurrentCell = grdPoliza.Rows(0).Cells(colNumCuenta.Index)
         End If
 
         Dim iFil As Integer = grdPoliza.CurrentRow.Index
@@ -663,7 +669,7 @@ ErrorHandler:
 
         If iFil = 0 Then Exit Sub
         iFil = 0
-        grdPoliza.Rows(iFil).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iFil).Cells(iCol)
         subVerificarEstado(False)
     End Sub
     Private Sub cmdMov_Siguiente_Click(sender As Object, e As EventArgs) Handles cmdMov_Siguiente.Click
@@ -676,7 +682,7 @@ ErrorHandler:
         If iFil = grdPoliza.Rows.Count - 1 Then Exit Sub
 
         iFil = iFil + 1
-        grdPoliza.Rows(iFil).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iFil).Cells(iCol)
         subVerificarEstado(False)
     End Sub
     Private Sub cmdMov_Ultimo_Click(sender As Object, e As EventArgs) Handles cmdMov_Ultimo.Click
@@ -687,7 +693,7 @@ ErrorHandler:
 
         If iFil = grdPoliza.Rows.Count - 1 Then Exit Sub
         iFil = grdPoliza.Rows.Count - 1
-        grdPoliza.Rows(iFil).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iFil).Cells(iCol)
         subVerificarEstado(False)
     End Sub
     Private Sub cmdPDF_Click(sender As Object, e As EventArgs) Handles cmdPDF.Click
