@@ -422,8 +422,11 @@ Err_cmdEliminar_Click:
         If iNumCtaB = 0 And iPagos >= 0 And iIdSAT_Pago = -1 And dImpHaber <> 0 Then
             If Not grdPoliza.Rows(i).Cells(Me.colIdMovCompl_Pago.Name).Value.ToString = "" Then
                 If Not grdPoliza.Rows(i).Cells(Me.colIdMovCompl_Pago.Name).Value.ToString = "0" Then
-                    iIdSAT_Pago = grdPoliza.Rows(i).Cells(Me.colIdMovCompl_Pago.Name).Value
-                    iNumCtaB = aPagos(iIdSAT_Pago).IdCtaBan     'Recuperar el Número (IdCta) de Cuenta
+                    Dim iIdComplB As Long = grdPoliza.Rows(i).Cells(Me.colIdMovCompl_Pago.Name).Value
+                    For iNumPag As Integer = 0 To iPagos
+                        If aPagos(iNumPag).IdCompl = iIdComplB Then iIdSAT_Pago = iNumPag : Exit For
+                    Next
+                    If iIdSAT_Pago >= 0 Then iNumCtaB = aPagos(iIdSAT_Pago).IdCtaBan     'Recuperar el Número (IdCta) de Cuenta
                 End If
             End If
         End If
