@@ -245,8 +245,8 @@ Partial Public Class frmPol_Cons
         If txBase.Name = txFecha.Name Then
             sParaTX = sParaTX & ","
             sParaTX = sParaTX & "/- "
-            sParaTX = sParaTX & "ABCDEFGHIJKLMNOPQRSTVWXYZ"
-            sParaTX = sParaTX & LCase("ABCDEFGHIJKLMNOPQRSTVWXYZ")
+            sParaTX = sParaTX & "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+            sParaTX = sParaTX & LCase("ABCDEFGHIJKLMNOPQRSTUVWXYZ")
         ElseIf txBase.Name = txNumPoliza.Name Then
             sParaTX = sParaTX & ","
         Else
@@ -265,7 +265,7 @@ Partial Public Class frmPol_Cons
                 MsgBox("El caracter: """ & e.KeyChar & """ no es válido para el campo actual", MsgBoxStyle.Information, Me.Text)
                 e.Handled = True
             ElseIf txBase.Name = txNumPoliza.Name Then
-                If CS_SoloNumeros(txBase.Text).Length > 18 Then
+                If Char.IsDigit(e.KeyChar) AndAlso CS_SoloNumeros(txBase.Text).Length - CS_SoloNumeros(txBase.SelectedText).Length >= 18 Then
                     Beep()
                     e.Handled = True
                 End If
@@ -392,7 +392,7 @@ Partial Public Class frmPol_Cons
                 e.Cancel = True
                 Exit Sub
             Else
-                dbNumPoliza = CLng(txNumPoliza.Text)
+                dbNumPoliza = CLng(sDato)
             End If
         End If
 
