@@ -107,7 +107,7 @@ Partial Public Class frmPol_Cons
                 End If
                 MsgBox("Error al cargar los datos de la Póliza" & vbNewLine & sFiltro, MsgBoxStyle.Critical, Me.Text)
                 bln = False
-                Resume L1
+                GoTo L1
 L1:
                 boGuardado = False
                 Me.Close()
