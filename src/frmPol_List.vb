@@ -467,6 +467,7 @@ Public Class frmPol_List
 
         ' pfrPol_List_DataSet returns True on failure. The grid keeps its previous data.
         If pfrPol_List_DataSet(datPol, strFiltroPol) = True Then
+            boEnProceso = False
             Return True
         End If
 
@@ -547,6 +548,7 @@ L_subCargarDatos_Err:
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
 
         'Salir con error
+        boEnProceso = False
         Return True
     End Function
 
