@@ -23,8 +23,8 @@ Public Class frmPol_Movs
         If Me.ActiveControl.Text Is Nothing OrElse Me.ActiveControl.Text = "" Then
             If Me.ActiveControl.Name = grdPoliza.Name Then
                 With CType(Me.ActiveControl, DataGridView)
-                    If .CurrentCell.FormattedValue IsNot Nothing AndAlso _
-                     .CurrentCell.FormattedValue <> "" Then
+                    If .CurrentCell IsNot Nothing AndAlso .CurrentCell.FormattedValue IsNot Nothing AndAlso _
+                     .CurrentCell.FormattedValue.ToString <> "" Then
                         Clipboard.Clear()
                         Clipboard.SetText(.CurrentCell.FormattedValue.ToString)
                     Else
@@ -44,8 +44,8 @@ Public Class frmPol_Movs
         If Me.ActiveControl.Text Is Nothing OrElse Me.ActiveControl.Text = "" Then
             If Me.ActiveControl.Name = grdPoliza.Name Then
                 With CType(Me.ActiveControl, DataGridView)
-                    If .CurrentCell.FormattedValue IsNot Nothing AndAlso _
-                     .CurrentCell.FormattedValue <> "" Then
+                    If .CurrentCell IsNot Nothing AndAlso .CurrentCell.FormattedValue IsNot Nothing AndAlso _
+                     .CurrentCell.FormattedValue.ToString <> "" Then
                         Clipboard.Clear()
                         Clipboard.SetText(.CurrentCell.FormattedValue.ToString)
                     Else
