@@ -111,7 +111,7 @@ Public Class frmPol_SdoIni
         If ActiveControl.Text Is Nothing OrElse ActiveControl.Text = "" Then
             If ActiveControl.Name = grdPoliza.Name Then
                 Dim grd As DataGridView = DirectCast(ActiveControl, DataGridView)
-                If Not grd.CurrentCell.FormattedValue Is Nothing Then
+                If Not grd.CurrentCell Is Nothing AndAlso Not grd.CurrentCell.FormattedValue Is Nothing Then
                     If grd.CurrentCell.FormattedValue <> "" Then
                         System.Windows.Forms.Clipboard.Clear()
                         System.Windows.Forms.Clipboard.SetText(grd.CurrentCell.FormattedValue.ToString)
@@ -133,7 +133,7 @@ Public Class frmPol_SdoIni
         If ActiveControl.Text Is Nothing OrElse ActiveControl.Text = "" Then
             If ActiveControl.Name = grdPoliza.Name Then
                 Dim grd As DataGridView = DirectCast(ActiveControl, DataGridView)
-                If Not grd.CurrentCell.FormattedValue Is Nothing Then
+                If Not grd.CurrentCell Is Nothing AndAlso Not grd.CurrentCell.FormattedValue Is Nothing Then
                     If grd.CurrentCell.FormattedValue <> "" Then
                         System.Windows.Forms.Clipboard.Clear()
                         System.Windows.Forms.Clipboard.SetText(grd.CurrentCell.FormattedValue.ToString)
@@ -203,7 +203,7 @@ Public Class frmPol_SdoIni
 
         If iFila = 0 Then Exit Sub
         iFila -= 1
-        grdPoliza.Rows(iFila).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iFila).Cells(iCol)
         subVerificarEstado(False)
 
     End Sub
@@ -214,7 +214,7 @@ Public Class frmPol_SdoIni
     Private Sub cmdMov_Elim_Click(sender As Object, e As EventArgs) Handles cmdMov_Elim.Click
         If iEstado = 0 Then Exit Sub
         If grdPoliza.Rows.Count < 1 Then Exit Sub
-        If IsNothing(grdPoliza.CurrentRow) Then grdPoliza.Rows(0).Selected = True
+        If IsNothing(grdPoliza.CurrentRow) Then grdPoliza.CurrentCell = grdPoliza.Rows(0).Cells(colNumCuenta.Index)
         Dim iFila As Integer = grdPoliza.CurrentRow.Index
         If iFila > grdPoliza.Rows.Count - 1 Then iFila = 0
         If Not grdPoliza.Item(colNumCuenta.Index, iFila).Value Is Nothing Then
@@ -263,7 +263,7 @@ Public Class frmPol_SdoIni
 
         If iFila = 0 Then Exit Sub
         iFila = 0
-        grdPoliza.Rows(iFila).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iFila).Cells(iCol)
         subVerificarEstado(False)
     End Sub
     Private Sub cmdMov_Siguiente_Click(sender As Object, e As EventArgs) Handles cmdMov_Siguiente.Click
@@ -274,7 +274,7 @@ Public Class frmPol_SdoIni
 
         If iFila = grdPoliza.Rows.Count - 1 Then Exit Sub
         iFila += 1
-        grdPoliza.Rows(iFila).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iFila).Cells(iCol)
         subVerificarEstado(False)
     End Sub
     Private Sub cmdMov_Ultimo_Click(sender As Object, e As EventArgs) Handles cmdMov_Ultimo.Click
@@ -285,7 +285,7 @@ Public Class frmPol_SdoIni
 
         If iFila = grdPoliza.Rows.Count - 1 Then Exit Sub
         iFila = grdPoliza.Rows.Count - 1
-        grdPoliza.Rows(iFila).Cells(iCol).Selected = True
+        grdPoliza.CurrentCell = grdPoliza.Rows(iFila).Cells(iCol)
         subVerificarEstado(False)
     End Sub
     Private Sub cmdPegar_Click(sender As Object, e As EventArgs) Handles cmdPegar.Click
@@ -947,7 +947,7 @@ L2:
         If tx.Name = txFecha.Name Then
             sPer_Ok = sPer_Ok & ","
             sPer_Ok = sPer_Ok & "/- "
-            sPer_Ok = sPer_Ok & "ABCDEFGHIJKLMNOPQRSTVWXYZ" & LCase("ABCDEFGHIJKLMNOPQRSTVWXYZ")
+            sPer_Ok = sPer_Ok & "ABCDEFGHIJKLMNOPQRSTUVWXYZ" & LCase("ABCDEFGHIJKLMNOPQRSTUVWXYZ")
         Else
             sPer_Ok = sPer_Ok & "-" & "."
         End If
