@@ -27,9 +27,9 @@ Public Class frmPol_XML
     Dim boDatosCFDIsOK As Boolean = False    'Bandera para indicar que todos los CFDIs registrados están asignados a una transacción
 
     Private Sub cb_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbMostrar.GotFocus, cbTipoSol.GotFocus
-        ' This focus reload passes True, so it also rebuilds the period range, the combo lists and
-        ' the RFC, not only the grid.
-        If boPendiente Then subCargarDatos(True)
+        ' This focus reload passes False, so it refreshes the grid and keeps the period, the combo
+        ' choices and the RFC.
+        If boPendiente Then subCargarDatos(False)
 
         Dim cb As ComboBox = sender
         ' The label name is derived from the control name, for example "cbTipoSol" becomes
@@ -236,7 +236,7 @@ Public Class frmPol_XML
                     ' past the KeyPress filter.
                     For i As Integer = 1 To 13
                         Select Case i
-                            Case < 4 : sCaracteres = "ABCDEFGHIJKLMNOPQRSTVWXYZ"
+                            Case < 4 : sCaracteres = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
                             Case 4 : sCaracteres = "0123456"
                             Case 11 : sCaracteres = "/"
                             Case Else : sCaracteres = "0123456789"
@@ -327,6 +327,7 @@ Public Class frmPol_XML
                             If pfrPol_XML_Compl(lCompl, grdXML.Rows(i).Cells("IdPoliza").Value, rwMov("IdMovPoliza"), iTotCompl) Then
                                 Exit Sub
                             Else
+                                If sPoliza.GetUpperBound(0) <= lTotPol + iTotCompl + dsPol_Movs.Tables("Poliza_Movimiento").Rows.Count Then ReDim Preserve sPoliza(lTotPol + 50 + iTotCompl + dsPol_Movs.Tables("Poliza_Movimiento").Rows.Count)
                                 For iC As Long = 0 To iTotCompl - 1
                                     ' Only the codes CN, CO, CE, CH, TR and OM produce a line; any
                                     ' other complement code is dropped silently.
@@ -648,7 +649,7 @@ Public Class frmPol_XML
         If tx.Name = txNumOrden.Name Then
             ' Letters are accepted in uppercase only; the order number also allows the slash.
             sCaracteres &= "/"
-            sCaracteres &= "ABCDEFGHIJKLMNOPQRSTVWXYZ"
+            sCaracteres &= "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         End If
         ' Backspace, Enter, Ctrl+C, Ctrl+V and Ctrl+X pass through so editing and the clipboard
         ' still work. Pasted text is not filtered here.
@@ -670,7 +671,7 @@ Public Class frmPol_XML
             End If
         End If
     End Sub
-    Private Sub tx_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txTotCtas.LostFocus, txEM_RFC.LostFocus
+    Private Sub tx_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txNumOrden.LostFocus, txNumTramite.LostFocus, txTotCtas.LostFocus, txEM_RFC.LostFocus
         Dim tx As TextBox = sender
         Dim sLb = "lb" & Mid(tx.Name, 3)
         If Mid(sLb, sLb.Length) = "1" Or Mid(sLb, sLb.Length) = "2" Then
@@ -706,9 +707,10 @@ Public Class frmPol_XML
             iPeriodo = modDef.AP_Ejercicio_Periodo
             Dim valor As DateTime = DateSerial(Ejercicio, modDef.AP_Ejercicio_Periodo, 1)
             If valor < dtPeriodo.MinDate Then valor = dtPeriodo.MinDate
+            If valor > dtPeriodo.MaxDate Then valor = dtPeriodo.MaxDate
             ' The period is set while boEnProceso is True, so dtSelect_ValueChanged does not start
             ' a second load.
-            dtPeriodo.Value = DateSerial(Ejercicio, modDef.AP_Ejercicio_Periodo, 1)
+            dtPeriodo.Value = valor
 
             ' Both reference fields share one row. subVerificarEstado shows only the one that
             ' applies to the request type.
@@ -843,7 +845,7 @@ Public Class frmPol_XML
 Err_Carga:
         MsgBox("Error al cargar los datos de la Balanza de comprobación" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
-        boEnProceso = False : subCargarDatos = False
+        boEnProceso = False : subCargarDatos = True
         Exit Function
         Resume
     End Function
@@ -922,12 +924,18 @@ Err_Carga:
         lbMovimientos.Text = "Movimientos de la Póliza " & sPoliza
         oDs.Dispose() : oDs = Nothing
 
+        ' This marks the entry as loaded so the next call to subVerificarEstado skips the reload.
+        IdPolGrdAct = IdPolizaAct
+        If grdPoliza.CurrentCell Is Nothing Then
+            IdPolMovAct = 0
+            grdCompl.Rows.Clear()
+            lbCompl.Text = "Complementos de la Póliza " & sPoliza
+            Return False
+        End If
         ' The first movement becomes current after the fill, and its complements are loaded for
         ' it.
         lRow = grdPoliza.CurrentCell.RowIndex
         IdPolMovAct = grdPoliza.Rows(lRow).Cells(colIdMovPol.Name).Value
-        ' This marks the entry as loaded so the next call to subVerificarEstado skips the reload.
-        IdPolGrdAct = IdPolizaAct
 
         Return subCargarComplemento()
     End Function
