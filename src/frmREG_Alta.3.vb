@@ -151,7 +151,9 @@ Partial Public Class frmREG_Alta
 
         Try
             ' Image.FromFile keeps the file locked while picDepo shows the image.
+            Dim imgAnterior As Image = picDepo.Image
             picDepo.Image = Image.FromFile(ofdEmp.FileName)
+            If imgAnterior IsNot Nothing Then imgAnterior.Dispose()
         Catch ex As Exception
             MsgBox("Erro al cargar la imagen." & vbNewLine & ex.Message, MsgBoxStyle.Critical, Text)
             Exit Sub
@@ -203,13 +205,15 @@ Partial Public Class frmREG_Alta
             sArchivos = sArchivos & CS_Trim(sArchS)
         End If
 
+        ' Cleared so the PDF attached above is not attached again below.
+        sArchS = ""
         subSolicitudINA(sArchS)
 
         If sArchS <> "" Then
             If sArchivos <> "" Then
                 sArchivos = sArchivos & "||"
             End If
-            sArchivos = sArchivos & CS_Trim(sArchivoDeposito)
+            sArchivos = sArchivos & CS_Trim(sArchS)
         End If
 
         sArchS = sArchivoDeposito
