@@ -37,6 +37,7 @@ Public Class frmUT_ConfigAdd
         boError = subCargarDatos()
         If boError Then
             boCerrarForm = True
+            Me.Close()
         Else
             'Aquí registramos el formualrio en la lista de formularios activos, ya que tuvo éxito
             frmAP_Menu.tsmi_UT_ConfigAdd.Checked = True
