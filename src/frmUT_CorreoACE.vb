@@ -50,7 +50,7 @@ Public Class frmUT_CorreoACE
             End If
 
             txAdjunto2.Text = AP_DBu_EMA
-            txAdjunto2.ReadOnly = False
+            txAdjunto2.ReadOnly = True
             txAdjunto2.BackColor = Color.AliceBlue
             cmdAdjuntar2.Enabled = False
         Else
@@ -139,6 +139,8 @@ Public Class frmUT_CorreoACE
             End If
         End If
 
+        Dim boCerrada As Boolean = False
+        Try
         ' Adjunto 2
         If txAdjunto2.Text <> "" Then
             If chkEM_Adjuntar.Checked Then
@@ -155,6 +157,7 @@ Public Class frmUT_CorreoACE
                 If pfrEMA_Cerrar(False, "-") Then
                     MsgBox("No ha sido posible cerrar la empresa actual", MsgBoxStyle.Critical, Me.Text) : Exit Sub
                 End If
+                boCerrada = True
 
                 ' Adjunta la empresa actual ... 
                 Dim stNN, stNU As String
@@ -192,9 +195,11 @@ Public Class frmUT_CorreoACE
         ' Envia correo a soporte
         pfw_CorreoACE(txAsunto.Text, stHTM, False, stAd)
 
+        Finally
         ' Regresa archivo a la misma empresa 
 
-        If chkEM_Adjuntar.Checked Then pfrEMA_Abrir(txAdjunto2.Text, "", False)
+        If boCerrada Then pfrEMA_Abrir(txAdjunto2.Text, "", False)
+        End Try
 
     End Sub
 
@@ -339,7 +344,7 @@ ErrPant:
         Dim regClave As RegistryKey
 
         ' If the key is missing, the contact fields stay empty and sRegA keeps "".
-        regClave = Registry.LocalMachine.OpenSubKey("SOFTWARE\DalraVia\ZenroRel_2026", True)
+        regClave = Registry.LocalMachine.OpenSubKey("SOFTWARE\DalraVia\ZenroRel_2026", False)
 
         ' Cargar datos de la empresa almacenados en el registro
         If Not regClave Is Nothing Then
@@ -348,6 +353,7 @@ ErrPant:
             txCorreo.Text = regClave.GetValue("Correo")
             txTel.Text = regClave.GetValue("Telefono")
             sRegA = regClave.GetValue("RegistradoA")
+            regClave.Close()
         End If
 
         chkEM_Adjuntar.Enabled = AP_DBg_EMA <> ""
@@ -358,6 +364,7 @@ ErrPant:
 
         Exit Function
 ErrExi:
+        boEnProceso = False
         If Err.Number <> 0 Then
             stMs += vbCrLf & "Error # " + CStr(Err.Number) + "; " + Err.Description
         End If
