@@ -207,6 +207,7 @@ Public Class frmUT_DescargaCFDIs
         If iEstadoDescarga > 0 Then
             e.Cancel = True
             Me.Visible = False
+            Exit Sub
         End If
 
         Try
@@ -511,9 +512,8 @@ Public Class frmUT_DescargaCFDIs
 HayError:
         MsgBox("Error al cargar los datos" & vbNewLine & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
         Dim boJunk As Boolean = False
-        ' Each failing statement shows the message and execution continues with the next
-        ' statement.
-        Resume Next
+        ' A failing statement shows the message and ends the load with True.
+        boEnProceso = False
 
         Return True
     End Function
@@ -555,7 +555,7 @@ HayError:
             If iPos = -1 Then subMensaje(sTemp)
 
             boWB_Activo = False
-            wbSAT = New WebBrowser
+            If wbSAT Is Nothing Then wbSAT = New WebBrowser
             ' Removing before adding keeps at most one handler attached.
             RemoveHandler wbSAT.DocumentCompleted, AddressOf wbSAT_DocumentCompleted
             AddHandler wbSAT.DocumentCompleted, AddressOf wbSAT_DocumentCompleted
@@ -683,10 +683,11 @@ HayError:
                         If Not chkDescargaSoloMes.Checked Then
                             ' One query per calendar month. Day 0 tells subDescargarRecibidos to
                             ' leave the day field alone, so the whole month is searched.
-                            For iMes As Integer = iMes_I To iMes_F
-                                sPaso = "Validando datos recibidos del período " & pffFecha(fInicio, "FMA", True)
+                            For iMes As Integer = 0 To (fFin.Year - fInicio.Year) * 12 + fFin.Month - fInicio.Month
+                                Dim dMes As Date = fInicio.AddMonths(iMes)
+                                sPaso = "Validando datos recibidos del período " & pffFecha(dMes, "FMA", True)
                                 subMensaje(sPaso)
-                                subDescargarRecibidos(iAnyo, iMes, 0)
+                                subDescargarRecibidos(dMes.Year, dMes.Month, 0)
                             Next
                         Else
                             ' Day mode widens the range by 3 days on each side. For example, a
@@ -823,7 +824,7 @@ HayError:
                         If ts.Minutes > 0 Then
                             ' Converting the ticks to a Date prints the elapsed time as a clock.
                             ' This holds only below 24 hours.
-                            sMsj = String.Format("Esperando datos de descarga ({0:HH:mm:ss})  -  {1}", New Date(ts.Ticks), elmTagProgress.Style.ToString)
+                            sMsj = String.Format("Esperando datos de descarga ({0:HH:mm:ss})  -  {1}", New Date(ts.Ticks), If(elmTagProgress IsNot Nothing, elmTagProgress.Style, ""))
                             If ts.Minutes >= iTiempoEspera Then boAwait = False
 
                             If lbEstado.Text <> sMsj Then
@@ -936,10 +937,16 @@ HayError:
                     Dim elmTagProgress As HtmlElement = wbSAT.Document.GetElementById("ctl00_MainContent_UpdateProgress1")
                     If elmTagProgress IsNot Nothing Then
                         ' With OrElse, the loop keeps going until the progress element is hidden
-                        ' and more than 100,000 passes have run.
+                        ' and more than 100,000 passes have run, or the wait time runs out.
                         boAwait = elmTagProgress.Style <> "display: none;" OrElse Not (iCont > 100000)
                     End If
                     iCont += 1
+                    If Now.Subtract(dtEspera).TotalMinutes >= iTiempoEspera Then boAwait = False
+
+                    If boCancelar Then
+                        subCancelar()
+                        Exit Sub
+                    End If
                 End While
 
                 iCont = 0
@@ -968,7 +975,7 @@ HayError:
                         Dim sMsj As String = String.Format("Esperando datos de descarga ({0})", ts.Seconds.ToString("0"))
                         If ts.Minutes > 0 Then
                             sPaso = "Proceso Descarga Emitidos - Esperando datos de descarga paso 6c"
-                            sMsj = String.Format("Esperando datos de descarga ({0:HH:mm:ss})  -  {1}", New Date(ts.Ticks), elmPnlResultados.Style.ToString)
+                            sMsj = String.Format("Esperando datos de descarga ({0:HH:mm:ss})  -  {1}", New Date(ts.Ticks), If(elmPnlResultados IsNot Nothing, elmPnlResultados.Style, ""))
                             If ts.Minutes >= iTiempoEspera Then boAwait = False
                             If lbEstado.Text <> sMsj Then
                                 If lbEstado.Text.StartsWith(Mid(sMsj, 1, 34)) Then
