@@ -23,18 +23,19 @@ Public Class frmUT_EDU_Exportar
             Exit Sub
         End If
 
-        ' Opened writable under LocalMachine; Nothing here stops the export before any dialog is
+        ' Opened read-only under LocalMachine; Nothing here stops the export before any dialog is
         ' shown.
-        Dim w_keyRAIZ_Eja As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\DalraVia\ZenroRel_2026", True)
+        Dim w_keyRAIZ_Eja As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\DalraVia\ZenroRel_2026", False)
         If w_keyRAIZ_Eja Is Nothing Then
             MsgBox("No ha sido posible crear el registro de la aplicación, es posible que no tenga permisos de administrador para crear el registro", MsgBoxStyle.Critical, Me.Text)
             Exit Sub
         End If
         Dim w_rfc As String
         w_rfc = w_keyRAIZ_Eja.GetValue("RFC")
+        w_keyRAIZ_Eja.Close()
         w_rfc = CS_QuitarGuiones(w_rfc)
         If w_rfc = "" Then w_rfc = "XXXX"
-        w_rfc = "EDU_" & pffFecha(Now, "FLA", True) & ".TXT"
+        w_rfc = w_rfc & "_EDU_" & pffFecha(Now, "FLA", True) & ".TXT"
         '
         Dim fSelectFolder As New SaveFileDialog
         fSelectFolder.Title = "Generación de archivo para exportación de datos"
