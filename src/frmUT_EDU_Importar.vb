@@ -12,13 +12,18 @@ Public Class frmUT_EDU_Importar
             Return
         End If
 
-        Dim rkApp As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\DalraVia\ZenroRel_2026", True)
+        Dim rkApp As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\DalraVia\ZenroRel_2026", False)
         If rkApp Is Nothing Then
             MsgBox("No ha sido posible crear el registro de la aplicación, es posible que no tenga permisos de administrador para crear el registro", MsgBoxStyle.Critical, Me.Text)
             Return
         End If
 
-        Dim sDatosArchivo As String = CStr(rkApp.GetValue("RFC"))
+        Dim sDatosArchivo As String
+        Try
+            sDatosArchivo = CStr(rkApp.GetValue("RFC"))
+        Finally
+            rkApp.Close()
+        End Try
         sDatosArchivo = CS_QuitarGuiones(sDatosArchivo)
         If sDatosArchivo = "" Then sDatosArchivo = "XXXX"
         sDatosArchivo = sDatosArchivo & "_" & pffFecha(Now(), "FLA", True) & ".TXT"
