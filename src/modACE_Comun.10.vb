@@ -222,11 +222,9 @@ Partial Module modACE_Comun
             oCFD_Complemento = oXMLRespaldo.SelectSingleNode("//cfdi:Comprobante/Complemento", oNS_Respaldo)
             If oCFD_Complemento Is Nothing Then oCFD_Complemento = oXMLRespaldo.SelectSingleNode("cfdi:Complemento", oNS_Respaldo)
         End If
-        If oCFD_Complemento Is Nothing Then
-            sError = "No ha sido posible seleccionar el complemento"
-            Return True
+        If oCFD_Complemento IsNot Nothing Then
+            oXMLComprobante.RemoveChild(oCFD_Complemento)
         End If
-        oXMLComprobante.RemoveChild(oCFD_Complemento)
         oCFD_Complemento = Nothing
 
         'Generación del nuevo elemento
@@ -451,13 +449,13 @@ ErrLoad:
         lstrResult = Replace(lstrResult, "ä‚", "Â", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "Ã„", "Ä", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "ä„", "Ä", 1, -1, CompareMethod.Binary)
-        lstrResult = Replace(lstrResult, "Ã¹", "u", 1, -1, CompareMethod.Binary)
+        lstrResult = Replace(lstrResult, "Ã¹", "ù", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "Ã»", "û", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "Ã¼", "ü", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "ä¼", "ü", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "Ã›", "Û", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "Ãœ", "Ü", 1, -1, CompareMethod.Binary)
-        lstrResult = Replace(lstrResult, "ä¹", "u", 1, -1, CompareMethod.Binary)
+        lstrResult = Replace(lstrResult, "ä¹", "ù", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "ä»", "û", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "ä¼", "ü", 1, -1, CompareMethod.Binary)
         lstrResult = Replace(lstrResult, "ä¼", "ü", 1, -1, CompareMethod.Binary)
