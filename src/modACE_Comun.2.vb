@@ -43,8 +43,8 @@ Function CVFecha_Certificado(ByVal sFecha_Certificado As String) As Date
     d = d.AddMinutes(nMin)
     d = d.AddSeconds(nSeg)
     ' obtiene diferencia de horas con gmt.
-    nDia_1 = DateDiff(DateInterval.Hour, Date.UtcNow, Date.Now)
-    If Mid(sFecha_Certificado, 22, 3) = "GMT" Then Return DateAdd(DateInterval.Hour, nDia_1, d) ' agrega la diferencia horaria
+    nDia_1 = TimeZoneInfo.Local.GetUtcOffset(Date.Now).TotalHours
+    If Mid(sFecha_Certificado, 22, 3) = "GMT" Then Return d.AddHours(nDia_1) ' agrega la diferencia horaria
     Return d
 End Function
 
@@ -120,7 +120,7 @@ Function CVFecha(ByVal sFecha As String) As Date
     frutaT = Replace(frutaT, "SEPTEMBER", "09")
     frutaT = Replace(frutaT, "SEP", "09")
     frutaT = Replace(frutaT, "OCTUBRE", "10")
-    frutaT = Replace(frutaT, "OCTUBER", "10")
+    frutaT = Replace(frutaT, "OCTOBER", "10")
     frutaT = Replace(frutaT, "OCT", "10")
     frutaT = Replace(frutaT, "NOVIEMBRE", "11")
     frutaT = Replace(frutaT, "NOVEMBER", "11")
