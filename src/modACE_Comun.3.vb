@@ -10,7 +10,7 @@ Partial Module modACE_Comun
     ''' rest. For example, "2*(3+4)" becomes "2*7" and returns 14. An unknown prefix before "(" sets
     ''' cmErr to 1 and returns 0.
     ''' </summary>
-    Public Function EvalCM(sValStr As String, cmErr As Long) As Double
+    Public Function EvalCM(sValStr As String, ByRef cmErr As Long) As Double
         ' Runtime errors are skipped, so bad input yields the result already set, 0 by default,
         ' and never an exception.
         On Error Resume Next
@@ -85,7 +85,7 @@ eEvalCME:
         Exit Function
     End Function
     ''' <summary>
-    ''' Evaluates a bracket-free expression in passes: every % first, then /, *, + and finally -,
+    ''' Evaluates a bracket-free expression in passes: every % first, then /, *, - and finally +,
     ''' each pass finishing before the next starts. Each step swaps "left op right" for its result
     ''' in the text.
     ''' </summary>
@@ -116,7 +116,7 @@ eEvalCME:
             'Siguiente porcentaje
             vPos = InStrRev(sStr, "%", , vbTextCompare)
         Loop
-        ' Only division is searched from the left, so "8/4/2" is (8/4)/2 = 1.
+        ' Division and subtraction are searched from the left, so "8/4/2" is (8/4)/2 = 1.
         vPos = InStr(1, sStr, "/")
         Do While vPos > 0
             'obtener numero a la derecha
@@ -155,6 +155,30 @@ eEvalCME:
             'Siguiente multiplicacion
             vPos = InStrRev(sStr, "*", , vbTextCompare)
         Loop
+        'Restas
+        sStr = Replace(sStr, "-+", "-")
+        vPos = fpPrimeraResta(sStr)
+        ' Starting at 2 leaves a lone leading minus, the sign of the result, untouched.
+        Do While vPos > 1
+            'miro si el carater precedente es un menos
+            a = Mid(sStr, vPos - 1, 1)
+            ' In "5--3" the pass takes the first minus, reads "-3" as the right operand
+            ' and yields 5-(-3) = 8.
+            If a = "-" Then vPos = vPos - 1
+            'obtener numero a la derecha
+            vDer = fpEncuentraOper(sStr, vPos, True)
+            a = Mid(sStr, vPos + 1, vDer - vPos)
+            vDer0 = CS_Null(a)
+            'obener numero a la izq
+            vIzq = fpEncuentraOper(sStr, vPos, False)
+            a = Mid(sStr, vIzq, vPos - vIzq)
+            vIzq0 = CS_Null(a)
+            vVal = vIzq0 - vDer0
+            'Sustituir
+            sStr = Mid(sStr, 1, vIzq - 1) & pffNum(vVal, "DECALL", 0) & Mid(sStr, vDer + 1)
+            'Siguiente resta
+            vPos = fpPrimeraResta(sStr)
+        Loop
         'Sumas
         vPos = InStrRev(sStr, "+", , vbTextCompare)
         Do While vPos > 0
@@ -173,32 +197,23 @@ eEvalCME:
             'Siguiente suma
             vPos = InStrRev(sStr, "+", , vbTextCompare)
         Loop
-        'Restas
-        vPos = InStrRev(sStr, "-", , vbTextCompare)
-        ' Starting at 2 leaves a lone leading minus, the sign of the result, untouched.
-        Do While vPos > 1
-            'miro si el carater precedente es un menos
-            a = Mid(sStr, vPos - 1, 1)
-            ' In "5--3" the pass steps back to the first minus, reads "-3" as the right operand
-            ' and yields 5-(-3) = 8.
-            If a = "-" Then vPos = vPos - 1
-            'obtener numero a la derecha
-            vDer = fpEncuentraOper(sStr, vPos, True)
-            a = Mid(sStr, vPos + 1, vDer - vPos)
-            vDer0 = CS_Null(a)
-            'obener numero a la izq
-            vIzq = fpEncuentraOper(sStr, vPos, False)
-            a = Mid(sStr, vIzq, vPos - vIzq)
-            vIzq0 = CS_Null(a)
-            vVal = vIzq0 - vDer0
-            'Sustituir
-            sStr = Mid(sStr, 1, vIzq - 1) & pffNum(vVal, "DECALL", 0) & Mid(sStr, vDer + 1)
-            'Siguiente resta
-            vPos = InStrRev(sStr, "-", , vbTextCompare)
-        Loop
 
         'Devolver resultado
         EvalFunc = sStr
+    End Function
+    ''' <summary>
+    ''' Returns the position of the first minus that is a subtraction, that is one not at the start
+    ''' and not right after another operator, or 0 when there is none.
+    ''' </summary>
+    Private Function fpPrimeraResta(sValOper As String) As Long
+        Dim vPos As Long
+        fpPrimeraResta = 0
+        For vPos = 2 To Len(sValOper)
+            If Mid(sValOper, vPos, 1) = "-" And InStr(1, "+-*/%", Mid(sValOper, vPos - 1, 1)) = 0 Then
+                fpPrimeraResta = vPos
+                Exit Function
+            End If
+        Next
     End Function
     ''' <summary>
     ''' Returns where the operand next to the operator at lIni ends (boIzqDer True, scanning right)
@@ -276,7 +291,7 @@ eEvalCME:
         i = InStr(1, sValStrIIF, ",")
         If i = 0 Then
             'No hay condicion ERROR
-            Eval_IIF_CM = EvalCM(sValStrIIF, 0)
+            Eval_IIF_CM = EvalCM(Mid(sValStrIIF, 4), 0)
             GoTo eEvalIIFe
         Else
             sResCond = Mid(sValStrIIF, 5, i - 5)
@@ -285,7 +300,7 @@ eEvalCME:
         vPos = InStr(i + 1, sValStrIIF, ",")
         If vPos = 0 Then
             'No hay segundo operador ERROR
-            Eval_IIF_CM = EvalCM(sValStrIIF, 0)
+            Eval_IIF_CM = EvalCM(Mid(sValStrIIF, 4), 0)
             GoTo eEvalIIFe
         Else
             sResComIIF = Mid(sValStrIIF, i + 1, vPos - i - 1)
@@ -450,14 +465,14 @@ eEvCondNext:
                 'No hay condicon = condicion. Es una funcion
                 lLenCond = 5
                 ' Mid raises an error when its start is below 1, that is when "(" is within the
-                ' first five characters. The first four characters are then taken instead.
+                ' first five characters. The characters before "(" are then taken instead.
                 Err.Clear()
-                ' The four-character window ends one character before "(", leaving room for one
-                ' space, as in "NOT (True)".
-                sResCond = Trim(Mid(sTFrase, lPosIni - 5, 4))
+                ' The five-character window ends right before "(", so it holds "NOT(True)" as well
+                ' as "NOT (True)".
+                sResCond = Trim(Mid(sTFrase, lPosIni - 5, 5))
                 If Err.Number <> 0 Then
-                    sResCond = Trim(Mid(sTFrase, 1, 4))
-                    lLenCond = 4
+                    sResCond = Trim(Mid(sTFrase, 1, lPosIni - 1))
+                    lLenCond = lPosIni - 1
                 End If
                 ' A bracket group with no operator counts as True when its text contains "True"
                 ' anywhere. A NOT in front inverts it and is replaced along with the group, so
@@ -471,6 +486,7 @@ eEvCondNext:
                         sResCond = "True"
                     End If
                     sTemp = Mid(sTFrase, lPosIni - lLenCond, lResLen - (lPosIni - lLenCond) + 1)
+                    If lPosIni > lLenCond Then lPosIni = lPosIni - lLenCond
                 Else
                     If InStr(1, sTemp, "True", vbTextCompare) > 0 Then
                         sResCond = "True"
@@ -515,8 +531,8 @@ eEvCondNext:
                     sResCond = "False"
                 End If
             End If
-            ' Only the first match is replaced, compared without regard to case.
-            sTFrase = Replace(sTFrase, sTemp, sResCond, 1, 1, vbTextCompare)
+            ' Only the first match from the group's start is replaced, compared without regard to case.
+            sTFrase = Mid(sTFrase, 1, lPosIni - 1) & Replace(sTFrase, sTemp, sResCond, lPosIni, 1, vbTextCompare)
             lPosIni = InStr(1, sTFrase, "(")
         Loop
 
@@ -570,7 +586,7 @@ eEvCondNext:
     ''' or 15 also add arithmetic signs, with 15 dropping any AND/OR or comparison found. When
     ''' nothing is found, lLenCond is 0 and lInicioCond equals lInicioBusq.
     ''' </summary>
-    Private Sub subCond1erOp(sCond As String, lInicioBusq As Long, lLenCond As Long, lInicioCond As Long, Optional byTipo As Byte = 0)
+    Private Sub subCond1erOp(sCond As String, lInicioBusq As Long, ByRef lLenCond As Long, ByRef lInicioCond As Long, Optional byTipo As Byte = 0)
         On Error Resume Next
         Dim lPosIniCond As Long
         Dim lPosIniCond2 As Long
