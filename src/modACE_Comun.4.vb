@@ -7,7 +7,7 @@ Partial Module modACE_Comun
     ''' position and lLenCond to its length (3 for AND, 2 for OR and two-char symbols, 1 for single
     ''' symbols, 0 for none). Errors are ignored.
     ''' </summary>
-    Private Sub subCondLastOp(sCond As String, lInicioBusq As Long, lLenCond As Long, lInicioCond As Long, Optional byTipo As Byte = 0)
+    Private Sub subCondLastOp(sCond As String, lInicioBusq As Long, ByRef lLenCond As Long, ByRef lInicioCond As Long, Optional byTipo As Byte = 0)
         'busca operadores al final de la condición
         On Error Resume Next
 
@@ -51,9 +51,9 @@ Partial Module modACE_Comun
         lInicio2 = InStrRev(sCond, "<", Compare:=vbTextCompare)
         lInicio3 = InStrRev(sCond, ">", Compare:=vbTextCompare)
 
-        If lInicio1 > lInicioCond Then lInicioCond = lInicio1 : lLenCond = 1
-        If lInicio2 > lInicioCond Then lInicioCond = lInicio2 : lLenCond = 1
-        If lInicio3 > lInicioCond Then lInicioCond = lInicio3 : lLenCond = 1
+        If lInicio1 > lInicioCond + Math.Max(lLenCond - 1, 0) Then lInicioCond = lInicio1 : lLenCond = 1
+        If lInicio2 > lInicioCond + Math.Max(lLenCond - 1, 0) Then lInicioCond = lInicio2 : lLenCond = 1
+        If lInicio3 > lInicioCond + Math.Max(lLenCond - 1, 0) Then lInicioCond = lInicio3 : lLenCond = 1
 
         ' Types 10 and 15 also scan arithmetic operators; every other non-zero type stops after
         ' comparisons.
@@ -70,9 +70,9 @@ Partial Module modACE_Comun
             lInicio3 = InStrRev(sCond, "+", Compare:=vbTextCompare)
             If lInicio1 > lInicioCond Then lInicioCond = lInicio1 : lLenCond = 2
             If lInicio2 > lInicioCond Then lInicioCond = lInicio2 : lLenCond = 2
-            If lInicio3 > lInicioCond Then lInicioCond = lInicio3 : lLenCond = 1
+            If lInicio3 > lInicioCond + Math.Max(lLenCond - 1, 0) Then lInicioCond = lInicio3 : lLenCond = 1
             lInicio1 = InStrRev(sCond, "-", Compare:=vbTextCompare)
-            If lInicio1 > lInicioCond Then lInicioCond = lInicio1 : lLenCond = 1
+            If lInicio1 > lInicioCond + Math.Max(lLenCond - 1, 0) Then lInicioCond = lInicio1 : lLenCond = 1
 
             lInicio1 = InStrRev(sCond, "/", Compare:=vbTextCompare)
             lInicio2 = InStrRev(sCond, "%", Compare:=vbTextCompare)
@@ -147,8 +147,6 @@ Partial Module modACE_Comun
         End If
 
 
-        ' The case match ignores letter case, but the time checks below compare sTipoAdj exactly,
-        ' so "fl-hm" prints no time.
         Select Case UCase(sTipoAdj)           'factura
             Case "FL", "FL-HM"               'lunes, 3 de junio de 2021
                 Select Case Weekday(fFecha, FirstDayOfWeek.Sunday)
@@ -166,7 +164,7 @@ Partial Module modACE_Comun
                     If Year(fFecha) < 2000 Then sSalida = sSalida & " de " & Format(fFecha, "yyyy") Else sSalida = sSalida & " de " & Format(fFecha, "yyyy")
                 End If
 
-                If sTipoAdj = "FL-HM" Then
+                If UCase(sTipoAdj) = "FL-HM" Then
                     sSalida = sSalida & " " & Format(fFecha, "HH:mm")
                 End If
 
@@ -176,11 +174,11 @@ Partial Module modACE_Comun
                     If Year(fFecha) < 2000 Then sSalida = sSalida & " de " & Format(fFecha, "yyyy") Else sSalida = sSalida & " de " & Format(fFecha, "yyyy")
                 End If
 
-                If sTipoAdj = "FSL-HM" Or sTipoAdj = "FSLH" Then
+                If UCase(sTipoAdj) = "FSL-HM" Or UCase(sTipoAdj) = "FSLH" Then
                     sSalida = sSalida & " " & Format(fFecha, "HH:mm")
-                ElseIf sTipoAdj = "FSL-HMC" Or sTipoAdj = "FSLHC" Then
+                ElseIf UCase(sTipoAdj) = "FSL-HMC" Or UCase(sTipoAdj) = "FSLHC" Then
                     sSalida = sSalida & " " & Format(fFecha, "HH:mm:ss")
-                ElseIf sTipoAdj = "FSL-HL" Or sTipoAdj = "FSLHL" Then
+                ElseIf UCase(sTipoAdj) = "FSL-HL" Or UCase(sTipoAdj) = "FSLHL" Then
                     ' t is the first letter of the culture's AM/PM designator and \m a literal m;
                     ' under en-US 15:25:07 gives "3:25:07 Pm".
                     sSalida = sSalida & " " & Format(fFecha, "h:mm:ss t\m")
@@ -203,7 +201,7 @@ Partial Module modACE_Comun
                 ' Three-letter Spanish abbreviation cut from sMes, e.g. "Septiembre" gives "Sep".
                 sSalida = Format(fFecha, "dd") & "-" & Microsoft.VisualBasic.Left(sMes, 3)
                 If boIncAnyo Then sSalida = sSalida & " " & Format(fFecha, "yyyy")
-                If sTipoAdj = "FCHC" Then sSalida = sSalida & " " & Format(fFecha, "HH:mm:ss")
+                If UCase(sTipoAdj) = "FCHC" Then sSalida = sSalida & " " & Format(fFecha, "HH:mm:ss")
             Case "FCC"                        '03-Jun 21
                 sSalida = Format(fFecha, "dd") & "-" & Microsoft.VisualBasic.Left(sMes, 3)
                 If boIncAnyo Then sSalida = sSalida & " " & Format(fFecha, "yy")
