@@ -129,8 +129,7 @@ Partial Module modACE_Comun
 
             Case "DEC2" : If dNumAct = Fix(dNumAct) Then pffNum = Format(dNumAct, "0") Else pffNum = Format(dNumAct, "0.00") : Exit Function
 
-            ' The dash test uses sTipo as passed, so it applies only to upper-case "DEC4-".
-            Case "DEC4", "DEC4-" : If dNumAct = 0 And sTipo = "DEC4-" Then pffNum = "-" Else If dNumAct = Fix(dNumAct) Then pffNum = Format(dNumAct, "0") Else pffNum = Format(dNumAct, "0.00##") : Exit Function
+            Case "DEC4", "DEC4-" : If dNumAct = 0 And UCase$(sTipo) = "DEC4-" Then pffNum = "-" Else If dNumAct = Fix(dNumAct) Then pffNum = Format(dNumAct, "0") Else pffNum = Format(dNumAct, "0.00##") : Exit Function
 
             Case "DEC6" : If dNumAct = Fix(dNumAct) Then pffNum = Format(dNumAct, "0") Else pffNum = Format(dNumAct, "0.00####") : Exit Function
 
@@ -138,9 +137,10 @@ Partial Module modACE_Comun
 
             Case "DEC12" : If dNumAct = Fix(dNumAct) Then pffNum = Format(dNumAct, "0") Else pffNum = Format(dNumAct, "0.00##########") : Exit Function
 
-            Case "DEC_E2" : If Round((dNumAct * 100), 0) = Fix(dNumAct * 100) Then pffNum = Format(dNumAct, "0") Else pffNum = Format(dNumAct, "0.00") : Exit Function
+            Case "DEC_E2" : If Round(dNumAct, 2) = Fix(dNumAct) Then pffNum = Format(dNumAct, "0") Else pffNum = Format(dNumAct, "0.00") : Exit Function
 
             Case "MILES2" : pffNum = Format(Fix(dNumAct), "#,##0")
+                If dNumAct < 0 And Left$(pffNum, 1) <> "-" Then pffNum = "-" & pffNum
                 ' For a whole number the point is not found and lNumActual is 0. The Mid call
                 ' below then fails and is skipped, so sLocal stays empty and ".00" is appended.
                 lNumActual = InStr(dNumAct.ToString(), ".", CompareMethod.Text)
