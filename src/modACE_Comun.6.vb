@@ -109,8 +109,9 @@ Partial Module modACE_Comun
 
         oProc.StartInfo.RedirectStandardOutput = True
         oProc.Start()
-        oProc.WaitForExit()
         sValorDevuelto = oProc.StandardOutput.ReadToEnd
+        oProc.WaitForExit()
+        oProc.Dispose()
 
         ' The captured output is written only if the process did not create sArchivoSalida itself.
         ' A file the process wrote is left as is.
@@ -153,7 +154,7 @@ Partial Module modACE_Comun
                 If Not My.Computer.FileSystem.FileExists(sArchivoSalida) Then
                     ' This is tried only when neither the first run nor the output file produced
                     ' anything.
-                    Shell(sExe & " " & sParametros & " > " & sArchivoSalida, AppWinStyle.MinimizedNoFocus, True, 5000)
+                    Shell("cmd.exe /c " & sExe & " " & sParametros & " > " & sArchivoSalida, AppWinStyle.MinimizedNoFocus, True, 5000)
                     'Existió salida, se verifica que no se haya guardado en un archivo de salida que inadvertidamente no configuró el programador:
                     If boValorDevuelto Then
                         ' sValorDevuelto is known to be empty here, so the file contents replace
@@ -293,6 +294,7 @@ Partial Module modACE_Comun
         Dim sSalida As String
 
         iPun = InStrRev(sArchivo, ".")           'Ubica el punto de la extensión.
+        If iPun = 0 Then iPun = Len(sArchivo) + 1
         ' sTxt is inserted before the last dot in the whole path: "C:\a\rep.pdf" with "_v2" gives
         ' "C:\a\rep_v2.pdf".
         sSalida = Mid(sArchivo, 1, iPun - 1) & sTxt & Mid(sArchivo, iPun)
@@ -310,6 +312,7 @@ Partial Module modACE_Comun
         Dim sSalida As String
 
         iPun = InStrRev(sArchivo, ".")           'Ubica el punto de la extensión.
+        If iPun = 0 Then iPun = Len(sArchivo) + 1
         ' "C:\a\rep.txt" with "pdf" gives "C:\a\rep.pdf". sExt is given without its dot, which is
         ' added here.
         sSalida = Mid(sArchivo, 1, iPun - 1) & "." & sExt
@@ -372,7 +375,7 @@ Partial Module modACE_Comun
         'Llamada a otros procedimientos:      (ninguno).
         'Fecha de elaboración de esta documentación: 3 de noviembre de 2021.
         Dim ftp_Conexion As FtpWebRequest
-        Dim lector As StreamReader
+        Dim lector As StreamReader = Nothing
         Dim cadena_respuesta As String
 
         Try
@@ -390,6 +393,7 @@ Partial Module modACE_Comun
             lector.Close()    'Cerramos la lectura de la respuesta del servidor FTP.
             Return cadena_respuesta 'Devolvemos valor String.
         Catch
+            If lector IsNot Nothing Then lector.Close()
             Return ""     'Por ser String, se devuelve una cadena vacía en caso de error.
         End Try
     End Function
@@ -409,7 +413,7 @@ Partial Module modACE_Comun
         sArchWeb = sPath & "dalravia.html"
         ' An existing page is kept as is; the page is only written when it is missing.
         If Not My.Computer.FileSystem.FileExists(sArchWeb) Then
-            sTxtWeb = "<html>< head ><meta http-equiv=""Content-Language"" content=""es-mx"">"
+            sTxtWeb = "<html><head><meta http-equiv=""Content-Language"" content=""es-mx"">"
             sTxtWeb = sTxtWeb & "<meta http-equiv=""Content-Type"" content=""text/html; charset=windows-1252"">"
             sTxtWeb = sTxtWeb & "<title>despacho-contable.example</title></head>"
             sTxtWeb = sTxtWeb & "<body><p><a href=""http://www.despacho-contable.example"">www.despacho-contable.example</a></p>"
@@ -453,7 +457,7 @@ ErrVb:
         ' The cents are the last two digits of the two-decimal text. For example, 1234.5 gives
         ' "50/100 M.N.", or "50/100 USD" for dollars.
         Centavos = Right(Centavos, 2) & "/100" & IIf(boDolares, " USD", " M.N.")
-        CantEnt = Int(CantNum)
+        CantEnt = Int(CDbl(Format(CantNum, "0.00")))
         ' Negative amounts and amounts of 10^12 or more give an empty string.
         If CantEnt >= 10 ^ 12 Or CantNum < 0 Then Return ""
         ' An amount under 1, such as 0.25, gives "Cero Pesos 25/100 M.N.".
