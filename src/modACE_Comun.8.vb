@@ -229,7 +229,7 @@ Partial Module modACE_Comun
             'Analíticas de Costos
             oComboList.Add(New modDef.ComboList(103, "Día"))
             ' Mode 2 keeps the user period and the day option but not the full history.
-            If byManejoEsp <> 2 Then
+            If byManejoEsp <> 2 And byManejoEsp <> 1 Then
                 oComboList.Add(New modDef.ComboList(101, "Historial Completo"))
             End If
             If byManejoEsp = 1 Then
