@@ -160,6 +160,10 @@ Partial Module modACE_Comun
             If iInd > 100 Then Exit While
         End While
 
+        ' Clears the first unused suffix so older, longer values leave no trailing chunks behind.
+        If iInd = 0 Then WritePrivateProfileString(sProfGrupo, sProfKey, "", sNomArchInicio)
+        WritePrivateProfileString(sProfGrupo, sProfKey & "_" & Format(Math.Max(iInd, 1), "0"), Nothing, sNomArchInicio)
+
         If boVeifDatos Then
             sDato = pfwIni_LeerGrupo(sNomArchInicio, sProfGrupo, sProfKey, "")
             Return (sDato = sValor)
@@ -170,7 +174,7 @@ Partial Module modACE_Comun
     ''' <summary>
     ''' Returns the base key joined with the suffixed chunks. _0 is probed but may be empty, because
     ''' the writer starts its suffixes at _1. Reading stops at the first empty suffix after _0 and
-    ''' never goes past _20.
+    ''' never goes past _100.
     ''' </summary>
     Public Function pfwIni_LeerGrupo(ByVal sNomArchInicio As String, ByVal sGrupo As String, ByVal sCampo As String, Optional ByVal sDefaultValue As String = "") As String
         Dim sTxt As String
@@ -178,8 +182,8 @@ Partial Module modACE_Comun
         Dim i As Integer
 
         sOut = pfwIni_Leer(sNomArchInicio, sGrupo, sCampo, sDefaultValue)
-        For i = 0 To 20
-            sTxt = pfwIni_Leer(sNomArchInicio, sGrupo, sCampo & "_" & Format(i, "0"), sDefaultValue)
+        For i = 0 To 100
+            sTxt = pfwIni_Leer(sNomArchInicio, sGrupo, sCampo & "_" & Format(i, "0"), "")
             If sTxt = "" Then
                 If i > 0 Then Exit For
             Else
@@ -699,7 +703,9 @@ Partial Module modACE_Comun
         On Error Resume Next
         Dim i As Long
         For i = LBound(sVarifcacion) To UBound(sVarifcacion)
-            If sValor = sVarifcacion(i) Then Return True
+            Dim bIgual As Boolean = False
+            bIgual = (sValor = sVarifcacion(i))
+            If bIgual Then Return True
         Next
 
         Return False
