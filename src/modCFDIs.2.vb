@@ -208,6 +208,7 @@ Partial Module modCFDIs
             If SQL = "CFDIs_Estados_Cargar" Then
                 Mensaje2 = "Error al verificar los tipos de estado de los CFIDs. Paso 1.05a"
                 SQL = "SELECT * FROM CFDIs_Estados"
+                MyDataSet = New DataSet()
                 MyAdapter = New OleDbDataAdapter(SQL, cnnCFDIs)
                 MyAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
                 MyAdapter.Fill(MyDataSet, Tabla)
