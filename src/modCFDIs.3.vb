@@ -133,14 +133,14 @@ Problema:
                 ' aCancelados is searched whenever this block runs, so it must not be Nothing here
                 ' either.
                 Dim iCancelado As Integer = Array.IndexOf(aCancelados, aCFDIs(1, iCFDI))
-                If drCFDI("Cancelado") <> (iCancelado >= 0) OrElse drCFDI("Trasladados") <> aCFDIs(10, iCFDI) OrElse drCFDI("Retenciones") <> aCFDIs(11, iCFDI) Then
+                If (boVerifCancelados AndAlso drCFDI("Cancelado") <> (iCancelado >= 0)) OrElse drCFDI("Trasladados") <> aCFDIs(10, iCFDI) OrElse drCFDI("Retenciones") <> aCFDIs(11, iCFDI) Then
                     Dim cmbCFDI As New OleDbCommandBuilder(daCFDI)
                     drCFDI.BeginEdit()
                     If drCFDI("Trasladados") <> aCFDIs(10, iCFDI) OrElse drCFDI("Retenciones") <> aCFDIs(11, iCFDI) Then
                         drCFDI("Trasladados") = aCFDIs(10, iCFDI)
                         drCFDI("Retenciones") = aCFDIs(11, iCFDI)
                     End If
-                    If drCFDI("Cancelado") <> (iCancelado >= 0) Then drCFDI("Cancelado") = (iCancelado >= 0)
+                    If boVerifCancelados AndAlso drCFDI("Cancelado") <> (iCancelado >= 0) Then drCFDI("Cancelado") = (iCancelado >= 0)
                     drCFDI.EndEdit()
                     daCFDI.Update(dsXML, "CFDIs")
                     dsXML.AcceptChanges()
