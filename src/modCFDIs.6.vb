@@ -13,7 +13,6 @@ Partial Module modCFDIs
         Dim listNodoImpuestos As XmlNodeList, dResta As Double, sNodo As String
         Dim aDatosRetencion As String(), aDatosTraslado As String()
         On Error GoTo NoMsg
-        If pfrCFDI_ArchivoXML_Verif(sArchivoXML, False) Then Exit Function
         ' Outputs are preset before parsing: amount "0", currency "XXX", rate "1". Slot 1 of each
         ' related document is preset to "-". A file that is rejected early returns these values.
         ReDim aCFDI_Pago(2)
@@ -26,6 +25,7 @@ Partial Module modCFDIs
         aCFDIsPagados(2) = "0"
         aCFDIsPagados(3) = "XXX"
         aCFDIsPagados(4) = "1"
+        If pfrCFDI_ArchivoXML_Verif(sArchivoXML, False) Then Exit Function
         iCont = 0
         sCad = "Error al verificar el archivo XML del documento, Abrir archivo XML"
         nodeDoc = New Xml.XmlDocument
@@ -178,7 +178,7 @@ Partial Module modCFDIs
         End If
         sNodo = "CFDI"
         sCad = "Error al verificar el archivo XML del documento CFDI, cargando datos del nodo " & sNodo
-        If listNodoReceptor IsNot Nothing Then
+        If nodeDatos IsNot Nothing Then
             sCampo = nodeDatos.Attributes("UUID").Value
         End If
         nodeDoc = Nothing
@@ -198,7 +198,7 @@ NoMsg:
             End If
         End If
         MsgBox(sCad, MsgBoxStyle.Critical, "Cargar datos desde archivos CFDIs")
-        pfrCFDI_DatosXML_DatosPagos = False
+        pfrCFDI_DatosXML_DatosPagos = True
         Exit Function
         Resume
     End Function
@@ -335,7 +335,7 @@ NoMsg:
         End Try
     End Function
     'Fecha: 7Jul2020
-    Public Function pfrCFDI_Cargar_DatosXML(sUUID As String, ByRef sTipo_CFDI As String, sRFC_Emisior As String, ByRef fCertificacion As Date, ByRef sXML As String) As Boolean
+    Public Function pfrCFDI_Cargar_DatosXML(sUUID As String, ByRef sTipo_CFDI As String, ByRef sRFC_Emisior As String, ByRef fCertificacion As Date, ByRef sXML As String) As Boolean
         Dim sCad As String, oSQL As StringBuilder, oDataAdapter As OleDbDataAdapter
         Dim oDataTable As DataSet, oDataRow As DataRow
         sCad = "Error al verificar los Movimientos de los CFDI asignados a la Póliza"
@@ -450,7 +450,7 @@ NoMsg:
                     oDataAdapter2 = Nothing
                 End If
                 ' Only rows whose stored Estado differs are written back.
-                If oDataRow.Item("Estado") <> iEstado Then
+                If IsDBNull(oDataRow.Item("Estado")) OrElse oDataRow.Item("Estado") <> iEstado Then
                     oDataRow.BeginEdit()
                     Dim oDataComm As New OleDbCommandBuilder(oDataAdapter)
                     oDataRow.BeginEdit()
