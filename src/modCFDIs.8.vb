@@ -440,7 +440,7 @@ Partial Module modCFDIs
 
             daSoliticudes = New OleDb.OleDbDataAdapter(sSQL, cnnCFDIs)
             daSoliticudes.SelectCommand.Parameters.AddWithValue("@rfcSolicitante", If(rfcSolicitante, ""))
-            daSoliticudes.SelectCommand.Parameters.AddWithValue("@ejercicio", If(CStr(AP_Ejercicio), ""))
+            daSoliticudes.SelectCommand.Parameters.AddWithValue("@ejercicio", If(ejercicio, ""))
             daSoliticudes.SelectCommand.Parameters.AddWithValue("@mes", If(mes, ""))
             dsSolicitudes = New DataSet
             daSoliticudes.MissingSchemaAction = MissingSchemaAction.AddWithKey
@@ -464,7 +464,7 @@ Partial Module modCFDIs
 
             daSoliticudes = New OleDb.OleDbDataAdapter(sSQL, cnnCFDIs)
             daSoliticudes.SelectCommand.Parameters.AddWithValue("@rfcSolicitante", If(rfcSolicitante, ""))
-            daSoliticudes.SelectCommand.Parameters.AddWithValue("@ejercicio", If(CStr(AP_Ejercicio), ""))
+            daSoliticudes.SelectCommand.Parameters.AddWithValue("@ejercicio", If(ejercicio, ""))
             daSoliticudes.SelectCommand.Parameters.AddWithValue("@mes", If(mes, ""))
             dsSolicitudes = New DataSet
             daSoliticudes.MissingSchemaAction = MissingSchemaAction.AddWithKey
