@@ -38,7 +38,7 @@ Partial Module modCFDIs
         System.Windows.Forms.Application.DoEvents()
 
         Try
-            Dim zip As ZipArchive = ZipFile.OpenRead(respuestaDescarga.archivoDescarga)
+            Using zip As ZipArchive = ZipFile.OpenRead(respuestaDescarga.archivoDescarga)
             For Each archivoZip As ZipArchiveEntry In zip.Entries
                 ' Directory entries have an empty Name, so skipping them leaves only files. Name
                 ' drops the entry's folder path, so every file lands flat in the ZIP's own folder.
@@ -66,6 +66,7 @@ Partial Module modCFDIs
                 ' newly extracted ones.
                 archivos.Add(archivoXML)
             Next
+            End Using
             If archivos.Count > 0 Then
                 respuestaDescarga.log.AppendLine("Archivos descompactados")
                 ' Set only when at least one file came out, so a ZIP holding nothing but folders
