@@ -177,6 +177,9 @@ Partial Module modCFDIs
                     ' Still below 1.17 after an upgrade attempt means it did not complete.
                     If dCFDIg("Actualiza") < 1.17 Then
                         sError = "NO HA SIDO POSIBLE ACTAULIZAR LA BASE DE DATOS DE LOS CFDIs DE LA EMPRESA"
+                        daCFDIs.Dispose()
+                        dsCFDIs.Dispose()
+                        cnnCFDIs.Close()
                     Else
 
                         pfrCFDI_Veificar()
