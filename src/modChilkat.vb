@@ -146,7 +146,10 @@ Module modChilkat
             Else
                 ' Writes the decrypted key as unencrypted PKCS#8 PEM, so it can later be loaded
                 ' without the password.
-                ChKeyPriv.SavePkcs8PemFile(sArchivoKey_PEM)
+                If ChKeyPriv.SavePkcs8PemFile(sArchivoKey_PEM) <> True Then
+                    sError = "No ha sido posible guardar el archivo de la llave del CSD. Error : " & ChKeyPriv.LastErrorText
+                    Return True
+                End If
             End If
 
             Return False
@@ -159,7 +162,9 @@ Module modChilkat
         'Variables
         Dim ChCertificado As New Chilkat.Cert
 
-        ChCertificado.LoadFromFile(sArchivoCer)
+        If ChCertificado.LoadFromFile(sArchivoCer) <> True Then
+            Throw New Exception(ChCertificado.LastErrorText)
+        End If
         ChCertificado.ExportCertPemFile(sArchivoCer_PEM)
 
     End Sub
@@ -172,7 +177,9 @@ Module modChilkat
         Dim sLlave As String
         Dim ChRSA As New Chilkat.Rsa
 
-        ChKeyPriv.LoadPkcs8EncryptedFile(sArchivoKey, sPassW)
+        If ChKeyPriv.LoadPkcs8EncryptedFile(sArchivoKey, sPassW) <> True Then
+            Throw New Exception(ChKeyPriv.LastErrorText)
+        End If
         sLlave = ChKeyPriv.GetXml
 
         ChRSA.ImportPrivateKey(sLlave)
@@ -199,7 +206,9 @@ Module modChilkat
         Dim sArchivoSello As String
         Dim sRutaSello As String
 
-        ChKeyPriv.LoadPkcs8EncryptedFile(sArchivoKey, sPassW)
+        If ChKeyPriv.LoadPkcs8EncryptedFile(sArchivoKey, sPassW) <> True Then
+            Throw New Exception(ChKeyPriv.LastErrorText)
+        End If
         sLlave = ChKeyPriv.GetXml
 
         ChRSA.ImportPrivateKey(sLlave)
