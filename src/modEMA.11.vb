@@ -36,7 +36,7 @@ ErrorHandler:
       sErrDescription = sErrDescription & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
     End If
     MsgBox(sErrDescription, MsgBoxStyle.Information, "Datos de las SubCuentas del Catalogo de Cuentas")
-    Return False
+    Return True
     Resume Next
 
     Return True
@@ -63,8 +63,8 @@ ErrorHandler:
       cmdSQL = New OleDbCommand(strSQL, cnnEMA)
       cmdSQL.ExecuteNonQuery()
 
-      ' Nulls become 0 so the >= 0 and <> comparisons further down see a number.
-      strSQL = "UPDATE Catalogo_Cuentas SET ISR_Integra = 0 WHERE (ISR_Integra Is Null)"
+      ' Nulls become -1, the unset marker, so the >= 0 and <> comparisons further down see a number.
+      strSQL = "UPDATE Catalogo_Cuentas SET ISR_Integra = -1 WHERE (ISR_Integra Is Null)"
       cmdSQL = New OleDbCommand(strSQL, cnnEMA)
       cmdSQL.ExecuteNonQuery()
 
@@ -234,6 +234,7 @@ ErrorHandler:
 
     Catch ex As Exception
       MsgBox(sErrDescription & vbNewLine & "Error: " & ex.Message, MsgBoxStyle.Information, "Datos de los Niveles de Cuentas del Catalogo")
+      Return True
     End Try
 
     Return False
