@@ -66,7 +66,7 @@ Partial Module modEMA
                 ' Mid is 1-based. If "04" starts at zero-based index 4, the first 4 characters are
                 ' kept, "07" replaces the pair, and Mid(.., 7) resumes right after it.
                 strNumCta = Mid(strNumCta, 1, iPosCta) & dCodAgrup.ToString("00") &
-                    If(strNumCta.Length > iPosCta + 3, Mid(strNumCta, iPosCta + 3), "")
+                    If(strNumCta.Length > iPosCta + 2, Mid(strNumCta, iPosCta + 3), "")
                 'validar que no exista
                 Dim adapterCta As OleDbDataAdapter
                 Dim dsCta As New DataSet
@@ -213,7 +213,7 @@ Partial Module modEMA
             If iPosCta > 0 Then
                 ' The old segment is replaced by the account's current code digits.
                 strNumCta = Mid(strNumCta, 1, iPosCta) & strCodAgrup &
-                    If(strNumCta.Length > iPosCta + 3, Mid(strNumCta, iPosCta + 3), "")
+                    If(strNumCta.Length > iPosCta + 2, Mid(strNumCta, iPosCta + 3), "")
                 'modificar la cta
                 Try
                     Dim cmdBuilder As New OleDbCommandBuilder(adapterEMA)
