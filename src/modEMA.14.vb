@@ -182,7 +182,7 @@ ErrProg:
             ' The builder derives INSERT and UPDATE statements from the adapter's SELECT. It needs
             ' the table's primary key, which AddWithKey loads during Fill.
             Dim cmbMovBalanza As New OleDb.OleDbCommandBuilder(adperBalMov)
-            If bExistenRegs Or i > drwBal.Length - 1 Then
+            If Not bExistenRegs Or i > drwBal.Length - 1 Then
                 ReDim drwBal(0)
                 drwBal(0) = dsEMA_BalMov.Tables("Balanza_Movimientos").NewRow
                 drwBal(0).BeginEdit()
@@ -207,6 +207,7 @@ ErrProg:
                 drwBal(i)("Exportar") = 0
                 drwBal(i).EndEdit()
             End If
+            i += 1
             ' Each pass sends its change to the database at once. If a later pass fails, the rows
             ' already written stay written while the error message is shown.
             adperBalMov.Update(dsEMA_BalMov, "Balanza_Movimientos")
