@@ -174,7 +174,7 @@ L_Err:
                     cbuCtb = New OleDbCommandBuilder(daPMC)
                     drPMC.BeginEdit()
                     'Referenciando el mivimiento de la póliza de origen al de destino... 
-                    drPMC("IdMovPoliza") = If(drPMC("IdMovPoliza") = 0, drMov("IdMovCFDI"), -1)
+                    drPMC("IdMovPoliza") = If(drPMC("IdMovPoliza") = 0, drMov("IdMovPoliza"), -1)
                     drPMC.EndEdit()
                     daPMC.Update(dsPMC, "Poliza_CFDI")
                     dsPMC.AcceptChanges()
