@@ -268,7 +268,7 @@ Partial Module modEMA
             Dim RowPoliza_Complemento_Pago As DataRow
             If dsPago.Tables("Poliza_Complemento_Pago").Rows.Count > 0 Then
                 For Each RowPoliza_Complemento_Pago In dsPago.Tables("Poliza_Complemento_Pago").Rows
-                    listPagos.Add(RowPoliza_Complemento_Pago("IdMovPoliza").ToString.Chars("0"))
+                    listPagos.Add(RowPoliza_Complemento_Pago("IdMovPoliza").ToString)
 
                     Select Case RowPoliza_Complemento_Pago("TipoCompl")
                         Case "CH"
@@ -292,7 +292,7 @@ Partial Module modEMA
                     End If
                     If Not IsDBNull(RowPoliza_Complemento_Pago("CtaOri")) Then
                         If RowPoliza_Complemento_Pago("CtaOri") <> "-" AndAlso RowPoliza_Complemento_Pago("CtaOri") <> "" Then
-                            If sSql = "" Then sSql = "Banco: - "
+                            If InStr(sSql, ", Banco: ") = 0 Then sSql = sSql & ", Banco: - "
                             sSql = sSql & ", Número de cuenta: " & pfrSAT_Bancos_Datos(RowPoliza_Complemento_Pago("CtaOri"), False)
                         End If
                     End If
