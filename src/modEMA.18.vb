@@ -114,7 +114,7 @@ Partial Module modEMA
                     If RowCom("BanEmisExt") <> "-" And RowCom("BanEmisExt") <> "" Then
                         sSql = sSql & ", Banco: " & pfrSAT_Bancos_Datos(RowCom("BanEmisExt"), False)
                     End If
-                    If sSql = "" Then sSql = sSql & ", Banco: - "
+                    If InStr(sSql, ", Banco: ") = 0 Then sSql = sSql & ", Banco: - "
                     sSql = sSql & ", Número de cuenta: " & RowCom("CtaOri")
                     listDatosPagos.Add(sSql)
                 Next RowCom
@@ -247,33 +247,37 @@ ErrorHandler:
             fVerif = fVerif.AddDays(-1)
         End If
 
+        ' A copy keeps the caller's date in its own month; only the label uses the period start.
+        Dim fPer As Date = fVerif
+
         Select Case AP_Ejercicio_PerTipo
             Case 0, 1
                 pfrPol_PeriodoTxt2 = fVerif.Month & " - " & pffFecha(DateSerial(AP_Ejercicio, fVerif.Month, 1), "Mes", True)
             Case 2
-                If fVerif.Month Mod 2 = 0 Then fVerif.AddMonths(-1)
-                pfrPol_PeriodoTxt2 = pffFecha(DateSerial(AP_Ejercicio, fVerif.Month, 1), "BIM", True)
+                If fPer.Month Mod 2 = 0 Then fPer = fPer.AddMonths(-1)
+                pfrPol_PeriodoTxt2 = pffFecha(DateSerial(AP_Ejercicio, fPer.Month, 1), "BIM", True)
             Case 3
-                If fVerif.Month Mod 3 = 0 Then fVerif.AddMonths(-2)
-                If fVerif.Month Mod 3 = 2 Then fVerif.AddMonths(-1)
-                pfrPol_PeriodoTxt2 = pffFecha(DateSerial(AP_Ejercicio, fVerif.Month, 1), "TRIM", True)
+                If fPer.Month Mod 3 = 0 Then fPer = fPer.AddMonths(-2)
+                If fPer.Month Mod 3 = 2 Then fPer = fPer.AddMonths(-1)
+                pfrPol_PeriodoTxt2 = pffFecha(DateSerial(AP_Ejercicio, fPer.Month, 1), "TRIM", True)
             Case 4
-                If fVerif.Month Mod 4 = 0 Then fVerif.AddMonths(-3)
-                If fVerif.Month Mod 4 = 2 Then fVerif.AddMonths(-1)
-                pfrPol_PeriodoTxt2 = pffFecha(DateSerial(AP_Ejercicio, fVerif.Month, 1), "CUAT", True)
+                If fPer.Month Mod 4 = 0 Then fPer = fPer.AddMonths(-3)
+                If fPer.Month Mod 4 = 3 Then fPer = fPer.AddMonths(-2)
+                If fPer.Month Mod 4 = 2 Then fPer = fPer.AddMonths(-1)
+                pfrPol_PeriodoTxt2 = pffFecha(DateSerial(AP_Ejercicio, fPer.Month, 1), "CUAT", True)
             Case 6
-                If fVerif.Month Mod 6 = 0 Then
-                    fVerif.AddMonths(-5)
-                ElseIf fVerif.Month Mod 6 = 1 Then
+                If fPer.Month Mod 6 = 0 Then
+                    fPer = fPer.AddMonths(-5)
+                ElseIf fPer.Month Mod 6 = 1 Then
                 Else
-                    fVerif.AddMonths((fVerif.Month Mod 6 - 1) * -1)
+                    fPer = fPer.AddMonths((fPer.Month Mod 6 - 1) * -1)
                 End If
-                pfrPol_PeriodoTxt2 = pffFecha(DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 1), "SEM", True)
+                pfrPol_PeriodoTxt2 = pffFecha(DateSerial(AP_Ejercicio, fPer.Month, 1), "SEM", True)
             Case 12
                 pfrPol_PeriodoTxt2 = "Anual " & AP_Ejercicio
             Case Else
                 AP_Ejercicio_PerTipo = 0
-                pfrPol_PeriodoTxt2 = AP_Ejercicio_Periodo & " - " & pffFecha(DateSerial(AP_Ejercicio, fVerif.Month, 1), "Mes", True)
+                pfrPol_PeriodoTxt2 = fVerif.Month & " - " & pffFecha(DateSerial(AP_Ejercicio, fVerif.Month, 1), "Mes", True)
         End Select
 
     End Function
