@@ -18,7 +18,7 @@ Partial Module modEMA
         Dim aPolizaNew(6, grdPoliza.RowCount - 2) As Object
         Dim aPolBancos(,) As String
         Dim lFilaCFDI As Integer
-        Dim aViaticos(,) As Object = New Object(9, 0) {}
+        Dim aViaticos(,) As Object = New Object(10, 0) {}
         Dim sColDebe As String = ""
         Dim sColHaber As String = ""
         Dim lFilaPoliza As Integer = 0
@@ -139,7 +139,7 @@ Partial Module modEMA
                 ' A new entry starts only for the first matching row, or when its XML id differs
                 ' from the previous entry's (or that id equals 0). Consecutive rows that share an
                 ' XML id collapse into the first one, and their amounts are not added to it.
-                If ((cnDiario = 0 OrElse aPolizaNew(3, cnDiario - 1) <> sColCC) OrElse aPolizaNew(3, cnDiario - 1) = 0) And
+                If ((cnDiario = 0 OrElse aPolizaNew(3, cnDiario - 1) <> sColCC) OrElse CStr(aPolizaNew(3, cnDiario - 1)) = "0") And
                    (drCtaDet("CtaEspecial") = "CL.A" Or
                     drCtaDet("CtaEspecial") = "ING.A" Or
                     drCtaDet("CtaEspecial") = "PV.A" Or
@@ -179,7 +179,7 @@ Partial Module modEMA
                        aPolizaNew(3, cnDiario - 1) = sColCC Then
                         drCtaDet = dsCtasBanco.Tables("Catalogo_Cuentas").Rows.Find(lIdCta)
                         If drCtaDet IsNot Nothing Then
-                            ReDim Preserve aViaticos(9, lFilaViaticos)
+                            ReDim Preserve aViaticos(10, lFilaViaticos)
 
                             aViaticos(0, lFilaViaticos) = grdPoliza.Rows(lFilaPoliza).Cells(sColCuenta).Value
                             aViaticos(1, lFilaViaticos) = grdPoliza.Rows(lFilaPoliza).Cells("colConcepto").Value
@@ -198,6 +198,7 @@ Partial Module modEMA
                             aViaticos(7, lFilaViaticos) = ""
                             aViaticos(8, lFilaViaticos) = ""
                             aViaticos(9, lFilaViaticos) = ""
+                            aViaticos(10, lFilaViaticos) = cnDiario - 1
 
                             lFilaViaticos += 1
                         End If
@@ -282,7 +283,7 @@ Partial Module modEMA
                 End Select
 
                 drCtaBanco = dsCtasBanco.Tables("Catalogo_Cuentas").Select(sSQL.ToString)
-                If drCtaBanco IsNot Nothing AndAlso
+                If sSQL.Length > 0 AndAlso drCtaBanco IsNot Nothing AndAlso
                    drCtaBanco.Length > 0 Then
                     aViaticos(7, lFilaPoliza) = drCtaBanco(0)("IdCta")
                     aViaticos(8, lFilaPoliza) = drCtaBanco(0)("NumCta")
@@ -485,7 +486,7 @@ Partial Module modEMA
             iSangria += 1
 
             For iViatico As Integer = 0 To lFilaViaticos - 1
-                If aViaticos(3, iViatico) = aPolizaNew(3, lFilaPoliza) Then
+                If aViaticos(3, iViatico) = aPolizaNew(3, lFilaPoliza) AndAlso aViaticos(10, iViatico) = lFilaPoliza Then
                     If aViaticos(2, iViatico).ToString = "" Then aViaticos(2, iViatico) = "0.00"
                     grdPoliza.Rows(CInt(iSangria)).Cells("colIdMovPol").Value = 0
                     grdPoliza.Rows(CInt(iSangria)).Cells("colIdXML").Value = aViaticos(3, iViatico)
