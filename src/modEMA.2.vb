@@ -13,6 +13,8 @@ Partial Module modEMA
         Dim rtn As Boolean
         Dim sNombreFormAnt As String
         Dim nErrNumber As Integer
+        Dim frmAnt As Form = Nothing
+        Dim cnnEMS As OleDbConnection = Nothing
         On Error GoTo Err_Renamed
 
         rtn = True
@@ -27,7 +29,7 @@ Partial Module modEMA
             For Each frm As Form In Application.OpenForms
                 ' If the form just closed is found again, its close was cancelled, so the company
                 ' is left open.
-                If frm.Name = sNombreFormAnt Then
+                If frm Is frmAnt Then
                     '# key por si el mismo form sigue abierto
                     Return True
                 End If
@@ -36,6 +38,7 @@ Partial Module modEMA
                 And frm.Name <> frmUT_CorreoACE.Name _
                 And frm.Name <> sFormNoCerrar Then
                     sNombreFormAnt = frm.Name
+                    frmAnt = frm
                     frm.Close()
                     rtn = True
                     Exit For
@@ -108,7 +111,6 @@ Partial Module modEMA
                 Dim cbEMAEmp As OleDbCommandBuilder = New OleDbCommandBuilder(adpEMAEmp)
                 ' This saves the CantCuentas and CantPolizas counts set above.
                 adpEMAEmp.Update(dtsEMAEmp, "Empresa")
-                Dim cnnEMS As OleDbConnection
                 cnnEMS = New OleDbConnection
                 ' The company list is only updated when pfrEMS_Abrir returns False.
                 If Not pfrEMS_Abrir(cnnEMS) Then
@@ -295,6 +297,7 @@ Partial Module modEMA
         Return False
 
 Err_Renamed:
+        If Not cnnEMS Is Nothing Then cnnEMS.Dispose()
         MsgBox("Error al cerrar la empresa actual" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, "Empresas")
         Return True
