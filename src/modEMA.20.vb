@@ -83,7 +83,7 @@ Partial Module modEMA
                 Dim cb = New OleDbCommandBuilder(cmd)
                 dr = ds.Tables("Poliza_Complemento_Pago").Rows.Find(aEliminaId(x))
                 If Not dr Is Nothing Then
-                    ds.Tables("Poliza_Complemento_Pago").Rows.Remove(dr)
+                    dr.Delete()
                     cmd.Update(ds, "Poliza_Complemento_Pago")
                     ds.AcceptChanges()
                 End If
@@ -167,7 +167,7 @@ Partial Module modEMA
 
 ErrHand:
         MsgBox("Error al guardar los pagos relacionados con la póliza" & vbCrLf & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Information, "Complementos de Pólizas")
-        Return False
+        Return True
         Resume
     End Function
 
@@ -230,7 +230,7 @@ ErrHand:
 
 ErrHand:
         MsgBox("Error al consultar los pagos relacionados con la póliza" & vbCrLf & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Information, "Complementos de Pólizas")
-        Return False
+        Return True
         Resume
     End Function
 
@@ -271,11 +271,11 @@ ErrHand:
                 ' Even months move back one, e.g. month 4 gives 3; month 3 stays 3.
                 If iPer Mod 2 <> 1 Then iPer = iPer - 1
             Case 3
-                If iPer Mod 3 <> 1 Then iPer = iPer - 1
+                If iPer Mod 3 <> 1 Then iPer = iPer - ((iPer - 1) Mod 3)
             Case 4
-                If iPer Mod 4 <> 1 Then iPer = iPer - 1
+                If iPer Mod 4 <> 1 Then iPer = iPer - ((iPer - 1) Mod 4)
             Case 6
-                If iPer Mod 6 <> 1 Then iPer = iPer - 1
+                If iPer Mod 6 <> 1 Then iPer = iPer - ((iPer - 1) Mod 6)
             Case 12
                 ' Type 12 treats the whole year as period 1.
                 If iPer <> 1 Then iPer = 1
