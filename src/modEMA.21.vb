@@ -581,7 +581,7 @@ Partial Module modEMA
                         End If
                     Else
                         'Habiendo una cuenta inválida
-                        OleDbCD_SI = New OleDbCommandBuilder(OleDbD_SI)
+                        OleDbCD_SI = New OleDbCommandBuilder(OleDbD_Sdos)
                         ODr_Tmp.BeginEdit()
                         ODr_Tmp.Item("IdCta") = 0
                         ODr_Tmp.Item("SubCtaDe") = "-"
