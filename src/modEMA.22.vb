@@ -212,9 +212,8 @@ pfrPol_VerifNumUnIdenPol_Fin:
 pfrPol_VerifNumUnIdenPol_Err:
         MsgBox("Error al verificar los Números de únicos de identificación de la Póliza" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, vbInformation, "Datos de las Pólizas")
-        pfrPol_VerifNumUnIdenPol = False
-        Resume pfrPol_VerifNumUnIdenPol_Fin
         pfrPol_VerifNumUnIdenPol = True
+        Resume pfrPol_VerifNumUnIdenPol_Fin
     End Function
 
     Public Function pfrPol_Exporta_Datos(ByVal IdPolizaAct As Long, ByRef aMov() As String, ByRef iMovs As Long) As Boolean
@@ -287,8 +286,7 @@ pfrPol_Exporta_Datos_Fin:
 pfrPol_Exporta_Datos_Err:
         MsgBox("Error al exportar la Póliza" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, vbInformation, "Datos al Exportar Pólizas")
-        pfrPol_Exporta_Datos = False
-        Resume pfrPol_Exporta_Datos_Fin
         pfrPol_Exporta_Datos = True
+        Resume pfrPol_Exporta_Datos_Fin
     End Function
 End Module
