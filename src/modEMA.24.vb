@@ -109,15 +109,15 @@ Partial Module modEMA
                     sSdoIniDebe = pffNum(rwCta("Saldo_Inicial"), "MilesF2", 0)
                     sSdoFinDebe = pffNum(rwCta("Saldo_Final"), "MilesF2", 0)
                     If (boSumaSoloMayor And rwCta("IdSubCtaDe") = 0) Or (Not boSumaSoloMayor) Then
-                        dSumaSdoIniDebe = dSumaSdoIniDebe + rwCta("Saldo_Inicial")
-                        dSumaSdoFinDebe = dSumaSdoFinDebe + rwCta("Saldo_Final")
+                        If Not aCtasEmp.Contains(rwCta("IdCta")) Then dSumaSdoIniDebe = dSumaSdoIniDebe + rwCta("Saldo_Inicial")
+                        If j = iCantCtas - 1 OrElse dsCtaSdo.Tables("Catalogo_Saldo").Rows(j + 1)("IdCta") <> rwCta("IdCta") Then dSumaSdoFinDebe = dSumaSdoFinDebe + rwCta("Saldo_Final")
                     End If
                 Else
                     sSdoIniHaber = pffNum(rwCta("Saldo_Inicial"), "MilesF2", 0)
                     sSdoFinHaber = pffNum(rwCta("Saldo_Final"), "MilesF2", 0)
                     If (boSumaSoloMayor And rwCta("IdSubCtaDe") = 0) Or (Not boSumaSoloMayor) Then
-                        dSumaSdoIniHaber = dSumaSdoIniHaber + rwCta("Saldo_Inicial")
-                        dSumaSdoFinHaber = dSumaSdoFinHaber + rwCta("Saldo_Final")
+                        If Not aCtasEmp.Contains(rwCta("IdCta")) Then dSumaSdoIniHaber = dSumaSdoIniHaber + rwCta("Saldo_Inicial")
+                        If j = iCantCtas - 1 OrElse dsCtaSdo.Tables("Catalogo_Saldo").Rows(j + 1)("IdCta") <> rwCta("IdCta") Then dSumaSdoFinHaber = dSumaSdoFinHaber + rwCta("Saldo_Final")
                     End If
                 End If
 
@@ -140,7 +140,7 @@ Partial Module modEMA
             Next
 
             '--- Verificando si las cuentas fueron las mismas
-            If ((iReg) + 1) <> iCantCtas Then
+            If iReg <> iCantCtas Then
                 ReDim Preserve aBalanza(iReg)
                 iCantCtas = iReg
             End If
@@ -338,7 +338,6 @@ salir:
             Next
 
             '--- Sumando
-            iCantCtas = iCantCtas + 1
             j = iCantCtas
             ReDim Preserve aBalanza(iCantCtas)
             iNivel = -1
