@@ -201,8 +201,8 @@ ErrHandler:
 #End Region
 
 #Region "CFDIs"
-    Public Function pfrCFDI_DataSet(ByVal adCFDIs As OleDbDataAdapter,
-                                    ByVal dsCFDIs As DataSet, ByVal sFiltro As String) As Boolean
+    Public Function pfrCFDI_DataSet(ByRef adCFDIs As OleDbDataAdapter,
+                                    ByRef dsCFDIs As DataSet, ByVal sFiltro As String) As Boolean
         On Error GoTo ErrHandler
         Dim sError As String = "Error al verificar los datos de los CFDIs de las Pólizas"
 
