@@ -97,7 +97,7 @@ Partial Module modEMA
             oCmd.Parameters.AddWithValue("@Concepto", If(sUUID, ""))
             oCmd.ExecuteNonQuery()
             stSQL.Clear()
-            stSQL.AppendFormat("UPDATE Poliza_Movimiento SET IdMovCFDI = 0 WHERE (IdPoliza = {0} AND IdMovCFDI In({1}))", IdPolizaAct, String.Join(", ", arTodosIdMovCFDI.ToArray))
+            stSQL.AppendFormat("UPDATE Poliza_Movimiento SET IdMovCFDI = 0 WHERE (IdPoliza = {0} AND IdMovCFDI In({1}) AND IdMovCFDI <> -1)", IdPolizaAct, String.Join(", ", arTodosIdMovCFDI.ToArray))
             oCmd = New OleDb.OleDbCommand(stSQL.ToString, cnnEMA)
             oCmd.ExecuteNonQuery()
         End If
@@ -162,9 +162,10 @@ Partial Module modEMA
             If iIDCFDI > 0 Then
                 stSQL.AppendFormat("SELECT * FROM Poliza_Movimiento WHERE (IdPoliza = {0} AND IdMovCFDI = {1})", IdPolizaAct, iIDCFDI)
             Else
-                stSQL.AppendFormat("SELECT * FROM Poliza_Movimiento WHERE (IdPoliza = {0} AND IdMovPoliza = {1})", IdPolizaAct, IdMovPoliza)
+                stSQL.AppendFormat("SELECT * FROM Poliza_Movimiento WHERE (IdPoliza = {0} AND IdMovPoliza <> {1} AND IdMovCFDI <> 0 AND IdMovPoliza In (SELECT IdMovPoliza FROM Poliza_CFDI WHERE IdPoliza = {0} AND UUID_CFDI = ?))", IdPolizaAct, IdMovPoliza)
             End If
             oAdaptPolz = New OleDb.OleDbDataAdapter(stSQL.ToString, cnnEMA)
+            If iIDCFDI = -1 Then oAdaptPolz.SelectCommand.Parameters.AddWithValue("@UUID", If(sUUID, ""))
             oAdaptPolz.MissingSchemaAction = MissingSchemaAction.AddWithKey
             oDSetPolz = New DataSet
             oAdaptPolz.Fill(oDSetPolz, "Poliza_Movimiento")
