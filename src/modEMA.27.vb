@@ -199,6 +199,13 @@ ErrpfrINV_Verif:
         If Err.Number <> 0 Then
             sMsg = sMsg & vbNewLine & "Error # " & Err.Number & "; " & Err.Description
         End If
+        If adINV_AA IsNot Nothing Then adINV_AA.Dispose()
+        If adINV_AE IsNot Nothing Then adINV_AE.Dispose()
+        If adCC_AA IsNot Nothing Then adCC_AA.Dispose()
+        If dsINV_AA IsNot Nothing Then dsINV_AA.Dispose()
+        If dsINV_AE IsNot Nothing Then dsINV_AE.Dispose()
+        If dsCC_AA IsNot Nothing Then dsCC_AA.Dispose()
+        If cnnEMA_AE IsNot Nothing Then cnnEMA_AE.Dispose()
         MsgBox(sMsg, MsgBoxStyle.Information, "Datos del Catalogo de Bancos del SAT")
         Return True
 
