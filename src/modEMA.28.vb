@@ -144,7 +144,7 @@ Partial Module modEMA
                     If drw("c_RegimenFiscal") <> Mid(sRegimenFiscal, 1, 3) OrElse
                          drw("TipoDec") <> iTipoDec OrElse
                          drw("ManejoDedducionCiega") <> iManejoDedducionCiega OrElse
-                         drw("CoefUtil") <> dCoeficienteUtilidad OrElse drw("EjerciciosEnRegimen") <> dCoeficienteUtilidad Then
+                         drw("CoefUtil") <> dCoeficienteUtilidad OrElse drw("EjerciciosEnRegimen") <> iAñosRegimen Then
                         '4.97 Cambio para las páginas que ya se habías usado y no se habían generado desde el tiempo que tiene ConExp
                         bRecargar = (drw("c_RegimenFiscal") <> Mid(sRegimenFiscal, 1, 3) OrElse drw("TipoDec") <> iTipoDec)
                         Dim cmbCmdB As New OleDbCommandBuilder(adpQuery)
@@ -258,7 +258,8 @@ Partial Module modEMA
                                         (dtrMovimiento("TipoPoliza") = "DIA" And
                                          (sTipoCuenta = "Ing" Or
                                           dtrMovimiento("ISR_Integra") = 10 Or
-                                          dtrMovimiento("ISR_Integra") = 11)) Or dtrMovimiento("ISR_Integra") = 12) Then
+                                          dtrMovimiento("ISR_Integra") = 11 Or
+                                          dtrMovimiento("ISR_Integra") = 12))) Then
                                         dblImporteCalculo += dtrMovimiento("THaber") - dtrMovimiento("TDebe")
                                     Else
                                         dblImporteCalculo += dtrMovimiento("TDebe") - dtrMovimiento("THaber")
@@ -504,7 +505,7 @@ Partial Module modEMA
             frmAP_Menu.ts2.Text = ""
         Catch ex As Exception
             myEx.AppendLine("")
-            myEx.AppendFormat("Error: " & ex.Message)
+            myEx.Append("Error: " & ex.Message)
             ' myEx holds the stage and month that failed. The status bar text is cleared only on
             ' success.
             MsgBox(myEx.ToString, MsgBoxStyle.Critical, "Determinación del ISR")
