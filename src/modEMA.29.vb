@@ -204,7 +204,7 @@ fin_error:
             strRutina = strRutina & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
         End If
         MsgBox(strRutina, MsgBoxStyle.Information, "Datos del Catalogo de Bancos del SAT")
-        Return True
+        Return ""
         Resume
     End Function
 #End Region
