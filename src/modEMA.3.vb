@@ -478,7 +478,7 @@ Partial Module modEMA
                 cmdCnfg = New OleDbCommand(sSQL, cnnEMA)
                 cmdCnfg.ExecuteNonQuery()
                 '
-                sSQL = "SELECT * INTO " & sNomTabla & " FROM Catalogo_SAT"
+                sSQL = "INSERT INTO " & sNomTabla & " SELECT * FROM Catalogo_SAT"
                 cmdCnfg = New OleDbCommand(sSQL, cnnEMA)
                 cmdCnfg.ExecuteNonQuery()
             End If
@@ -1530,7 +1530,7 @@ Partial Module modEMA
                 If Not My.Computer.FileSystem.FileExists(sNomCampo) Then
                     ' The message only warns and execution continues. The Open below then fails on
                     ' the absent file, and the run ends at the error exit with 1.3 recorded.
-                    MsgBox("No se puede localizar el archivo de los Catálogos de Bancos del SAT" & vbNewLine & sSQL, vbOKOnly + vbCritical, "Catálogos del SAT")
+                    MsgBox("No se puede localizar el archivo de los Catálogos de Bancos del SAT" & vbNewLine & sNomCampo, vbOKOnly + vbCritical, "Catálogos del SAT")
                 End If
                 '
                 sSQL = "Provider=Microsoft.Jet.OLEDB.4.0;"
@@ -4022,7 +4022,7 @@ Partial Module modEMA
                 If lSubCtaDe > 0 Then
                     ' Sub-accounts coded 212.01 stay under the 212 account but get its new number
                     ' in SubCtaDe, since the parent number is stored as text beside the parent id.
-                    sSQL = "UPDATE " & sNomTabla & " SET IdSubCtaDe = " & lSubCtaDe & ", SubCtaDe = '212-00-000' WHERE (CodAgrup = '212.01' AND IdSubCtaDe In(" & lSubCtaDe & ", " & lSubCtaDe & "))"
+                    sSQL = "UPDATE " & sNomTabla & " SET IdSubCtaDe = " & lSubCtaDe & ", SubCtaDe = '212-00-000' WHERE (CodAgrup = '212.01' AND IdSubCtaDe In(" & lSubCtaDe & ", " & lSubCta213 & "))"
                     cmdCnfg = New OleDbCommand(sSQL, cnnEMA)
                     cmdCnfg.ExecuteNonQuery()
                 End If
@@ -4749,7 +4749,7 @@ ErrTag:
             ' and description.
             MsgBox(sMsg, vbOKOnly + vbCritical, "Actualización de base de datos de la empresa")
             pfrEMA_Actualiza = False
-            GoTo ErrFin
+            Resume ErrFin
             Resume
 ErrFin:
         End If
@@ -4758,6 +4758,7 @@ ErrFin:
         ' Actualiza el DatosGenerales
         ' ---------------------------------
         On Error Resume Next
+        If Not cnxCnfg Is Nothing Then cnxCnfg.Close()
         ' Same record update as on the success path, run under Resume Next so a second failure
         ' here is skipped instead of re-entering the handler. The version recorded is the last
         ' step finished before the failure, so a failure in step 1.02 records 1.01.
