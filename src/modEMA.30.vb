@@ -248,10 +248,11 @@ NotificaError:
                 drSAT(0)!Individual = -1
                 drSAT(0)!Verificado = -1
                 drSAT(0).EndEdit()
+                daSAT0.Update(dsSAT, "SAT_Operaciones_Terceros_Acum")
                 daSAT0.Fill(dsSAT, "SAT_Operaciones_Terceros_Acum")
             End If
-            dsSAT.AcceptChanges()
             daSAT0.Update(dsSAT, "SAT_Operaciones_Terceros_Acum")
+            dsSAT.AcceptChanges()
             ' For example, a caller value of 1000 with groups totalling 300 and 200 ends at 1500.
             dImporteActual += drSAT0!TImporteSIVA
         Next drSAT0
