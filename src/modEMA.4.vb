@@ -55,6 +55,7 @@ Partial Module modEMA
         ' The rows are counted again after the rebuild, so a refill that still leaves fewer than
         ' 1070 rows is reported with the real count and returns True.
         sMsg = "Verificando la base de datos. Error al verificar el Catalogo de cuentas del SAT. Paso 1.00a"
+        dtsVer = New DataSet
         sTabla = "Catalogo_SAT"
         sSQL = "SELECT * FROM " & sTabla & " WHERE (CodAgrup <> '-')"
         dadVer = New OleDb.OleDbDataAdapter(sSQL, cnnEMA)
@@ -471,7 +472,12 @@ pfcError:
 
                 sPregunta = "¿ Desea recuperar el respaldo de la empresa: '" & drwRECEMA_D1.Item("NombreEmp") & "' este respaldo es de la fehca: " &
                     pffFecha(datFecha, "FSLHC", True) & "?"
-                If MsgBox(sPregunta, MsgBoxStyle.Information + MsgBoxStyle.YesNo, "Recupera respaldo") <> MsgBoxResult.Yes Then Return True
+                If MsgBox(sPregunta, MsgBoxStyle.Information + MsgBoxStyle.YesNo, "Recupera respaldo") <> MsgBoxResult.Yes Then
+                    dadRECEMA_D2.Dispose()
+                    dadRECEMA_D1.Dispose()
+                    cnnRECEMA.Close()
+                    Return True
+                End If
 
                 'Cierra la conexion temporal
                 dadRECEMA_D2.Dispose()
@@ -543,8 +549,18 @@ pfcError:
 
                     If Not My.Computer.FileSystem.FileExists(sArchivo) Then
                         'Error que ocured 
+                        Threading.Thread.Sleep(3000)
                         FileCopy(sArchivoResp, sArchivo)
+                        If Err.Number = 0 Then
+                            MsgBox("Respaldo recuperado con éxito", MsgBoxStyle.Information, "Recupera respaldo de la empresa")
+                            pfrSEM_Abrir(sArchivoUs, "", "", lIEjer, "", False, False, True, sArchivo, "", "", False, 0, 0, 0)
+                            Return False
+                        End If
                     End If
+
+                    'Regresa el archivo actual de la empresa
+                    Err.Clear()
+                    My.Computer.FileSystem.MoveFile(sExt, sArchivo, True)
 
                 Else
                     MsgBox("Respaldo recuperado con éxito", MsgBoxStyle.Information, "Recupera respaldo de la empresa")
@@ -561,6 +577,7 @@ pfcError:
 pfcError:
         If Err.Number <> 0 Then sMsg = sMsg & vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sMsg, MsgBoxStyle.Information, "Recupera respaldo de la empresa")
+        If cnnRECEMA IsNot Nothing Then cnnRECEMA.Close()
         If Err.Number <> 0 Then Resume pfcSalir
 pfcSalir:
         Return True
@@ -617,6 +634,7 @@ pfcSalir:
             dtsEmp.AcceptChanges()
         Else
             MsgBox("No ha sido posible localizar el archivo seleccionado", MsgBoxStyle.Critical, "Eliminar Empresa")
+            cnnSEM.Close()
             Return True
         End If
 
@@ -677,6 +695,7 @@ pfcSalir:
         Return False
 
 pfcError:
+        If cnnSEM IsNot Nothing Then cnnSEM.Close()
         MsgBox("Error al eliminar la empresa" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, "Empresa")
         Return True
