@@ -232,8 +232,8 @@ L0:
         adapterEMA_EM = New OleDbDataAdapter
         dsEMA_EM = New DataSet
 
-        If pfrEM_DataSet(adapterEMA_EM, dsEMA_EM) Then Return True
-        If dsEMA_EM Is Nothing Then Return True
+        If pfrEM_DataSet(adapterEMA_EM, dsEMA_EM) Then Return ""
+        If dsEMA_EM Is Nothing Then Return ""
 
         'Ubica el registro de la tabla de relativo a Empresa una sola línea
         drEMA_EM = dsEMA_EM.Tables("Empresa").Rows.Find(1)
