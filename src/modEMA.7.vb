@@ -272,7 +272,7 @@ ErrMsg:
         ds = New DataSet
         oAdp.Fill(ds, "Catalogo_Cuentas")
         Dim rws() As DataRow
-        rws = ds.Tables("Catalogo_Cuentas").Select("NomCta='" & Replace(sCuenta, "'", "''") & "'")
+        rws = ds.Tables("Catalogo_Cuentas").Select("NomCta='" & Replace(sCuenta, "'", "''") & "'", "IdCta DESC")
         If rws.Count = 0 Then
             sMsg = "No ha sido posible crear la cuenta: '" & sCuenta & "'"
         Else
@@ -332,6 +332,7 @@ ErrMsg:
                 If K1 < sNumCta.Length Then sQ &= Mid(sNumCta, K1 + 1)
                 sNumCta = sQ
             Next
+            If sNumCta <> "" AndAlso Replace(Replace(sNumCta, "0", ""), "A", "") = "" Then Return ""
             sCta(I) = sNumCta
             sChars = Join(sCta, "-")
             Dim rw() As DataRow
