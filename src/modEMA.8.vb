@@ -216,7 +216,7 @@ Partial Module modEMA
             sSQL.Clear()
             ' The children's SubCtaDe text is taken as the source of truth and copied onto the
             ' parent's NumCta. The SELECT above only decides whether this UPDATE runs.
-            sSQL.Append("UPDATE Catalogo_Cuentas AS CC_SC INNER JOIN Catalogo_Cuentas ON CC_SC.IdCta = Catalogo_Cuentas.IdSubCtaDe SET CC_SC.NumCta = Catalogo_Cuentas.SubCtaDe WHERE (CC_SC.NumCta <> Catalogo_Cuentas.SubCtaDe)")
+            sSQL.Append("UPDATE Catalogo_Cuentas AS CC_SC INNER JOIN Catalogo_Cuentas ON CC_SC.IdCta = Catalogo_Cuentas.IdSubCtaDe SET CC_SC.NumCta = Catalogo_Cuentas.SubCtaDe WHERE (CC_SC.NumCta <> Catalogo_Cuentas.SubCtaDe AND Catalogo_Cuentas.SubCtaDe <> '-')")
             comando = New OleDbCommand(sSQL.ToString, cnnEMA)
             comando.ExecuteNonQuery()
         End If
@@ -230,7 +230,7 @@ Partial Module modEMA
 
         sSQL.Clear()
         sSQL.Append("SELECT * FROM Catalogo_Cuentas")
-        sSQL.Append(" WHERE (Catalogo_Cuentas.IdSubCtaDe <> 0 AND (Catalogo_Cuentas.SubCtaDe Is Null OR Catalogo_Cuentas.SubCtaDe = ''))")
+        sSQL.Append(" WHERE (Catalogo_Cuentas.IdSubCtaDe <> 0 AND (Catalogo_Cuentas.SubCtaDe Is Null OR Catalogo_Cuentas.SubCtaDe = '' OR Catalogo_Cuentas.SubCtaDe = '-'))")
 
         adaptador = New OleDbDataAdapter(sSQL.ToString, cnnEMA)
         adaptador.MissingSchemaAction = MissingSchemaAction.AddWithKey
@@ -260,7 +260,7 @@ Partial Module modEMA
                         dRow.BeginEdit()
                         ' The parent is found by IdCta in the catalog loaded in memory. If none
                         ' matches, the row is left as it is.
-                        dRow.Item("SubCtaDe") = Resultado(0).Item("NomCta")
+                        dRow.Item("SubCtaDe") = Resultado(0).Item("NumCta")
                         dRow.Item("F_Mod") = VB.Now
                         dRow.EndEdit()
                         adaptador.Update(conjunto, "Catalogo_Cuentas")
