@@ -226,7 +226,7 @@ ErrUbic:
                "Error # " & Err.Number & "; " & Err.Description,
                MsgBoxStyle.Critical + MsgBoxStyle.OkOnly,
                "Importar archivos CFDIs a las Pólizas")
-        pfrCFDI_ImportarXML = False
+        pfrCFDI_ImportarXML = True
         Resume CloseErr
     End Function
 
@@ -606,8 +606,8 @@ ErrUbic:
                             MsgBox(sMsg & vbNewLine & ex.Message,
                                    MsgBoxStyle.Critical + MsgBoxStyle.OkOnly,
                                    "Catálogo de Cuentas")
-                            iCic += 1
-                            Exit For
+                            rowCC.RejectChanges()
+                            Continue For
                         End Try
                         sSQL = "UPDATE Catalogo_Cuentas SET SubCtaDe = ? " &
                                "WHERE (IdSubCtaDe = ?)"
@@ -644,11 +644,11 @@ ErrUbic:
                                         cmdCC.ExecuteNonQuery()
                                     End If
                                 Catch ex As Exception
-                                    sCodAgrup = ""
                                     sMsg = "Error al verificar datos del Catalogo de Cuentas, SubCuenta NumCta: " & rowCC_Aux("NumCta")
                                     MsgBox(sMsg & vbNewLine & ex.Message,
                                            MsgBoxStyle.Critical + MsgBoxStyle.OkOnly,
                                            "Catálogo de Cuentas")
+                                    rowCC_Aux.RejectChanges()
                                 End Try
                             Next
                             adCC_Aux.Dispose()
