@@ -85,6 +85,7 @@ Partial Module modEMA
         sGUID = oDRGenerales("GUID_EMS").ToString
         If modDef.AP_EsEducacion AndAlso Not pfrEMS_Acceso(sGUID, modDef.IdUsuarioAct, lVerProfile) Then
             sMsg = "El usuario no tiene acceso a la empresa actual"
+            cnnEMA.Close()
             GoTo Falla
         End If
 
@@ -101,6 +102,7 @@ Partial Module modEMA
             ' An empty ValidarEducacion always denies access, even when sInfoUser is also empty.
             If sInfoUser <> sValidarEducacion Or String.IsNullOrEmpty(sValidarEducacion) Then
                 sMsg = "El usuario no tiene acceso a la empresa actual"
+                cnnEMA.Close()
                 GoTo Falla
             End If
 
@@ -172,10 +174,9 @@ Partial Module modEMA
             Threading.Thread.Sleep(1000)
             lCBLong = lCBLong + 1
 
-            ' DateDiff with "n" counts minute boundaries crossed, not elapsed seconds. A wait
-            ' started at 10:00:59 reaches 1 at 10:01:00, so the prompt can appear after one
-            ' second.
-            If lCBLong > 60 Or DateDiff("n", dFechaIni, Now) >= 1 Then
+            ' DateDiff with "s" counts elapsed seconds since the wait started, so the prompt
+            ' appears after about one minute.
+            If lCBLong > 60 Or DateDiff("s", dFechaIni, Now) >= 60 Then
                 If MsgBox("¿ Desea tomar el control de la base de datos de la empresa para actualizarla ?", MsgBoxStyle.YesNo + MsgBoxStyle.Information, "Actualización de la empresa") = MsgBoxResult.Yes Then
                     ' A value of 61 makes the loop exit after this pass's reread, so the upgrade
                     ' below can go ahead while the flag still reads "Act".
@@ -215,7 +216,10 @@ Partial Module modEMA
             oDTGenerales.Dispose()
             oDRGenerales = Nothing
             ' A True result ends the open at once with True and shows no message here.
-            If pfrEMA_Actualiza(dVer) Then Return True
+            If pfrEMA_Actualiza(dVer) Then
+                cnnEMA.Close()
+                Return True
+            End If
 
             lSQL = "SELECT * FROM DatosGenerales"
             oADGenerales = New OleDb.OleDbDataAdapter(lSQL, cnnEMA)
@@ -231,12 +235,14 @@ Partial Module modEMA
         ' taken from the upgrade's result.
         If oDRGenerales("Actualiza") < 1.82 Then
             sMsg = "NO HA SIDO POSIBLE ACTAULIZAR LA BASE DE DATOS DE LA EMPRESA"
+            cnnEMA.Close()
             GoTo Falla
         End If
 
         ' A True result from the check is treated as failure.
         If pfrEMA_Verifica() Then
             sMsg = "NO HA SIDO POSIBLE VERIFICAR LA BASE DE DATOS DE LA EMPRESA"
+            cnnEMA.Close()
             GoTo Falla
         End If
 
