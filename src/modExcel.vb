@@ -63,6 +63,7 @@ Module modExcel
             If sValor_Excel = "" Then sValor_Excel = "No"
             sValor_Excel = Mid(sValor_Excel, 1, 1)
             oApp.Visible = (sValor_Excel = "S")
+            key.Close()
         End If
 
         ' CREA LA HOJA DE EXCEL Y CALCULA LA POSICION DE LA COLUMNA INICIAL
@@ -88,8 +89,8 @@ Module modExcel
         pfcEX_FormateaRangoExcel(oApp, sRngInicio, sRngInicio, 12, 0, 0, True, False, 1, False, 2, False)
         ' Format renders the version with two decimals, using the current culture's separator,
         ' e.g. "2026.00".
-        oApp.Cells(1, grd.ColumnCount - iColumnaInicio - 1).Value = "ZenroRel " & Format(2026.0, "0.00")
-        sRngInicio = pfcEX_NombreCelda(grd.ColumnCount - 1, 1)
+        oApp.Cells(1, grd.ColumnCount - iColumnaInicio).Value = "ZenroRel " & Format(2026.0, "0.00")
+        sRngInicio = pfcEX_NombreCelda(grd.ColumnCount - iColumnaInicio, 1)
         pfcEX_FormateaRangoExcel(oApp, sRngInicio, sRngInicio, 10, 0, 0, False, False, 3, False, 2, False)
         oApp.Cells(2, 1).Value = pffFecha(Now, "FSL-HM", True)
         sRngInicio = pfcEX_NombreCelda(1, 2)
@@ -280,7 +281,7 @@ Module modExcel
                     Else
                         MyFont = grd.Columns(I).DefaultCellStyle.Font
                     End If
-                    pfcEX_FormateaRangoExcel(oApp, sRngInicio, sRngInicio, MyFont.Size, 0, ColorTranslator.ToOle(IIf(boColorAlternado, grd.AlternatingRowsDefaultCellStyle.BackColor, grd.RowsDefaultCellStyle.BackColor)), MyFont.Bold, False, iColAlinea, False, 2, (grd.Columns(I).DefaultCellStyle.WrapMode <> 0), sTipoNumero)
+                    pfcEX_FormateaRangoExcel(oApp, sRngInicio, sRngInicio, MyFont.Size, 0, ColorTranslator.ToOle(IIf(boColorAlternado, grd.AlternatingRowsDefaultCellStyle.BackColor, grd.RowsDefaultCellStyle.BackColor)), MyFont.Bold, False, iColAlinea, False, 2, (grd.Columns(I).DefaultCellStyle.WrapMode = DataGridViewTriState.True), sTipoNumero)
                 End If
             Next
             ' Toggles on each exported row, so the fill follows the grid's alternating row
@@ -445,7 +446,7 @@ Module modExcel
         ' eliminación de columnas con 0 de ancho
         Dim Counter As Integer = 0
         ' The last grid column is never checked, and Excel column A is never deleted.
-        For iColExcel As Integer = iColumnaInicio To grd.ColumnCount - 2
+        For iColExcel As Integer = grd.ColumnCount - 2 To iColumnaInicio Step -1
             Dim iColActual As Long = iColExcel - iColumnaInicio + 1
             If grd.Columns(iColExcel).Width = 0 And iColActual > 1 Then
                 sCelda = pfcEX_NombreCelda(iColActual, 1)
@@ -519,7 +520,7 @@ Module modExcel
                         oApp.Workbooks(1).Activate()
                         sValor = oApp.Cells(iRenglonIni, iColActual).Value
                         oApp.Workbooks(2).Activate()
-                        sValorHoja = oApp.Cells(iRenglonIni, iColActual).Value.ToString
+                        sValorHoja = CStr(oApp.Cells(iRenglonIni, iColActual).Value)
                         If sValor <> sValorHoja Then
                             ' revisar en y + 1
                             sValorHoja = oApp.Cells(iRenglonIni, iColActual + 1).Value
@@ -548,8 +549,8 @@ Module modExcel
                                 End If
                                 Exit For
                             End If
-                            sValor = oApp.Cells(iRenglonIni - 1, iColActual).Value.ToString
-                            sValorHoja = oApp.Cells(iRenglonIni, iColActual).Value.ToString
+                            sValor = CStr(oApp.Cells(iRenglonIni - 1, iColActual).Value)
+                            sValorHoja = CStr(oApp.Cells(iRenglonIni, iColActual).Value)
                             xRenglon = pfcEX_NombreCelda(iColActual, 0, iColActual, 0)
                             oApp.Workbooks(1).Activate()
                             oApp.Cells(iRenglonIni, iColActual).Select()
@@ -685,7 +686,7 @@ SubLimpiar:
             ' the file.
             If J + 2 >= grd.Rows.Count - 1 Then
                 For I As Integer = iColumnaInicio To IIf(grd.ColumnCount - 1 > 3, 3, grd.ColumnCount - 1)
-                    If InStr(1, grd.Item(I, J).Value.ToString, "TOTAL", CompareMethod.Text) > 0 Or InStr(1, grd.Item(I, J).Value.ToString, "SUMA", CompareMethod.Text) > 0 Then
+                    If grd.Item(I, J).Value IsNot Nothing AndAlso (InStr(1, grd.Item(I, J).Value.ToString, "TOTAL", CompareMethod.Text) > 0 Or InStr(1, grd.Item(I, J).Value.ToString, "SUMA", CompareMethod.Text) > 0) Then
                         sGrupo = "TOTALES"
                         Exit For
                     End If
@@ -696,7 +697,7 @@ SubLimpiar:
             End If
             For I As Integer = iColumnaInicio To grd.ColumnCount - 1
                 If grd.Columns(I).Width > 0 And grd.Columns(I).Visible = True Then
-                    Dim sCodigoColumna As String = grd.Item(I, J).Value.ToString
+                    Dim sCodigoColumna As String = If(grd.Item(I, J).Value Is Nothing, "", grd.Item(I, J).Value.ToString)
                     If sCodigoColumna = "." Then sCodigoColumna = ""
                     sRenglon = IIf(sRenglon <> "", sRenglon & sSeparador, "") & sCodigoColumna
                 End If
