@@ -7,7 +7,7 @@ Partial Module modPDF
     Dim dEspaciado As Double = 0.3
     Dim iPagina As Integer = 1
     Dim numberOfCharsToKeep As Integer = 15
-    Public Function pfrEF_Domicilio(ByVal xmlNodo1 As XmlNode, ByVal iCliente As Integer, ByRef iRenglones As Int64, Optional ByVal sCdEdo As String = "") As String
+    Public Function pfrEF_Domicilio(ByVal xmlNodo1 As XmlNode, ByVal iCliente As Integer, ByRef iRenglones As Int64, Optional ByRef sCdEdo As String = "") As String
         ' Obtiene el domicilio estandarizado del contribuyente
         iRenglones = 1
         ' The slots are 0 street, 1 outside number, 2 inside number, 3 neighbourhood, 4 locality,
@@ -43,6 +43,8 @@ Partial Module modPDF
                     iValor = 10
                 Case "correo"
                     iValor = 11
+                Case Else
+                    Continue For
             End Select
             sValores(iValor) = xmlNodo1.Attributes.Item(j).Value
         Next
@@ -101,13 +103,13 @@ Partial Module modPDF
                 End If
                 If sValores(11) <> "" Then
                     iRenglones = iRenglones + 1
-                    sDomicilio = sDomicilio & IIf(sValores(11) <> "", "          ", vbCrLf) & "Correo: " & sValores(11)
+                    sDomicilio = sDomicilio & IIf(sValores(10) <> "", "          ", vbCrLf) & "Correo: " & sValores(11)
                 End If
             End If
         End If
         Return sDomicilio
     End Function
-    Public Function pfrConta_Domicilio(ByVal rowConta As DataRow, ByVal iCliente As Integer, ByRef iRenglones As Int64, Optional ByVal sCdEdo As String = "") As String
+    Public Function pfrConta_Domicilio(ByVal rowConta As DataRow, ByVal iCliente As Integer, ByRef iRenglones As Int64, Optional ByRef sCdEdo As String = "") As String
         ' Obtiene el domicilio estandarizado del contribuyente
         Dim sCampo As String = ""
         iRenglones = 1
@@ -193,7 +195,7 @@ Partial Module modPDF
                 End If
                 If sValores(11) <> "" Then
                     iRenglones = iRenglones + 1
-                    sDomicilio = sDomicilio & IIf(sValores(11) <> "", "          ", vbCrLf) & "Correo: " & sValores(11)
+                    sDomicilio = sDomicilio & IIf(sValores(10) <> "", "          ", vbCrLf) & "Correo: " & sValores(11)
                 End If
             End If
         End If
@@ -275,18 +277,15 @@ L0:
                         aLinea(10) = IIf(lblLabel.BorderStyle = BorderStyle.FixedSingle, CStr(1), CStr(0))  'En el diseñador generalmente borde
                         Select Case lblLabel.TextAlign
                             Case ContentAlignment.BottomLeft, ContentAlignment.TopLeft, ContentAlignment.MiddleLeft
-                                aLinea(11) = CStr(ContentAlignment.BottomLeft)  'Alineación X
-                                aLinea(12) = lblLabel.TextAlign \ 16   '1 - 9; Alineación Y
+                                aLinea(11) = CStr(1)  'Alineación X
+                                aLinea(12) = CStr(IIf(lblLabel.TextAlign < ContentAlignment.MiddleLeft, 1, IIf(lblLabel.TextAlign < ContentAlignment.BottomLeft, 2, 3)))   '1 - 9; Alineación Y
                             Case ContentAlignment.BottomCenter, ContentAlignment.MiddleCenter, ContentAlignment.TopCenter
-                                aLinea(11) = CStr(ContentAlignment.BottomCenter)  'Alineación X
-                                aLinea(12) = lblLabel.TextAlign \ 256   '1 - 9; Alineación Y
+                                aLinea(11) = CStr(2)  'Alineación X
+                                aLinea(12) = CStr(IIf(lblLabel.TextAlign < ContentAlignment.MiddleLeft, 1, IIf(lblLabel.TextAlign < ContentAlignment.BottomLeft, 2, 3)))   '1 - 9; Alineación Y
                             Case Else
-                                aLinea(11) = CStr(ContentAlignment.BottomRight)  'Alineación X
-                                aLinea(12) = lblLabel.TextAlign \ 256   '1 - 9; Alineación Y
+                                aLinea(11) = CStr(3)  'Alineación X
+                                aLinea(12) = CStr(IIf(lblLabel.TextAlign < ContentAlignment.MiddleLeft, 1, IIf(lblLabel.TextAlign < ContentAlignment.BottomLeft, 2, 3)))   '1 - 9; Alineación Y
                         End Select
-                        If lblLabel.TextAlign > 3 Then
-                            aLinea(11) = CStr(3)  'Alineación X
-                        End If
                     ElseIf TypeOf ctlControl Is TextBox Then
                         Dim txtTextBox As TextBox = ctlControl
                         aLinea(10) = IIf(txtTextBox.BorderStyle = BorderStyle.FixedSingle, CStr(1), CStr(0))  'En el diseñador generalmente borde
@@ -335,7 +334,7 @@ L0:
                 For iElemento As Integer = 0 To DirectCast(page.Contents, PdfSharp.Pdf.PdfArray).Elements.Count - 1
                     Dim stream As PdfSharp.Pdf.PdfDictionary.PdfStream = DirectCast(page.Contents, PdfSharp.Pdf.PdfArray).Elements.GetDictionary(iElemento).Stream
                     Dim sTemporal As String
-                    sTemporal = pfPDF_ExtractTextFromPDFBytes(stream.Value)
+                    sTemporal = pfPDF_ExtractTextFromPDFBytes(stream.UnfilteredValue)
                     ' Removes the line markers appended for TD/Td. The comparison is
                     ' case-insensitive.
                     sTemporal = Replace(sTemporal, "\n\r", "", 1, -1, CompareMethod.Text)
@@ -455,7 +454,7 @@ L0:
                     Return True
                 End If
             Else
-                Return False
+                Continue For
             End If
         Next
 
