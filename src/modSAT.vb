@@ -60,6 +60,8 @@ Module modSAT
                 Case Else
                     sError = "No se reconoce el formato " & sOperacion
                     ' An unrecognised operation reports failure without calling the service.
+                    fProceso.Close()
+                    fProceso.Dispose()
                     Return True
             End Select
 
