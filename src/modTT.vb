@@ -89,7 +89,7 @@ pfrTT_Cerrar_Salir:
 #Region "INPC"
   Public Function pfrTT_INPC_Factor(ByVal fINPC As Date,
           Optional ByVal boBuscarINPC As Boolean = True,
-          Optional ByVal sMesINPC As String = "") As Double
+          Optional ByRef sMesINPC As String = "") As Double
     'Recupera el valor del INPC de acuerdo a la fecha y mes especificada
     'Opcionalmente se puede buscar entre las tablas y tarifas para obtener el INPC
     'la función va a devolver el factor del INPC, si hubo un error devolvera 0
