@@ -163,7 +163,8 @@ Err_Renamed:
             End If
         End If
         MsgBox(sError, vbCritical, frmAP_Menu.ts1.Text)
-        Resume Salir
+        If Err.Number <> 0 Then Resume Salir
+        GoTo Salir
 
 Salir:
         '-- Cerrar todos los archivos ABIERTOS de PROCESO del notas
