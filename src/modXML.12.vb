@@ -89,7 +89,7 @@ Partial Module modXML
             ' This resets all six slots to zero. Slots 0 to 5 hold the columns for account number,
             ' name, opening balance, debit, credit and closing balance.
             ReDim lCruces(5)
-            Do While lCruces(0) = 0 Or lCruces(1) = 0 Or lCruces(2) = 0 Or lCruces(3) = 0 Or lCruces(4) = 0
+            Do While lCruces(0) = 0 Or lCruces(1) = 0 Or lCruces(2) = 0 Or lCruces(3) = 0 Or lCruces(4) = 0 Or lCruces(5) = 0
                 For iColumna = 1 To 50
                     sCadena = .Cells(lRow, iColumna).Value
                     If sCadena Is Nothing Then sCadena = ""
@@ -320,7 +320,7 @@ Partial Module modXML
                 lRow = lRow + 1
                 lCta = lCta + 1
                 If lRow >= 65536 Then
-                    iErrores = 3
+                    iErrores = 10
                 End If
             Loop
 
