@@ -283,13 +283,13 @@ L_Salir:
 			sCampo = CS_Trim(sCampo)
 			' Only the first "PERIODO :" line sets the period.
 			If sTexto <> "" AndAlso fPeriodo = Nothing AndAlso InStr(sTexto, "PERIODO :", CompareMethod.Text) > 0 Then
-				sCampo = Mid(sTexto, Len("PERIODO :") + 1)
+				sCampo = Mid(sTexto, InStr(sTexto, "PERIODO :", CompareMethod.Text) + Len("PERIODO :"))
 				sCampo = sCampo.Trim
 				sCampo = Mid(sCampo, 1, 8)
 				' The date is read as day, month and year in fixed positions; "31/10/14" gives day
 				' 31, month 10 and year 14.
 				fPeriodo = DateSerial(CInt(Mid(sCampo, 7, 2)), CInt(Mid(sCampo, 4, 2)), CInt(Mid(sCampo, 1, 2)))
-			ElseIf sCampo <> "" AndAlso IsNumeric(sCampo) Then
+			ElseIf sCampo <> "" AndAlso IsNumeric(sCampo.Replace("-", "").Replace("_", "").Replace(" ", "")) Then
 				ReDim sCuentas(6)
 				sCuentas(0) = sCampo
 				sCuentas(0) = sCuentas(0).Replace("-", "")
