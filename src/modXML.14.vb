@@ -180,7 +180,7 @@ Partial Module modXML
 
             ' encontró los encabezados
             Contador = 0
-            If arEncabezados(0) = 0 Or arEncabezados(1) = 0 Or arEncabezados(2) = 0 Or arEncabezados(3) = 0 Or arEncabezados(4) = 0 Or arEncabezados(5) = 0 Then
+            If arEncabezados(0) = 0 Or arEncabezados(1) = 0 Or arEncabezados(2) = 0 Or arEncabezados(3) = 0 Or arEncabezados(4) = 0 Then
                 lsError = "No fue posible encontrar los encabezados del"
                 If arEncabezados(0) = 0 And arEncabezados(1) = 0 Then
                     lsError = lsError & " número y nombre de las cuentas"
@@ -274,7 +274,7 @@ Partial Module modXML
             Call pfw_Proceso(Forma, 0.05 + (0.38 * (r / 100)), "Cargando Cuentas")
             If gsTexto = "Progreso-Cancelar" Then GoTo hError
 
-            ReDim vgDatos(6)
+            ReDim vgDatos(5)
             vgRenglon = objExcel.Cells(cAux3, arEncabezados(0))
             vgDatos(0) = vgRenglon.Value
 
@@ -363,7 +363,7 @@ Partial Module modXML
 SiguienteCta:
             cAux3 = cAux3 + 1
             r = r + 1
-            If cAux3 >= 65536 Then Mov = 3
+            If cAux3 >= 65536 Then Mov = 10
         Loop
 
         Call pfw_Proceso(Forma, 0.4, "Cerrando Catálogo")
@@ -403,7 +403,7 @@ hError:
         End If
         MsgBox(lsError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
         pfrIMP_PeachTree_Balanza = False
-        Resume final
+        If Err.Number <> 0 Then Resume final
 final:
         If hError = True Then
             objExcel.DisplayAlerts = False
