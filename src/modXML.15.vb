@@ -336,7 +336,7 @@ Partial Module modXML
 			nReg_Act = nReg_Act + 1
 
 			If lFila >= 65536 Then
-				nEnc = 3
+				nEnc = 10
 			End If
 		End While
 		Call pfw_Proceso(frmProceso, 0.4, "Cerrando Catálogo")
