@@ -210,9 +210,9 @@ Partial Module modXML
                         sMovimiento(7) = Convert.ToDouble(dDebeOrigen)
                     End If
                     dHaberOrigen = xlBook.Cells(lRenglonOrigen, iColumnas(12)).Value 'Valor HABER origen
-                    ' When both Cargos and Abonos are numeric, the credit overwrites the debit.
-                    ' When neither is, the record stays as a debit of 0.
-                    If dHaberOrigen <> "" AndAlso IsNumeric(dHaberOrigen) Then
+                    ' When both Cargos and Abonos are numeric and Abonos is not zero, the credit
+                    ' overwrites the debit. When neither is, the record stays as a debit of 0.
+                    If dHaberOrigen <> "" AndAlso IsNumeric(dHaberOrigen) AndAlso Convert.ToDouble(dHaberOrigen) <> 0 Then
                         sMovimiento(6) = "2"
                         sMovimiento(7) = Convert.ToDouble(dHaberOrigen)
                     End If
@@ -245,6 +245,7 @@ Partial Module modXML
                 End If
             End If
             lRenglonOrigen = lRenglonOrigen + 1
+            lRegistrosLeidos = lRegistrosLeidos + 1
             ' Row 65536 is the last sheet row in the older Excel format, so the scan stops there
             ' even without 30 empty rows.
             If lRenglonOrigen >= 65536 Then iRenglonEncabezados = 100 'Fuerza la salida del ciclo
@@ -289,7 +290,7 @@ pfError:
             sMsgError = "Cancelación por el Usuario del proceso de importacion"
         End If
         MsgBox(sMsgError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
-        Resume pfSalir
+        If Err.Number <> 0 Then Resume pfSalir
 pfSalir:
         If lbAproximar = True Then
             xlBook.DisplayAlerts = False
