@@ -104,6 +104,10 @@ Partial Module modXML
                     ' zero-based sequence number.
                     sLinea = Join(sMov, "||")
 
+                    If lSumas >= lRecords Then
+                        lRecords = lSumas * 2
+                        ReDim Preserve aMovimientos(lRecords - 1)
+                    End If
                     aMovimientos(lSumas) = sLinea
                     lSumas += 1
                 End If
@@ -211,9 +215,9 @@ Partial Module modXML
                 pfw_Proceso(fProceso, 0.05 + 0.4 * ((lSumas + 1) / lRecords), "Cargando Movimientos de Pólizas")
                 If gsTexto = "Progreso-Cancelar" Then GoTo 1
 
-                ' Fields are split on every comma, then one leading and one trailing quote are
-                ' stripped from each.
-                aTemp = Split(sLinea, ",", -1, CompareMethod.Text)
+                ' Fields are split on every comma outside quotes, then one leading and one trailing
+                ' quote are stripped from each.
+                aTemp = pfDividirDelim(sLinea)
                 For lTemp = 0 To UBound(aTemp)
                     If Len(aTemp(lTemp)) > 0 Then
                         If Mid(aTemp(lTemp), 1, 1) = """" Then aTemp(lTemp) = Trim(Mid(aTemp(lTemp), 2))
@@ -262,6 +266,10 @@ Partial Module modXML
 
                     sLinea = Join(sMov, "||")
 
+                    If lSumas >= lRecords Then
+                        lRecords = lSumas * 2
+                        ReDim Preserve aMovimientos(lRecords - 1)
+                    End If
                     aMovimientos(lSumas) = sLinea
                     lSumas += 1
                 End If
@@ -413,6 +421,10 @@ EndFunction:
 
                 sLinea = Join(sMov, "||")
 
+                If lSumas >= lRecords Then
+                    lRecords = lSumas * 2
+                    ReDim Preserve aMovimientos(lRecords - 1)
+                End If
                 aMovimientos(lSumas) = sLinea
                 lSumas += 1
 
@@ -471,6 +483,21 @@ EndFunction:
         gsTexto = "Progreso||Cancelar"
         fProceso.Close()
 
+    End Function
+
+    Private Function pfDividirDelim(sLinea As String) As String()
+        Dim lista As New System.Collections.Generic.List(Of String)
+        Dim iIni As Integer = 0, bComillas As Boolean = False
+        For i As Integer = 0 To sLinea.Length - 1
+            If sLinea(i) = """"c Then
+                bComillas = Not bComillas
+            ElseIf sLinea(i) = ","c AndAlso Not bComillas Then
+                lista.Add(sLinea.Substring(iIni, i - iIni))
+                iIni = i + 1
+            End If
+        Next
+        lista.Add(sLinea.Substring(iIni))
+        Return lista.ToArray()
     End Function
 
 #End Region
