@@ -131,9 +131,9 @@ _Exit:
             End If
         End If
         MsgBox(sError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
-        ' Resume clears the error and reaches the cleanup, which closes the file if it is still
-        ' open.
-        Resume Salir
+        ' When an error is active, Resume clears it and reaches the cleanup, which closes the file
+        ' if it is still open.
+        If Err.Number <> 0 Then Resume Salir
 Salir:
         If fnArchivoTA > 0 Then FileClose(CInt(fnArchivoTA))
         gsTexto = "Progreso||Cancelar"
@@ -308,7 +308,7 @@ _Exit:
             End If
         End If
         MsgBox(sError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
-        Resume Salir
+        If Err.Number <> 0 Then Resume Salir
 Salir:
         If fnArchivoTA > 0 Then FileClose(CInt(fnArchivoTA))
         gsTexto = "Progreso||Cancelar"
@@ -367,7 +367,7 @@ _Exit:
             End If
         End If
         MsgBox(sError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
-        Resume Salir
+        If Err.Number <> 0 Then Resume Salir
 Salir:
         If fnArchivoTA > 0 Then FileClose(CInt(fnArchivoTA))
         gsTexto = "Progreso||Cancelar"
