@@ -72,8 +72,8 @@ Partial Module modXML
 
                     iColumna = 1
                     sPath = subCargarCelda(xlAplicacion.Cells(iReng, iColumna).Value)
-                    ' Column A is matched here without regard to case, but the header names across
-                    ' the row must match exactly.
+                    ' Column A and the header names across the row are matched without regard to
+                    ' case.
                     Select Case UCase(sPath)
                         Case "POLIZA"
                             ' Encabezado de la Poliza
@@ -81,8 +81,8 @@ Partial Module modXML
 
                             For iColumna = 1 To 100
                                 sPath = subCargarCelda(xlAplicacion.Cells(iReng, iColumna).Value)
-                                Select Case sPath
-                                    Case "Poliza"
+                                Select Case UCase(sPath)
+                                    Case "POLIZA"
                                         ' Tipo de Poliza
                                         lColumnas(0) = iColumna
                                         ' Each header value is read from the cell directly below
@@ -97,19 +97,19 @@ Partial Module modXML
                                                 sTipoMov = "DI"
                                         End Select
 
-                                    Case "Numero", "Num", "Numero de la Poliza", "Numero Poliza", "Num de la Poliza", "Num de Poliza", "Num Poliza"
+                                    Case "NUMERO", "NUM", "NUMERO DE LA POLIZA", "NUMERO POLIZA", "NUM DE LA POLIZA", "NUM DE POLIZA", "NUM POLIZA"
                                         'Numero de Poliza
                                         lColumnas(1) = iColumna
                                         ' A value that cannot convert to Long raises an error and
                                         ' goes to the handler.
                                         lNumPol = xlAplicacion.Cells(iReng + 1, iColumna).Value
 
-                                    Case "Fecha", "Fecha de la Poliza", "Fecha de Poliza", "Fecha Poliza"
+                                    Case "FECHA", "FECHA DE LA POLIZA", "FECHA DE POLIZA", "FECHA POLIZA"
                                         ' Fecha de la Poliza
                                         lColumnas(2) = iColumna
                                         dFecPol = xlAplicacion.Cells(iReng + 1, iColumna).Value
 
-                                    Case "Concepto", "Concepto de la Poliza", "Concepto de Poliza", "Concepto Poliza"
+                                    Case "CONCEPTO", "CONCEPTO DE LA POLIZA", "CONCEPTO DE POLIZA", "CONCEPTO POLIZA"
                                         ' Concepto de la Poliza
                                         lColumnas(3) = iColumna
                                         sConceptoPol = xlAplicacion.Cells(iReng + 1, iColumna).Value
@@ -128,24 +128,24 @@ Partial Module modXML
 
                             For iColumna = 1 To 100
                                 sPath = subCargarCelda(xlAplicacion.Cells(iReng, iColumna).Value)
-                                Select Case sPath
-                                    Case "Numero de Cuenta", "Num de Cuenta", "Numero Cuenta", "Num Cuenta", "Numero de Cta", "Num de Cta", "Cuenta", "Cta"
+                                Select Case UCase(sPath)
+                                    Case "NUMERO DE CUENTA", "NUM DE CUENTA", "NUMERO CUENTA", "NUM CUENTA", "NUMERO DE CTA", "NUM DE CTA", "CUENTA", "CTA"
                                         ' Numero de Cuenta
                                         lColumnas(0) = iColumna
 
-                                    Case "Tipo de Movimiento", "Tipo Mov", "Tipo"
+                                    Case "TIPO DE MOVIMIENTO", "TIPO MOV", "TIPO"
                                         ' Tipo de Movimiento
                                         lColumnas(1) = iColumna
 
-                                    Case "Importe", "Importe del Movimiento", "Imp del Movimiento", "Imp Movimiento", "Imp del Mov", "Imp Mov"
+                                    Case "IMPORTE", "IMPORTE DEL MOVIMIENTO", "IMP DEL MOVIMIENTO", "IMP MOVIMIENTO", "IMP DEL MOV", "IMP MOV"
                                         ' Importe del Movimiento
                                         lColumnas(2) = iColumna
 
-                                    Case "Referencia", "Referencia del Movimiento", "Ref del Movimiento", "Ref Movimiento", "Ref del Mov", "Ref Mov"
+                                    Case "REFERENCIA", "REFERENCIA DEL MOVIMIENTO", "REF DEL MOVIMIENTO", "REF MOVIMIENTO", "REF DEL MOV", "REF MOV"
                                         ' Referencia del Movimiento
                                         lColumnas(3) = iColumna
 
-                                    Case "Concepto", "Concepto del Movimiento"
+                                    Case "CONCEPTO", "CONCEPTO DEL MOVIMIENTO"
                                         ' Concepto del Movmiento
                                         lColumnas(4) = iColumna
                                 End Select
@@ -173,7 +173,7 @@ Partial Module modXML
                                 alArch(4) = xlAplicacion.Cells(iReng, lColumnas(0)).Value
                                 alArch(5) = Nothing
                                 ' Cargo o Abono
-                                Select Case xlAplicacion.Cells(iReng, lColumnas(1)).Value
+                                Select Case CStr(xlAplicacion.Cells(iReng, lColumnas(1)).Value)
                                     Case "Cargo", "C", "Debe", "D", "1"
                                         alArch(6) = "1"
                                     Case "Abono", "A", "Haber", "H", "2"
@@ -200,7 +200,7 @@ Partial Module modXML
                             iCeldaC = 0
                     End Select
                     iReng = iReng + 1
-                    If iReng >= 65536& Then iCeldaC = 3
+                    If iReng >= 65536& Then iCeldaC = 10
                 End While
 
                 pfw_Proceso(frmUTCProgreso, 0.4, "Cerrando Catálogo")
@@ -239,7 +239,7 @@ OpenErr_Handler:
         MsgBox(xlError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
 
         bCargado = False
-        Resume NoError_handler
+        If Err.Number Then Resume NoError_handler
 NoError_handler:
         If bExcelVersion12 = True Then
             xlAplicacion.DisplayAlerts = False
