@@ -250,7 +250,8 @@ SALIR:
         MsgBox(sError, MsgBoxStyle.Critical, My.Forms.frmAP_Menu.ts1.Text)
 
         bHayExcel = False
-        Resume CERRAR
+        If Err.Number Then Resume CERRAR
+        GoTo CERRAR
 
 CERRAR:
         If bError Then
