@@ -544,7 +544,7 @@ pfrIMP_ContpaqW_CatCta_Err:
             If gsTexto = "Progreso-Cancelar" Then sMsgErr = "Cancelación por el Usuario del proceso de importacion"
         End If
         MsgBox(sMsgErr, vbCritical, frmAP_Menu.ts1.Text)
-        Resume pfrIMP_ContpaqW_CatCta_Exit
+        If Err.Number Then Resume pfrIMP_ContpaqW_CatCta_Exit
 
 pfrIMP_ContpaqW_CatCta_Exit:
         If nReg > 0 Then FileClose(nReg)
