@@ -62,9 +62,9 @@ Partial Module modXML
                 ' 1000-byte file and 500 characters read, it reports 0.05 + 0.38 * 0.5 = 0.24.
                 ' Line breaks are not counted, so it stays slightly below 0.43.
                 pfw_Proceso(FProceso, 0.05 + (0.38 * (cr / LOF(nArch))), "Cargando Cuentas")
-                ' Fields are split on commas. Each field's first character is skipped by the Mid
-                ' calls below.
-                vC = Split(sL, ",")
+                ' Fields are split on commas outside quotes. Each field's first character is skipped
+                ' by the Mid calls below.
+                vC = pfDividirDelim(sL)
                 ''condiciones: Debe ser A=Acumulativo o D=cuenta de Detalle  , debe ser nivel 1 al 4
                 If ((Mid(vC(0), 22, 1) = "1" Or Mid(vC(0), 22, 1) = "2" Or Mid(vC(0), 22, 1) = "3" Or Mid(vC(0), 22, 1) = "4")) _
                                             And ((Mid(vC(1), 2, 1) = "A" Or Mid(vC(1), 2, 1) = "D")) Then
@@ -118,8 +118,8 @@ ErrorHandler:
                 sError = "Cancelación por el Usuario del proceso de importacion"
         End If
         MsgBox(sError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
-        ' Resume clears the error state before cleanup. The caller then receives True.
-        Resume LimpiarTodo
+        ' When an error is active, Resume clears it before cleanup. The caller then receives True.
+        If Err.Number <> 0 Then Resume LimpiarTodo
 LimpiarTodo:
         If nArch > 0 Then FileClose(nArch)
         gsTexto = "Progreso||Cancelar"
@@ -213,7 +213,7 @@ ErrorHandler:
                 sError = "Cancelación por el Usuario del proceso de importacion"
         End If
         MsgBox(sError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
-        Resume LimpiarTodo
+        If Err.Number <> 0 Then Resume LimpiarTodo
 LimpiarTodo:
         If nArch > 0 Then FileClose(nArch)
         gsTexto = "Progreso||Cancelar"
@@ -272,7 +272,7 @@ ErrorHandler:
                 sError = "Cancelación por el Usuario del proceso de importacion"
         End If
         MsgBox(sError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
-        Resume LimpiarTodo
+        If Err.Number <> 0 Then Resume LimpiarTodo
 LimpiarTodo:
         If nArch > 0 Then FileClose(nArch)
         gsTexto = "Progreso||Cancelar"
