@@ -238,7 +238,8 @@ ErrProc:
         bResultado = False
         ' Resume clears the error and continues into the cleanup that closes the file and the
         ' window.
-        Resume salir
+        If Err.Number Then Resume salir
+        GoTo salir
 
 salir:
         If hFileCta > 0 Then
@@ -354,7 +355,8 @@ ErrProc:
 
         MsgBox(sMensaje, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
         bResultado = False
-        Resume salir
+        If Err.Number Then Resume salir
+        GoTo salir
 
 salir:
         If hFileCta > 0 Then
