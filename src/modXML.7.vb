@@ -283,7 +283,7 @@ Partial Module modXML
             End If
             iRowE += 1
             iRowList += 1
-            If iRowE >= 65536 Then iColE = 3
+            If iRowE >= 65536 Then iColE = 10
         Loop
 
         pfw_Proceso(FormProceso, 0.4, "Cerrando Catálogo")
@@ -317,7 +317,7 @@ MyError:
         End If
         MsgBox(sErrorDesc, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
         ' Clears the error state before cleanup.
-        Resume MyEnd
+        If Err.Number <> 0 Then Resume MyEnd
 MyEnd:
         If boError = True Then
             iExcel.DisplayAlerts = False
