@@ -258,7 +258,7 @@ Partial Module modXML
 
             sNomTab = iT(3)
 
-            If sNomTab = "" Then
+            If sNomTab = "" And aRngo(5) > 0 Then
                 If Not (oXL.Cells(l2, aRngo(5)).Value Is Nothing) Then
                     If oXL.Cells(l2, aRngo(5)).Value <> "" Then
                         sNomTab = oXL.Cells(l2, aRngo(5)).Value
@@ -356,7 +356,7 @@ Partial Module modXML
             l2 += 1
             iR += 1
 
-            If l2 >= 65536 Then i2 = 3
+            If l2 >= 65536 Then i2 = 10
         Loop
 
         ' @@@@@@@@@@@@@@@@@@@
@@ -399,7 +399,7 @@ MError:
 
         ' Resume clears the error state before cleanup. Excel is quit only if it was started and
         ' not already closed.
-        Resume SalFun
+        If Err.Number <> 0 Then Resume SalFun
 SalFun:
         If bAbierto Then
             ' Libera los objetos
