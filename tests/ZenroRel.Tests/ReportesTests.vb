@@ -139,6 +139,22 @@ Public Class ReportesTests
         Responder(Sub() f.Close())
     End Sub
 
+    ''' <summary>J38/J46: a reload that another form left pending, run when the view combo gets the focus, keeps the view the user chose.</summary>
+    <Theory>
+    <InlineData("tsmi_Bal_Cons", "frmBal_Balanza"), InlineData("tsmi_Bal_XML", "frmBal_XML")>
+    Public Sub J38_J46_RecargaPendienteConservaLaVistaElegida(sItem As String, sForm As String)
+        Datos()
+        Dim f As Form = Menu(sItem, sForm)
+        Assert.True(f IsNot Nothing AndAlso f.Visible, sUltimos)
+        Dim cb As ComboBox = f.Controls.Find("cbMostrar", True)(0)
+        Responder(Sub() cb.SelectedIndex = 0)
+        Assert.Equal(0, cb.SelectedIndex)
+        pfaActualiza("Poliza", "frmPol_Alta")
+        Dim sMensajes As String = Responder(Sub() GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cb, {EventArgs.Empty}))
+        Assert.True(cb.SelectedIndex = 0, sMensajes & cb.Text)
+        Responder(Sub() f.Close())
+    End Sub
+
     <Theory>
     <InlineData(True)>
     <InlineData(False)>
