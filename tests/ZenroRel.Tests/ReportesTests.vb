@@ -331,6 +331,38 @@ Public Class ReportesTests
         Responder(Sub() f.Close())
     End Sub
 
+    ''' <summary>J53: the Póliza box of an asset with both accounts and months of use is left checked, with no message.</summary>
+    <Fact>
+    Public Sub J53_RenglonValidoQuedaMarcadoSinMensaje()
+        Datos(False)
+        Dim ad As Object = Nothing, ds As DataSet = Nothing
+        pfrINV_DataSet(ad, ds)
+        Dim r As DataRow = ds.Tables("Inversiones").NewRow
+        r("Concepto") = "Equipo" : r("fCompra") = DateSerial(AP_Ejercicio - 1, 6, 15) : r("vCompra") = 12000 : r("DepreciacionAnual") = 0.1
+        r("Enajenada") = False : r("fEnajenada") = #1/1/1900# : r("DeduccionInmediata") = False : r("porcDeduccionInmediata") = 1
+        r("IdCtaAct") = Cta("102-01-000") : r("IdCtaGas") = Cta("601-84-000") : r("Activo") = True
+        ds.Tables("Inversiones").Rows.Add(r)
+        ad.Update(ds, "Inversiones")
+        Dim f As frmINV_Deduccion = Menu("tsmi_INV_Deduccion", "frmINV_Deduccion")
+        Dim g As DataGridView = f.grdINV
+        Dim sMensajes As String, sColumna As String, boMarcado As Boolean
+        Try
+            ' The user unticks the box, then ticks it again and moves to the next cell
+            g("Poliza", 0).Value = False
+            g.CurrentCell = g("Poliza", 0)
+            g.BeginEdit(True)
+            DirectCast(g.CurrentCell, IDataGridViewEditingCell).EditingCellFormattedValue = True
+            sMensajes = Responder(Sub() g.CurrentCell = g("Concepto", 0))
+            sColumna = g.CurrentCell.OwningColumn.Name
+            boMarcado = CBool(g("Poliza", 0).Value)
+        Finally
+            Responder(Sub() f.Close())
+        End Try
+        Assert.DoesNotContain("No es posible crear la póliza", sMensajes)
+        Assert.Equal("Concepto", sColumna)
+        Assert.True(boMarcado)
+    End Sub
+
     <Fact>
     Public Sub J78_SubcuentasSinMayor()
         Datos(False)
