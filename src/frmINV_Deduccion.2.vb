@@ -42,7 +42,7 @@ Partial Class frmINV_Deduccion
         iPerDatos = Math.Min(iMesFin, 12)
 
         Dim dsINV As New DataSet
-        If pfrINV_DataSet(dsINV, "Inversiones.IdMovInv > 0", True) Then Return True
+        If pfrINV_DataSet(dsINV, "Inversiones.IdMovInv > 0", True) Then boEnProceso = boInicio : Return True
 
         Dim dt As New DataTable("Deduccion")
         dt.Columns.Add("IdINV", GetType(Long))
