@@ -39,17 +39,17 @@ Partial Class frmOpT_Exporta
             End Select
         End If
 
-        If pfrSAT_OpTerceros_Crea() Then Return True
+        If pfrSAT_OpTerceros_Crea() Then boEnProceso = boInicio : Return True
         Dim dImporte As Double = 0
         For iMes As Integer = iMesIni To iMesFin
-            If pfrSAT_OpTercerosAcumMenores_Crea(iMes, dImporte) Then Return True
+            If pfrSAT_OpTercerosAcumMenores_Crea(iMes, dImporte) Then boEnProceso = boInicio : Return True
         Next
 
         Dim sMeses As String = "SAT_Operaciones_Terceros_Acum.Mes >= " & iMesIni & " AND SAT_Operaciones_Terceros_Acum.Mes <= " & iMesFin &
                                " AND SAT_Operaciones_Terceros_Acum.Verificado = -1"
         Dim dsOpT As New DataSet, dsMenores As New DataSet
-        If pfrSAT_OpTerceros_Exporta_DataSet(dsOpT, sMeses & " AND SAT_Operaciones_Terceros_Acum.Individual = -1") Then Return True
-        If pfrSAT_OpTerceros_Exporta_DataSet(dsMenores, sMeses & " AND SAT_Operaciones_Terceros_Acum.IdCta > 0 AND SAT_Operaciones_Terceros_Acum.EsCombustible = 0 AND SAT_Operaciones_Terceros_Acum.ImporteSIVA < " & dImporteMax) Then Return True
+        If pfrSAT_OpTerceros_Exporta_DataSet(dsOpT, sMeses & " AND SAT_Operaciones_Terceros_Acum.Individual = -1") Then boEnProceso = boInicio : Return True
+        If pfrSAT_OpTerceros_Exporta_DataSet(dsMenores, sMeses & " AND SAT_Operaciones_Terceros_Acum.IdCta > 0 AND SAT_Operaciones_Terceros_Acum.EsCombustible = 0 AND SAT_Operaciones_Terceros_Acum.ImporteSIVA < " & dImporteMax) Then boEnProceso = boInicio : Return True
 
         For Each grd As DataGridView In {grdOpT, grdOpTMenores}
             grd.DataSource = If(grd Is grdOpT, dsOpT, dsMenores).Tables("SAT_Operaciones_Terceros_Acum")
