@@ -116,6 +116,24 @@ Public Class RegistroTests
         End Try
     End Sub
 
+    ''' <summary>J94 with a deposit image: the mail carries the request PDF and the image once each.</summary>
+    <Fact>
+    Public Sub J94_CorreoAdjuntaPDFYDepositoUnaVezCadaUno()
+        Dim log As New StringBuilder, p As Process = Correo(log), frm As frmREG_Alta = Registro()
+        Dim sDeposito As String = Path.Combine(Path.GetTempPath(), "deposito_prueba.bmp")
+        Using bmp As New System.Drawing.Bitmap(4, 4) : bmp.Save(sDeposito, System.Drawing.Imaging.ImageFormat.Bmp) : End Using
+        Try
+            frm.txArchivoDeposito.Text = sDeposito
+            Assert.Equal("", Mensajes(Sub() frm.cmdCorreo.PerformClick()))
+            Threading.Thread.Sleep(500)
+            Dim sLog As String = log.ToString()
+            Assert.Equal(1, RegularExpressions.Regex.Matches(sLog, "filename=""?deposito_prueba\.bmp").Count)
+            Assert.Equal(1, RegularExpressions.Regex.Matches(sLog, "filename=""Solicitud de registro ZenroRel CPR010101AB1.pdf""").Count)
+        Finally
+            frm.Dispose() : p.Kill()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' A wrong support code is refused. With the day's code the job runs to its End, so that part runs in a child test
     ''' process (ZR_J95=1) on the same registry; this process keeps its own copy of the key, so Mono's registry file is read.
