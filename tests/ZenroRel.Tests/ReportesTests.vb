@@ -309,6 +309,26 @@ Public Class ReportesTests
         Assert.Equal(boEjercicio, Formas.frmAP_Menu.cbEjercicio.Enabled)
     End Sub
 
+    ''' <summary>J39: an amount typed as an operation is worked out from left to right, so an opening balance of "10-3-2" is 5 (not 10-(3-2) = 9), and the final balance follows it.</summary>
+    <Fact>
+    Public Sub J39_ImporteComoOperacion_RestasDeIzquierdaADerecha()
+        Datos(False)
+        RenglonDeBalanza(Cta("102-01-000"))
+        Dim f As frmBal_Cons = Menu("tsmi_Bal_Cons", "frmBal_Cons")
+        Dim sSdoIni As String, sSdoFinal As String
+        Try
+            f.cmdNuevo.PerformClick()
+            f.txSdoIni.Text = "10-3-2"
+            f.cbCC_Num.SelectedIndex = f.cbCC_Num.FindStringExact("201-01-000")
+            sSdoIni = f.txSdoIni.Text
+            sSdoFinal = f.txSdoFinal.Text
+        Finally
+            Responder(Sub() f.Close())
+        End Try
+        Assert.Equal(pffNum(5, "M"), sSdoIni)
+        Assert.Equal(pffNum(5, "M"), sSdoFinal)
+    End Sub
+
     <Fact>
     Public Sub J53_J54_Regla_DepreciacionPorMes_YSuPoliza()
         Assert.Equal(11, frmINV_Deduccion.fnMesesUso(#1/15/2026#, #1/1/1900#, 0.1, False, 2026, 1, 12))
