@@ -185,6 +185,24 @@ Public Class ReportesTests
         Assert.Equal(0.0, fnSaldo("100-00-000") + fnSaldo("200-00-000") + fnSaldo("300-00-000") + fnSaldo("400-00-000") + fnSaldo("500-00-000") + fnSaldo("600-00-000"), 2)
     End Sub
 
+    ''' <summary>A trial balance over two months shows each account once; its SUMAN row adds one opening and one closing balance per account.</summary>
+    <Fact>
+    Public Sub Regla_BalanzaDeDosMeses_SumanUnSaldoPorCuenta()
+        Datos()
+        ' A sale of 100 in the other month of the pair, so both months hold balance rows
+        Dim iPer As Integer = Math.Max(AP_Ejercicio_Periodo - 1, 1)
+        Dim fFecha As Date = DateSerial(AP_Ejercicio, If(iPer = AP_Ejercicio_Periodo, iPer + 1, iPer), 5)
+        Assert.False(pfrPol_Guardar(New modDef.Poliza(-1, 3, "DIA", "NOR", fFecha, "Otro mes", fFecha.Month, AP_Ejercicio, fFecha.Month, Today, "-", IdUsuarioAct, 0, #1/1/1990#, "MXP", 1, False, 0, -1),
+                                    {New modDef.Mov_Poliza(-1, -1, Cta("102-01-000"), "Prueba", 100, 0, "MXP", 1, False, 0, 0, 0), New modDef.Mov_Poliza(-1, -1, Cta("401-01-000"), "Prueba", 0, 100, "MXP", 1, False, 0, 0, 0)}))
+        pfrPol_RecalcSaldos(1)
+        Dim aBal() As Bal_Movimientos = Nothing, n As Integer
+        Assert.False(pfrEF_Balanza(aBal, iPer, 4, "", n, False, 2))
+        Dim dLineas As Double = aBal.Take(n).Sum(Function(b) CVDoble(b.SdoFin_Deudor))
+        Assert.Equal("SUMAN", aBal(n).NomCta)
+        Assert.Equal(11260.0, dLineas, 2)
+        Assert.Equal(dLineas, CVDoble(aBal(n).SdoFin_Deudor), 2)
+    End Sub
+
     <Fact>
     Public Sub J50_J51_Regla_IVAPorTasa()
         Datos()
