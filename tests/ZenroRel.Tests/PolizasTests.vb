@@ -174,6 +174,21 @@ Public Class PolizasTests
         End Using
     End Sub
 
+    ''' <summary>J29: a payment replaced by another one when the póliza's payments are saved again leaves only the new one stored.</summary>
+    <Fact>
+    Public Sub J29_PagoSustituidoNoQuedaGuardado()
+        Dim c = Empresa("PAG010101AAA")
+        Dim p = Pol("EGR", 4, c("Gas"), c("Act"), 116)
+        Assert.NotNull(p)
+        Dim fnPago = Function(sNumDoc As String) New modDef.Pol_Compl_Pagos(-1, c("Act"), "TR", "03", sNumDoc, "AAA010101AAA", "Proveedor", Date.Today, 116, "MXN", 1, "", "", "", "", "", "")
+        Dim aPagos() As modDef.Pol_Compl_Pagos = {fnPago("1")}
+        Assert.False(pfrPol_Compl_Pagos_Guardar(aPagos, 0, p.IdPoliza))
+        aPagos = {fnPago("2")}
+        Assert.False(pfrPol_Compl_Pagos_Guardar(aPagos, 0, p.IdPoliza))
+        Assert.Equal(1, CInt(Valor("SELECT Count(*) FROM Poliza_Complemento_Pago WHERE (IdPoliza = " & p.IdPoliza & ")")))
+        Assert.Equal("2", Valor("SELECT NumDoc FROM Poliza_Complemento_Pago WHERE (IdPoliza = " & p.IdPoliza & ")"))
+    End Sub
+
     <Fact>
     Public Sub J30_ConsultaModificaYElimina()
         Dim c = Empresa("CON010101AAA")
