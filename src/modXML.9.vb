@@ -453,10 +453,10 @@ Partial Module modXML
                 '// Siguiente cuenta
                 lReng = lReng + 1
                 lError = lError + 1
-                ' At row 65536 the blank-row counter is set to 3, so the loop then ends after
-                ' seven more blank rows instead of ten.
+                ' At row 65536 the blank-row counter is set to 10, so the loop ends at the last
+                ' row of the older sheet format.
                 If lReng >= 65536 Then
-                    iReng = 3
+                    iReng = 10
                 End If
 
             End While
