@@ -589,7 +589,7 @@ vbError:
         If Err.Number Then sError = sError & vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sError, vbCritical, "Exportar Pólizas")
         pfrXML_Polizas = False
-        Resume vbFinally
+        If Err.Number Then Resume vbFinally
 
 vbFinally:
         ' On the error path the partial file is closed and then deleted, so no incomplete XML is
