@@ -528,7 +528,7 @@ ErrorHandler:
         End If
         MsgBox(xmlError, MsgBoxStyle.Critical, "Exportar Pólizas")
         pfrXML_Polizas_110 = False
-        Resume Salir
+        If Err.Number Then Resume Salir
 Salir:
         ' oWriter is Nothing when XmlWriter.Create itself failed. In that case nothing was opened
         ' and nothing is deleted.
