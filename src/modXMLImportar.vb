@@ -176,7 +176,7 @@ hell:
         End If
         MsgBox(strError, vbOKOnly + vbCritical, frmAP_Menu.ts1.Text)
 
-        Resume Musca
+        If Err.Number Then Resume Musca
 Musca:
         If nu_arc > 0 Then
             FileClose(nu_arc)
@@ -309,7 +309,7 @@ hell:
         End If
         MsgBox(strError, vbOKOnly + vbCritical, frmAP_Menu.ts1.Text)
 
-        Resume Musca
+        If Err.Number Then Resume Musca
 Musca:
         If nu_arc > 0 Then
             FileClose(nu_arc)
@@ -418,7 +418,7 @@ hell:
         End If
         MsgBox(strError, vbOKOnly + vbCritical, frmAP_Menu.ts1.Text)
 
-        Resume Musca
+        If Err.Number Then Resume Musca
 Musca:
         If nu_arc > 0 Then
             FileClose(nu_arc)
