@@ -36,6 +36,17 @@ Public Class ImportacionesTests
         Assert.Equal(CLng(aCtas.Length), pfrCC_Cuentas())
     End Sub
 
+    ''' <summary>J55: a text catalog without account lines is refused with its own message only, not a
+    ''' second "Error # 20" box from the handler's Resume.</summary>
+    <Fact>
+    Public Sub J55_CatalogoSinCuentas_UnSoloMensaje()
+        Entorno.Preparar()
+        Dim aCtas() As String = {}, sFormato As String = ""
+        Dim sMensajes As String = ReportesTests.Responder(Sub() Assert.True(pfrIMP_TXT_CatCta(Archivo("Catalogo de cuentas", "sin cuentas"), aCtas, "|", sFormato)))
+        Assert.Contains("No fue posible cargar cuentas", sMensajes)
+        Assert.DoesNotContain("Error #", sMensajes)
+    End Sub
+
     ''' <summary>J55 and J18: an imported account opens in the catalogue, whose combos select the account shown;
     ''' a pick from either combo loads that account, and a delete goes back to the parent.</summary>
     <Fact>
@@ -129,6 +140,34 @@ Public Class ImportacionesTests
         Assert.True(ds.Tables(0).Rows.Count > 0)
         Formas.frmIMP_Polizas.subVerificarMovimientos(aMovs)
         Assert.True(CLng(Split(aMovs(0), "||")(10)) > 0)
+    End Sub
+
+    ''' <summary>J57, Contpaqi Excel: a movement with its amount under Cargos and 0 under Abonos stays a
+    ''' charge of that amount; the amount under Abonos of the next one makes it a credit.</summary>
+    <Fact>
+    Public Sub J57_PolizaContpaqiExcel_CargoConAbonoEnCero()
+        Entorno.Preparar()
+        Dim sArchivo As String = Path.Combine(Path.GetTempPath(), "zr_pol" & Guid.NewGuid.ToString("N") & ".xlsx")
+        Dim xl As Object = New ExcelApplication
+        xl.Workbooks.Add()
+        ' Default columns: Fecha, Tipo, Número, Concepto in 1-4; No., Referencia, Cuenta, Nombre in 1-4, Cargos 7, Abonos 8
+        Dim aFilas = {New Object() {"05/03/2026", "Diario", 7, "Importada", "", "", "", ""},
+                      New Object() {1, "R1", "102-01-000", "Bancos", "", "", 100, 0},
+                      New Object() {2, "R1", "301-01-000", "Capital", "", "", 0, 100}}
+        For r As Integer = 0 To 2
+            For c As Integer = 0 To 7
+                If aFilas(r)(c).ToString <> "" Then xl.Cells(r + 1, c + 1) = aFilas(r)(c)
+            Next
+        Next
+        xl.ActiveWorkbook.SaveAs(sArchivo)
+        xl.Quit()
+
+        Dim aMovs() As String = Nothing
+        Assert.False(pfrIMP_Contpaqi_Excel_Poliza(sArchivo, aMovs, ""))
+        Assert.Equal(2, aMovs.Length)
+        Assert.Equal({"1", "100"}, Split(aMovs(0), "||").Skip(6).Take(2).ToArray())
+        Assert.Equal({"2", "100"}, Split(aMovs(1), "||").Skip(6).Take(2).ToArray())
+        File.Delete(sArchivo)
     End Sub
 
     <Fact>
