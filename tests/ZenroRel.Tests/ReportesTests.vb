@@ -94,6 +94,9 @@ Public Class ReportesTests
         iEmpresas += 1
         Dim sRFC As String = "R" & Chr(65 + iEmpresas Mod 26) & Chr(65 + iEmpresas \ 26) & "010101AAA"
         Entorno.AbrirEmpresaNueva(sRFC)
+        ' The month pfrEM_Periodo gives up to the 15th: from the 16th it gives the current month, while the balance forms
+        ' open on the previous one when the month has no balance yet, so the data lands where they open on any day.
+        AP_Ejercicio_Periodo = Math.Max(1, Today.Month - 1)
         Catalogo()
         If Not boPolizas Then Return sRFC
         Poliza("DIA", 1, 1, "102-01-000", 10000, 0, "301-01-000", 0, 10000)
