@@ -193,6 +193,7 @@ hWeb_Resize_Err:
                 'Agrega la imagen a la imagen
                 On Error Resume Next
                 Dim sArchivo As String = txArchivoDeposito.Text
+                Dim imgAnterior As Image = picDepo.Image
                 picDepo.Image = Image.FromFile(sArchivo)
                 If Err.Number Then
                     e.Cancel = True
@@ -200,6 +201,7 @@ hWeb_Resize_Err:
                            "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Text)
                 Else
                     sArchivoDeposito = txArchivoDeposito.Text
+                    If imgAnterior IsNot Nothing Then imgAnterior.Dispose()
                 End If
                 Err.Clear()
             Else
