@@ -107,6 +107,34 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
+    Public Sub J25_LosBotonesDeMovimientoMuevenLaFilaActual()
+        Dim c = Empresa("NAV010101AAA")
+        Formas.frmPol_Alta.Show()
+        Formas.frmPol_Alta.cbTipoPoliza.SelectedValue = "DIA"
+        For Each a In {New Object() {c("Act"), "100.00", ""}, New Object() {c("Ing"), "", "60.00"}, New Object() {c("Ing"), "", "40.00"}}
+            Dim i As Integer = Formas.frmPol_Alta.grdPoliza.Rows.Add()
+            Formas.frmPol_Alta.grdPoliza.Rows(i).Cells("colIdCta").Value = a(0)
+            Formas.frmPol_Alta.grdPoliza.Rows(i).Cells("colDebe").Value = a(1)
+            Formas.frmPol_Alta.grdPoliza.Rows(i).Cells("colHaber").Value = a(2)
+        Next
+        Dim g As DataGridView = Formas.frmPol_Alta.grdPoliza
+        g.CurrentCell = g.Rows(0).Cells("colDebe")
+        ' Each click moves the current row, so a second Siguiente goes on to the third movement
+        Formas.frmPol_Alta.cmdMov_Siguiente.PerformClick()
+        Formas.frmPol_Alta.cmdMov_Siguiente.PerformClick()
+        Assert.Equal(2, g.CurrentCell.RowIndex)
+        Formas.frmPol_Alta.cmdMov_Anterior.PerformClick()
+        Assert.Equal(1, g.CurrentCell.RowIndex)
+        Formas.frmPol_Alta.cmdMov_Primero.PerformClick()
+        Assert.Equal(0, g.CurrentCell.RowIndex)
+        Assert.Equal("colDebe", g.Columns(g.CurrentCell.ColumnIndex).Name)
+        Responder(DialogResult.Yes, Function()
+                                        Formas.frmPol_Alta.Close()
+                                        Return True
+                                    End Function)
+    End Sub
+
+    <Fact>
     Public Sub J22_SaldosIniciales()
         Dim c = Empresa("INI010101AAA")
         Formas.frmPol_SdoIni.Show()
@@ -330,6 +358,33 @@ Public Class PolizasTests
                       Next
                   End Sub)
         Assert.Contains("NumUnIdenPol=""ING-02-001""", File.ReadAllText(sArch))
+        File.Delete(sArch)
+    End Sub
+
+    <Fact>
+    Public Sub J37_NumeroDeOrdenConU_SeExportaSinAviso()
+        Dim c = Empresa("XMU010101AAA")
+        Pol("ING", 2, c("Act"), c("Ing"), 1000)
+        Dim sArch As String = Path.Combine(Path.GetTempPath(), "zr_pl_" & Guid.NewGuid.ToString("N") & ".xml")
+        Formas.frmPol_XML.Show()
+        Formas.frmPol_XML.dtPeriodo.Value = New Date(AP_Ejercicio, 2, 1)
+        Formas.frmPol_XML.cbTipoSol.SelectedValue = "AF"
+        Formas.frmPol_XML.txNumOrden.Text = "AUD0112345/26"
+        ' A format warning would be answered No and stop the export before the save dialog
+        Responder(DialogResult.No, Function()
+                                       Formas.frmPol_XML.cmdXML.PerformClick()
+                                       Return True
+                                   End Function,
+                  Sub()
+                      For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                          Dim cbA = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown)
+                          If cbA Is Nothing Then Continue For
+                          cbA.Text = sArch
+                          f.Controls.OfType(Of Button).First(Function(b) b.Text = "Save" Or b.Text = "Guardar").PerformClick()
+                      Next
+                  End Sub)
+        Assert.True(File.Exists(sArch))
+        Assert.Contains("NumOrden=""AUD0112345/26""", File.ReadAllText(sArch))
         File.Delete(sArch)
     End Sub
 
