@@ -90,6 +90,17 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Sub
 
     <Fact>
+    Public Sub J62_LectorNombraElComplementoDeNomina12()
+        Dim sArchivo = CFDI(RFC, "XAXX010101000", 100, New Date(2025, 3, 10))
+        File.WriteAllText(sArchivo, File.ReadAllText(sArchivo).Replace("<cfdi:Complemento>", "<cfdi:Complemento><nomina12:Nomina xmlns:nomina12=""http://www.sat.gob.mx/nomina12"" Version=""1.2""/>"))
+        gsTexto = "LeerXML||" & sArchivo
+        Using f As New frmCFDI_Lector
+            f.Show() : Application.DoEvents()
+            Assert.Equal("Nómina", f.txComplementos.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J63_EstadoEnElSAT_VigenteCanceladoNoEncontrado()
         Dim aCFDI = Agregar(CFDI(RFC, "XAXX010101000", 1000, New Date(2025, 3, 10)))
         Dim a As New wsSAT_ConsultaCFDI.Acuse
@@ -151,5 +162,19 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
         End Using
         Assert.Equal("pt", pfrEM_Config("CFDIdown"))
         Assert.Equal(modCFDIs.EstadoMesDescarga.EnProceso, pfrCFDI_EstadoSolicitudDescarga(RFC, True, AP_Ejercicio.ToString, "01", fIni, fFin, n))
+    End Sub
+
+    <Fact>
+    Public Sub J66_CadaCasillaGuardaSuPropiaOpcion()
+        pfrEM_Config_Guardar("SATDesAut", "Si") : pfrEM_Config_Guardar("SATSolAut", "Si")
+        Using f As New frmCFDI_DescargaSAT_Auto
+            f.Show()
+            f.chkAutoDescarga.Checked = False
+            Assert.Equal("Man", pfrEM_Config("SATDesAut"))
+            Assert.Equal("Si", pfrEM_Config("SATSolAut"))
+            f.chkAutoDescarga.Checked = True : f.chkDescargaAuto.Checked = False
+            Assert.Equal("Si", pfrEM_Config("SATDesAut"))
+            Assert.Equal("Man", pfrEM_Config("SATSolAut"))
+        End Using
     End Sub
 End Class
