@@ -337,40 +337,29 @@ Public Class PolizasTests
 
     <Fact>
     Public Sub J37_XMLDePolizas()
-        Dim c = Empresa("XML010101AAA")
-        Pol("ING", 2, c("Act"), c("Ing"), 1000)
-        Dim sArch As String = Path.Combine(Path.GetTempPath(), "zr_pl_" & Guid.NewGuid.ToString("N") & ".xml")
-        Formas.frmPol_XML.Show()
-        Formas.frmPol_XML.dtPeriodo.Value = New Date(AP_Ejercicio, 2, 1)
-        Formas.frmPol_XML.cbTipoSol.SelectedValue = "DE"
-        Formas.frmPol_XML.txNumTramite.Text = "0123456789"
-        ' The save dialog gets the file name; the offer to open the file is declined
-        Responder(DialogResult.No, Function()
-                                       Formas.frmPol_XML.cmdXML.PerformClick()
-                                       Return True
-                                   End Function,
-                  Sub()
-                      For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                          Dim cbA = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown)
-                          If cbA Is Nothing Then Continue For
-                          cbA.Text = sArch
-                          f.Controls.OfType(Of Button).First(Function(b) b.Text = "Save" Or b.Text = "Guardar").PerformClick()
-                      Next
-                  End Sub)
+        Dim sArch As String = XMLDePolizas("XML010101AAA", "DE", "txNumTramite", "0123456789")
         Assert.Contains("NumUnIdenPol=""ING-02-001""", File.ReadAllText(sArch))
         File.Delete(sArch)
     End Sub
 
     <Fact>
     Public Sub J37_NumeroDeOrdenConU_SeExportaSinAviso()
-        Dim c = Empresa("XMU010101AAA")
+        Dim sArch As String = XMLDePolizas("XMU010101AAA", "AF", "txNumOrden", "AUD0112345/26")
+        Assert.True(File.Exists(sArch))
+        Assert.Contains("NumOrden=""AUD0112345/26""", File.ReadAllText(sArch))
+        File.Delete(sArch)
+    End Sub
+
+    ''' <summary>J37 as the user runs it: a company with one February income póliza, the request type and its number (control sCampo) filled in, then Generar XML. Returns the file name given to the save dialog.</summary>
+    Private Shared Function XMLDePolizas(sRFC As String, sTipoSol As String, sCampo As String, sDato As String) As String
+        Dim c = Empresa(sRFC)
         Pol("ING", 2, c("Act"), c("Ing"), 1000)
         Dim sArch As String = Path.Combine(Path.GetTempPath(), "zr_pl_" & Guid.NewGuid.ToString("N") & ".xml")
         Formas.frmPol_XML.Show()
         Formas.frmPol_XML.dtPeriodo.Value = New Date(AP_Ejercicio, 2, 1)
-        Formas.frmPol_XML.cbTipoSol.SelectedValue = "AF"
-        Formas.frmPol_XML.txNumOrden.Text = "AUD0112345/26"
-        ' A format warning would be answered No and stop the export before the save dialog
+        Formas.frmPol_XML.cbTipoSol.SelectedValue = sTipoSol
+        Formas.frmPol_XML.Controls.Find(sCampo, True)(0).Text = sDato
+        ' The save dialog gets the file name; a format warning or the offer to open the file is answered No
         Responder(DialogResult.No, Function()
                                        Formas.frmPol_XML.cmdXML.PerformClick()
                                        Return True
@@ -383,10 +372,8 @@ Public Class PolizasTests
                           f.Controls.OfType(Of Button).First(Function(b) b.Text = "Save" Or b.Text = "Guardar").PerformClick()
                       Next
                   End Sub)
-        Assert.True(File.Exists(sArch))
-        Assert.Contains("NumOrden=""AUD0112345/26""", File.ReadAllText(sArch))
-        File.Delete(sArch)
-    End Sub
+        Return sArch
+    End Function
 
 #Region "Cuentas tecleadas, columnas de cuentas y tipo vacío bajo Mono (issue 19: 2, 3, 6)"
     ''' <summary>Types sTexto in a grid cell and leaves it as the keyboard does: edit, text, commit; then lets the grid and its timers finish.</summary>

@@ -356,15 +356,7 @@ Public Class ReportesTests
         Assert.Equal(4, frmINV_Deduccion.fnMesesUso(#1/15/2026#, #6/10/2026#, 0.1, False, 2026, 1, 12))
         Assert.Equal(0, frmINV_Deduccion.fnMesesUso(#1/15/2015#, #1/1/1900#, 0.1, False, 2026, 1, 12))
         Datos()
-        Dim ad As Object = Nothing, ds As DataSet = Nothing
-        pfrINV_DataSet(ad, ds)
-        Dim r As DataRow = ds.Tables("Inversiones").NewRow
-        r("Concepto") = "Equipo" : r("fCompra") = DateSerial(AP_Ejercicio - 1, 6, 15) : r("vCompra") = 12000 : r("DepreciacionAnual") = 0.1
-        r("Enajenada") = False : r("fEnajenada") = #1/1/1900# : r("DeduccionInmediata") = False : r("porcDeduccionInmediata") = 1
-        r("IdCtaAct") = Cta("102-01-000") : r("IdCtaGas") = Cta("601-84-000") : r("Activo") = True
-        ds.Tables("Inversiones").Rows.Add(r)
-        ad.Update(ds, "Inversiones")
-        Dim f As frmINV_Deduccion = Menu("tsmi_INV_Deduccion", "frmINV_Deduccion")
+        Dim f As frmINV_Deduccion = DeduccionConEquipo()
         Dim g As DataGridView = f.grdINV
         Assert.Equal(100.0, CDbl(g.Rows(0).Cells("DepreciaAcumulada").Value), 2)
         Responder(Sub() f.cmdPoliza.PerformClick())
@@ -372,10 +364,8 @@ Public Class ReportesTests
         Responder(Sub() f.Close())
     End Sub
 
-    ''' <summary>J53: the Póliza box of an asset with both accounts and months of use is left checked, with no message.</summary>
-    <Fact>
-    Public Sub J53_RenglonValidoQuedaMarcadoSinMensaje()
-        Datos(False)
+    ''' <summary>Stores one asset bought last June (12,000 at 10%, both accounts set) and opens Deducción de Inversiones from the menu.</summary>
+    Private Shared Function DeduccionConEquipo() As frmINV_Deduccion
         Dim ad As Object = Nothing, ds As DataSet = Nothing
         pfrINV_DataSet(ad, ds)
         Dim r As DataRow = ds.Tables("Inversiones").NewRow
@@ -384,7 +374,14 @@ Public Class ReportesTests
         r("IdCtaAct") = Cta("102-01-000") : r("IdCtaGas") = Cta("601-84-000") : r("Activo") = True
         ds.Tables("Inversiones").Rows.Add(r)
         ad.Update(ds, "Inversiones")
-        Dim f As frmINV_Deduccion = Menu("tsmi_INV_Deduccion", "frmINV_Deduccion")
+        Return Menu("tsmi_INV_Deduccion", "frmINV_Deduccion")
+    End Function
+
+    ''' <summary>J53: the Póliza box of an asset with both accounts and months of use is left checked, with no message.</summary>
+    <Fact>
+    Public Sub J53_RenglonValidoQuedaMarcadoSinMensaje()
+        Datos(False)
+        Dim f As frmINV_Deduccion = DeduccionConEquipo()
         Dim g As DataGridView = f.grdINV
         Dim sMensajes As String, sColumna As String, boMarcado As Boolean
         Try
