@@ -164,7 +164,6 @@ Err_Renamed:
         End If
         MsgBox(sError, vbCritical, frmAP_Menu.ts1.Text)
         If Err.Number <> 0 Then Resume Salir
-        GoTo Salir
 
 Salir:
         '-- Cerrar todos los archivos ABIERTOS de PROCESO del notas

@@ -142,8 +142,7 @@ ErrorCatch:
         End If
         MsgBox(mensaje, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
         ' Resume clears the error state before cleanup runs.
-        If Err.Number = 0 Then GoTo Salir
-        Resume Salir
+        If Err.Number <> 0 Then Resume Salir
 
 Salir:
         If boIMP Then

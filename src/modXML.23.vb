@@ -251,7 +251,6 @@ SALIR:
 
         bHayExcel = False
         If Err.Number Then Resume CERRAR
-        GoTo CERRAR
 
 CERRAR:
         If bError Then

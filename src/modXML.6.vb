@@ -239,7 +239,6 @@ ErrProc:
         ' Resume clears the error and continues into the cleanup that closes the file and the
         ' window.
         If Err.Number Then Resume salir
-        GoTo salir
 
 salir:
         If hFileCta > 0 Then
@@ -356,7 +355,6 @@ ErrProc:
         MsgBox(sMensaje, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
         bResultado = False
         If Err.Number Then Resume salir
-        GoTo salir
 
 salir:
         If hFileCta > 0 Then
