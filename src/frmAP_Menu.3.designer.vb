@@ -1,4 +1,0 @@
-Partial Class frmAP_Menu
-    Inherits System.Windows.Forms.Form
-
-End Class
