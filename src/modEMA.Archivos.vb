@@ -254,7 +254,7 @@ pfcSalir:
         'Dependencies:
         'References:
         'Modifications:
-        Dim c2, sNombre As String
+        Dim sUbicResp, sNombre As String
         Dim oSvFD As New SaveFileDialog
 
         On Error GoTo pfcError
@@ -280,9 +280,9 @@ pfcSalir:
             .FileName = sNombre
             .CheckFileExists = False
             .CheckPathExists = False
-            c2 = ""
-            pfaUbic("Ubic_Resp", c2, False)
-            .InitialDirectory = c2
+            sUbicResp = ""
+            pfaUbic("Ubic_Resp", sUbicResp, False)
+            .InitialDirectory = sUbicResp
             If .ShowDialog() <> DialogResult.OK Then Return True
         End With
 
@@ -295,9 +295,9 @@ pfcSalir:
         End If
 
         'Realiza el respaldo
-        c2 = pfwPath_Dir(sNombre)
-        pfaUbic("Ubic_Resp", c2, True)
-        pfwPath_DirVerif(c2)
+        sUbicResp = pfwPath_Dir(sNombre)
+        pfaUbic("Ubic_Resp", sUbicResp, True)
+        pfwPath_DirVerif(sUbicResp)
         My.Computer.FileSystem.CopyFile(sArchivo, sNombre)
 
         Return False

@@ -213,8 +213,8 @@ Partial Module modEMA
                     ' marked '-' after steps 1 to 3 are deleted in step 4. Resetting before
                     ' recomputing is what drops accounts that no longer apply.
                     sSqlQuery.AppendFormat("UPDATE ISR_Determina_Movimientos SET TipoCuenta = '-', ISR_Integra = -2, Acumulado = 0, Importe = 0 WHERE (IdDeclara = {0})", drw("IdDeclara"))
-                    Dim cmdQyuer As New OleDbCommand(sSqlQuery.ToString, cnnEMA)
-                    cmdQyuer.ExecuteNonQuery()
+                    Dim cmdQuery As New OleDbCommand(sSqlQuery.ToString, cnnEMA)
+                    cmdQuery.ExecuteNonQuery()
                     'Cargar la información actual.
                     sSqlQuery.Clear()
                     sSqlQuery.AppendFormat("SELECT * FROM ISR_Determina_Movimientos WHERE (IdDeclara = {0})", drw("IdDeclara"))
@@ -457,9 +457,9 @@ Partial Module modEMA
                     sSqlQuery.Clear()
                     ' This removes the rows still marked '-' from the reset.
                     sSqlQuery.AppendFormat("DELETE * FROM ISR_Determina_Movimientos WHERE (TipoCuenta = '-' AND IdDeclara = {0})", drw("IdDeclara"))
-                    cmdQyuer = New OleDbCommand(sSqlQuery.ToString, cnnEMA)
+                    cmdQuery = New OleDbCommand(sSqlQuery.ToString, cnnEMA)
                     '5abr2023
-                    cmdQyuer.ExecuteNonQuery()
+                    cmdQuery.ExecuteNonQuery()
 
                     dtsDetalle.Dispose()
                     adpDetalle.Dispose()

@@ -81,13 +81,13 @@ Partial Module modEMA
             ' row.
             sSQL.Append("SELECT * FROM Catalogo_Cuentas")
 
-            Dim mentleDT As OleDbDataAdapter
+            Dim adaptadorDT As OleDbDataAdapter
             Dim conjuntoDT As DataSet
 
-            mentleDT = New OleDbDataAdapter(sSQL.ToString, cnnEMA)
-            mentleDT.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            adaptadorDT = New OleDbDataAdapter(sSQL.ToString, cnnEMA)
+            adaptadorDT.MissingSchemaAction = MissingSchemaAction.AddWithKey
             conjuntoDT = New DataSet
-            mentleDT.Fill(conjuntoDT, "Catalogo_Cuentas")
+            adaptadorDT.Fill(conjuntoDT, "Catalogo_Cuentas")
 
             For Each dRow In conjunto.Tables("Catalogo_Cuentas").Rows
                 sSQL.Clear()
@@ -110,9 +110,9 @@ Partial Module modEMA
                     End If
                 End If
             Next
-            mentleDT.Dispose()
+            adaptadorDT.Dispose()
             conjuntoDT.Dispose()
-            mentleDT = Nothing
+            adaptadorDT = Nothing
             conjuntoDT = Nothing
         End If
 
@@ -665,17 +665,17 @@ Partial Module modEMA
         conjunto = New DataSet
         adaptador.Fill(conjunto, "Catalogo_Cuentas")
         If conjunto.Tables("Catalogo_Cuentas").Rows.Count > 0 Then
-            Dim aMENT As ArrayList
+            Dim aIdSubCtaDe As ArrayList
 
-            aMENT = New ArrayList
+            aIdSubCtaDe = New ArrayList
             For Each dRow In conjunto.Tables("Catalogo_Cuentas").Rows
-                If aMENT.Count = 0 Then
+                If aIdSubCtaDe.Count = 0 Then
                     ' The first row always starts the list of parents already updated.
-                    aMENT.Add(dRow("IdSubCtaDe"))
+                    aIdSubCtaDe.Add(dRow("IdSubCtaDe"))
 
                     sSQL.Clear()
                     ' Every account under this parent gets the parent's value, not only the
-                    ' postable ones past level 3 that the query found. aMENT makes sure each
+                    ' postable ones past level 3 that the query found. aIdSubCtaDe makes sure each
                     ' parent is updated once. Three matching rows under IdSubCtaDe 40 therefore
                     ' cause one UPDATE.
                     sSQL.AppendFormat("UPDATE Catalogo_Cuentas SET ISR_Integra = {0} WHERE (IdSubCtaDe = {1})", dRow("CMISR_Integra"), dRow("IdSubCtaDe"))
@@ -684,8 +684,8 @@ Partial Module modEMA
 
                 Else
                     ' A parent already updated in this pass is skipped.
-                    If Not aMENT.Contains(dRow("IdSubCtaDe")) Then
-                        aMENT.Add(dRow("IdSubCtaDe"))
+                    If Not aIdSubCtaDe.Contains(dRow("IdSubCtaDe")) Then
+                        aIdSubCtaDe.Add(dRow("IdSubCtaDe"))
 
                         sSQL.Clear()
                         sSQL.AppendFormat("UPDATE Catalogo_Cuentas SET ISR_Integra = {0} WHERE (IdSubCtaDe = {1})", dRow("CMISR_Integra"), dRow("IdSubCtaDe"))

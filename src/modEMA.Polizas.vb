@@ -3,15 +3,15 @@ Imports System.Data.OleDb
 Partial Module modEMA
 
     ''' <summary>
-    ''' True when the account balances are out of step with the pólizas (and then, unless boX,
+    ''' True when the account balances are out of step with the pólizas (and then, unless boSoloVerificar,
     ''' AP_MesRecalculo = -1 so the caller recalculates the whole year). It compares the póliza
     ''' totals with the Catalogo_Saldo totals of periods 1 to 12 and with the check row
-    ''' (Mes 13) that pfrPol_SaldosMes_Guardar stored after the last recalculation. boX is the
+    ''' (Mes 13) that pfrPol_SaldosMes_Guardar stored after the last recalculation. boSoloVerificar is the
     ''' check made after recalculating: it only reports.
     ''' </summary>
-    Public Function pfrPol_VerifSaldos(Optional boX As Boolean = False) As Boolean
+    Public Function pfrPol_VerifSaldos(Optional boSoloVerificar As Boolean = False) As Boolean
         If AP_Cierre_Ejercicio Then Return False
-        Dim boMal As Boolean = (AP_MesRecalculo = -1 And Not boX)
+        Dim boMal As Boolean = (AP_MesRecalculo = -1 And Not boSoloVerificar)
         Try
             Dim sSQL As String = "SELECT Sum(Poliza_Movimiento.Debe) AS TDebe, Sum(Poliza_Movimiento.Haber) AS THaber, Count(Poliza_Movimiento.IdMovPoliza) AS CMov, Max(Poliza.FechaRegistro) AS UltimaPoliza, Max(Poliza.FechaUMod) AS UltimaMod"
             sSQL &= " FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza"
@@ -37,7 +37,7 @@ Partial Module modEMA
             MsgBox("Error al verificar los saldos de las pólizas" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Datos de las Pólizas")
             boMal = True
         End Try
-        If boMal And Not boX Then AP_MesRecalculo = -1
+        If boMal And Not boSoloVerificar Then AP_MesRecalculo = -1
         Return boMal
     End Function
 

@@ -2238,8 +2238,8 @@ L0:
         End If
 
         Dim dFechaRespaldo As Date = RGenerales("FechaResplado")
-        Dim sRSFC As String = rEMS_EMP1("NombreEmp")
-        Dim sRRFC As String = rEMS_EMP1("RFC")
+        Dim sNombreEmp As String = rEMS_EMP1("NombreEmp")
+        Dim sRFC As String = rEMS_EMP1("RFC")
         Dim lREjer As Long = rEMS_EMP1("EjercicioAct")
         Dim sArchRespEMA As String = ""
 
@@ -2313,9 +2313,9 @@ L0:
 
         Dim sMsg_Final As String
         If boImportarRespaldo Then
-            sMsg_Final = "¿ Desea crear una nueva empresa desde el respaldo de la empresa: '" & sRSFC & "' este respaldo es de la fehca: " & pffFecha(dFechaRespaldo, "FSLHC", True) & "?"
+            sMsg_Final = "¿ Desea crear una nueva empresa desde el respaldo de la empresa: '" & sNombreEmp & "' este respaldo es de la fehca: " & pffFecha(dFechaRespaldo, "FSLHC", True) & "?"
         Else
-            sMsg_Final = "¿ Desea recuperar el respaldo de la empresa: '" & sRSFC & "' este respaldo es de la fehca: " & pffFecha(dFechaRespaldo, "FSLHC", True) & "?"
+            sMsg_Final = "¿ Desea recuperar el respaldo de la empresa: '" & sNombreEmp & "' este respaldo es de la fehca: " & pffFecha(dFechaRespaldo, "FSLHC", True) & "?"
         End If
 
         adapterGenerales.Dispose()
@@ -2373,7 +2373,7 @@ L0:
             lCounRes += 1
         Next
 
-        sMsg_Final = "Respaldo " & If(boImportarRespaldo, "creado", "cargado") & " con éxito de la empresa """ & sRSFC & """"
+        sMsg_Final = "Respaldo " & If(boImportarRespaldo, "creado", "cargado") & " con éxito de la empresa """ & sNombreEmp & """"
         If lCounBack > 0 Then sMsg_Final &= vbCrLf & "Se respaldaron " & lCounBack & " archivos"
         If lCounRes > 0 Then sMsg_Final &= vbCrLf & "Se recuperaron " & lCounRes & " archivos"
         sMsg = sMsg_Final
@@ -2383,7 +2383,7 @@ L0:
 
         ' A restore reopens the existing company; a backup of an unknown company is opened as new
         ' and imported.
-        Call pfrSEM_Abrir(sArchResp, sRSFC, sRRFC, lREjer, pfwPath_Carpeta(sArchResp), boImportarRespaldo, boImportarRespaldo, False, sArchRespEMA, "", sPath, False, 0, 0, 0)
+        Call pfrSEM_Abrir(sArchResp, sNombreEmp, sRFC, lREjer, pfwPath_Carpeta(sArchResp), boImportarRespaldo, boImportarRespaldo, False, sArchRespEMA, "", sPath, False, 0, 0, 0)
 
         Return False
 

@@ -272,8 +272,8 @@ Module modUS
         Return Not fUS_Guardar(cnn, da, ds)
     End Function
 
-    ''' <summary>Table "Materias" (IdMateria, Nombre): the teacher's own (boMaestro), all (administrator) or the student's. boX adds the row 0 "(Todas)". True = failure.</summary>
-    Public Function pfrUS_MateriaDataSet(lIdUsuario As Long, ByRef da As OleDbDataAdapter, ByRef ds As DataSet, boMaestro As Boolean, Optional boX As Boolean = False) As Boolean
+    ''' <summary>Table "Materias" (IdMateria, Nombre): the teacher's own (boMaestro), all (administrator) or the student's. boAgregarTodos adds the row 0 "(Todas)". True = failure.</summary>
+    Public Function pfrUS_MateriaDataSet(lIdUsuario As Long, ByRef da As OleDbDataAdapter, ByRef ds As DataSet, boMaestro As Boolean, Optional boAgregarTodos As Boolean = False) As Boolean
         Dim lTipo As Long = pfrUS_TipoUsuario(lIdUsuario, "", "")
         Dim dt As DataTable
         If boMaestro Then
@@ -284,11 +284,11 @@ Module modUS
             dt = fUS_Leer("SELECT M.IdMateria, M.Nombre FROM Materias AS M INNER JOIN MateriasRegistro AS R ON M.IdMateria = R.IdMateria WHERE R.IdAlumno = ? ORDER BY M.Nombre", lIdUsuario)
         End If
         If dt Is Nothing Then Return True
-        Return subUS_PasarTabla(dt, "Materias", "IdMateria", "Nombre", "(Todas las materias)", da, ds, boX)
+        Return subUS_PasarTabla(dt, "Materias", "IdMateria", "Nombre", "(Todas las materias)", da, ds, boAgregarTodos)
     End Function
 
     ''' <summary>Table "MateriasRegistro" (IdAlumno, NomUsuario) beside "Materias". True = failure.</summary>
-    Public Function pfrUS_AlumnosDataSet(lIdUsuario As Long, ByRef da As OleDbDataAdapter, ByRef ds As DataSet, boMaestro As Boolean, boX As Boolean) As Boolean
+    Public Function pfrUS_AlumnosDataSet(lIdUsuario As Long, ByRef da As OleDbDataAdapter, ByRef ds As DataSet, boMaestro As Boolean, boAgregarTodos As Boolean) As Boolean
         Dim sSQL As String = "SELECT DISTINCT R.IdAlumno, U.NomUsuario FROM (MateriasRegistro AS R INNER JOIN Usuarios AS U ON R.IdAlumno = U.IdUsuario) INNER JOIN Materias AS M ON R.IdMateria = M.IdMateria"
         Dim dt As DataTable
         If boMaestro Then
@@ -299,16 +299,16 @@ Module modUS
             dt = fUS_Leer(sSQL & " WHERE R.IdAlumno = ?", lIdUsuario)
         End If
         If dt Is Nothing Then Return True
-        Return subUS_PasarTabla(dt, "MateriasRegistro", "IdAlumno", "NomUsuario", "(Todos los alumnos)", da, ds, boX)
+        Return subUS_PasarTabla(dt, "MateriasRegistro", "IdAlumno", "NomUsuario", "(Todos los alumnos)", da, ds, boAgregarTodos)
     End Function
 
-    Private Function subUS_PasarTabla(dt As DataTable, sTabla As String, sId As String, sNom As String, sTodos As String, ByRef da As OleDbDataAdapter, ByRef ds As DataSet, boX As Boolean) As Boolean
+    Private Function subUS_PasarTabla(dt As DataTable, sTabla As String, sId As String, sNom As String, sTodos As String, ByRef da As OleDbDataAdapter, ByRef ds As DataSet, boAgregarTodos As Boolean) As Boolean
         If ds Is Nothing Then ds = New DataSet
         If ds.Tables.Contains(sTabla) Then ds.Tables.Remove(sTabla)
         Dim dtN As New DataTable(sTabla)
         dtN.Columns.Add(sId, GetType(Long))
         dtN.Columns.Add(sNom, GetType(String))
-        If boX Then dtN.Rows.Add(0L, sTodos)
+        If boAgregarTodos Then dtN.Rows.Add(0L, sTodos)
         For Each r As DataRow In dt.Rows
             dtN.Rows.Add(CLng(r(sId)), fUS_Txt(r, sNom))
         Next
