@@ -10,7 +10,7 @@ Partial Module modEMA
 #Region "CFDIs"
 
     Function pfrCFDI_Eliminar(ByVal IdPolizaAct As Long) As Boolean
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorHandler
 
         Dim sSQL As String = "Error al verificar datos de los datos de los CFDIs de las Pólizas"
 
@@ -49,7 +49,7 @@ Partial Module modEMA
         If arTodosUUID.Count > 0 Then pfrCFDI_VerifDatosXML_DatosPoliza(String.Join(", ", arTodosUUID.ToArray))
 
         Exit Function
-        error_Renamed:
+        ErrorHandler:
         If Err.Number Then sSQL = sSQL & vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sSQL, MsgBoxStyle.Information, "Datos de los CFDIs de las Pólizas")
         pfrCFDI_Eliminar = False
@@ -58,7 +58,7 @@ Partial Module modEMA
     End Function
 
     Function pfrCFDI_Quitar(ByVal IdPolizaAct As Long, ByVal sUUID As String) As Boolean
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorHandler
 
         Dim sSQL As String = "Error al verificar datos de los datos de los CFDIs de las Pólizas"
 
@@ -116,7 +116,7 @@ Partial Module modEMA
         pfaActualiza("Poliza", "xxx")
 
         Exit Function
-        error_Renamed:
+        ErrorHandler:
         If Err.Number Then sSQL = sSQL & vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sSQL, MsgBoxStyle.Information, "Datos de los CFDIs de las Pólizas")
         pfrCFDI_Quitar = False
@@ -125,7 +125,7 @@ Partial Module modEMA
     End Function
 
     Function pfrCFDI_QuitarMov(ByVal IdPolizaAct As Long, ByVal IdMovPoliza As Long, ByVal sUUID As String) As Boolean
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorHandler
 
         Dim sSQL As String = "Error al verificar datos de los datos de los CFDIs de las Pólizas"
 
@@ -191,7 +191,7 @@ Partial Module modEMA
         pfrCFDI_VerifDatosXML_DatosPoliza(CFDI_LiteralSQL(sUUID) & ", " & CFDI_LiteralSQL(CS_QuitarGuiones(sUUID)))
 
         Exit Function
-        error_Renamed:
+        ErrorHandler:
         If Err.Number Then sSQL = sSQL & vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sSQL, MsgBoxStyle.Information, "Datos de los CFDIs de las Pólizas")
         pfrCFDI_QuitarMov = False
@@ -200,7 +200,7 @@ Partial Module modEMA
     End Function
 
     Function pfrCFDI_AgregarMov(ByVal IdPolizaAct As Long, ByVal sIdMovPoliza As String, ByVal sUUID As String) As Boolean
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorHandler
 
         Dim sSQL As String = "Error al verificar datos de los datos de los CFDIs de las Pólizas"
 
@@ -296,7 +296,7 @@ Partial Module modEMA
                     oDSetCFDI.Tables("Poliza_CFDI").Rows.Add(aRows(0))
                     On Error Resume Next
                     oAdaptCFDI.Fill(oDSetCFDI, "Poliza_CFDI")
-                    On Error GoTo error_Renamed
+                    On Error GoTo ErrorHandler
                     oAdaptCFDI.Update(oDSetCFDI, "Poliza_CFDI")
                     oDSetCFDI.AcceptChanges()
                 End If
@@ -317,7 +317,7 @@ Partial Module modEMA
         pfrCFDI_VerifDatosXML_DatosPoliza(CFDI_LiteralSQL(sUUID) & ", " & CFDI_LiteralSQL(CS_QuitarGuiones(sUUID)))
 
         Exit Function
-        error_Renamed:
+        ErrorHandler:
         If Err.Number Then sSQL = sSQL & vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sSQL, MsgBoxStyle.Information, "Datos de los CFDIs de las Pólizas")
         pfrCFDI_AgregarMov = False
@@ -326,7 +326,7 @@ Partial Module modEMA
     End Function
 
     Function pfrCFDI_VerifExist(ByVal IdPolizaAct As Long, ByVal sTipoPoliza As String, ByVal sUUID As String) As Boolean
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorHandler
 
         Dim sSQL As String = "Error al actualizar los datos de las CFDIs"
         Dim stSQL As New StringBuilder
@@ -364,7 +364,7 @@ Partial Module modEMA
 
         Return boOK
 
-        error_Renamed:
+        ErrorHandler:
         If Err.Number Then sSQL = sSQL & vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sSQL, MsgBoxStyle.Critical, "Verificación de archivos CFDIs")
         pfrCFDI_VerifExist = False
@@ -373,7 +373,7 @@ Partial Module modEMA
     End Function
 
     Function pfrCFDI_VerifPoliza(ByVal IdPolizaAct As Long, ByVal boQuitarCFDIsmov As Boolean) As Boolean
-        On Error GoTo error_Renamed
+        On Error GoTo ErrorHandler
 
         Dim sSQL As String = "Error al verificar datos de los datos de los CFDIs de las Pólizas"
 
@@ -458,7 +458,7 @@ Partial Module modEMA
         pfrCFDI_VerifDatosXML_DatosPoliza(Join(arTodosUUID.ToArray, ","))
 
         Exit Function
-        error_Renamed:
+        ErrorHandler:
         If Err.Number Then sSQL = sSQL & vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sSQL, MsgBoxStyle.Information, "Datos de los CFDIs de las Pólizas")
         pfrCFDI_VerifPoliza = False

@@ -15,7 +15,7 @@ Partial Module modEMA
         Dim nErrNumber As Integer
         Dim frmAnt As Form = Nothing
         Dim cnnEMS As OleDbConnection = Nothing
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         rtn = True
         sNombreFormAnt = ""
@@ -64,7 +64,7 @@ Partial Module modEMA
                 adpEMAEmp = New OleDbDataAdapter(cmd, cnnEMA)
                 ' AddWithKey loads the primary key, so Rows.Find(1) works and the command builder
                 ' can build the UPDATE. If there is no row with key 1, the later assignments fail
-                ' and control goes to Err_Renamed.
+                ' and control goes to ErrorHandler.
                 adpEMAEmp.MissingSchemaAction = MissingSchemaAction.AddWithKey
                 dtsEMAEmp = New DataSet
                 adpEMAEmp.Fill(dtsEMAEmp, "Empresa")
@@ -250,7 +250,7 @@ Partial Module modEMA
         cnnEMA = New OleDbConnection
         If Not IO.File.Exists(sDirEMAW) Then
             If IO.File.Exists(sDirEMA) Then
-                ' From here on, errors are ignored instead of going to Err_Renamed, so a failed
+                ' From here on, errors are ignored instead of going to ErrorHandler, so a failed
                 ' copy, open or update does not stop the rest of the close.
                 On Error Resume Next
                 IO.File.Copy(sDirEMA, sDirEMAW)
@@ -296,7 +296,7 @@ Partial Module modEMA
         ' False means the company was closed.
         Return False
 
-Err_Renamed:
+ErrorHandler:
         If Not cnnEMS Is Nothing Then cnnEMS.Dispose()
         MsgBox("Error al cerrar la empresa actual" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, "Empresas")

@@ -64,7 +64,7 @@ Partial Module modEMA
     ''' is shown.
     ''' </summary>
     Public Function pfrCC_Cuentas() As Long
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
         Dim fError As String = "Error al verificar datos del Catalogo de Cuentas"
         Dim strSQL As String = "SELECT Catalogo_Cuentas.* FROM Catalogo_Cuentas ORDER BY Catalogo_Cuentas.NumCta"
         Dim daCatalogoCtas As New OleDb.OleDbDataAdapter(strSQL, cnnEMA)
@@ -81,7 +81,7 @@ Partial Module modEMA
         dsCatalogoCtas = Nothing
         Return CtasCont
 
-Error_Renamed:
+ErrorHandler:
         If Err.Number <> 0 Then
             fError = fError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
         End If
@@ -94,14 +94,14 @@ Error_Renamed:
     ''' shown.
     ''' </summary>
     Public Function pfrCC_Cuentas_Eliminar() As Boolean
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
         Dim fError As String = "Error al verificar datos del Catalogo de Cuentas"
         Dim strSQL As String = "DELETE Catalogo_Cuentas.* FROM Catalogo_Cuentas"
         Dim cmdEliminar As New OleDb.OleDbCommand(strSQL, cnnEMA)
         cmdEliminar.ExecuteNonQuery()
         Return False
 
-Error_Renamed:
+ErrorHandler:
         If Err.Number <> 0 Then
             fError = fError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
         End If
@@ -114,7 +114,7 @@ Error_Renamed:
     ''' missing account or an error.
     ''' </summary>
     Public Function pfrCC_SubCuentas(ByVal IdCtaAct As Long, ByRef IdSubCtaNum As Long) As Boolean
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
         Dim fError As String = "Error al verificar datos de las SubCuentas del Catalogo de Cuentas"
         Dim strSQL As String = ""
 
@@ -249,7 +249,7 @@ Error_Renamed:
         frmAP_Menu.ts2.Text = ""
         Return False
 
-Error_Renamed:
+ErrorHandler:
         If Err.Number <> 0 Then
             fError = fError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
         End If

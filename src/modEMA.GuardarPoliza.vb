@@ -405,7 +405,7 @@ Partial Module modEMA
     ''' as raw SQL inside the WHERE parentheses. Returns False on success and True on error.
     ''' </summary>
     Public Function pfrEF_DataSet(ByRef dsEF As DataSet, iPeriodo As Integer, ByVal sFiltro As String) As Boolean
-        On Error GoTo El
+        On Error GoTo ErrorHandler
 
         Dim sMsg As String
         Dim sSQL As String
@@ -428,7 +428,7 @@ Partial Module modEMA
 
         Return False
 
-El:
+ErrorHandler:
         If Err.Number Then
             sMsg &= vbNewLine & "Error # " & Err.Number & "; " & Err.Description
         End If
@@ -440,7 +440,7 @@ El:
     End Function
 
     Public Function pfrEF_DataSet2(ByRef dsEF As DataSet, iPeriodo As Int16, iPeriodoFinal As Int16, ByVal sFiltro As String) As Boolean
-        On Error GoTo El
+        On Error GoTo ErrorHandler
 
         Dim sMsg As String
         Dim sSQL As String
@@ -470,7 +470,7 @@ El:
 
         Return False
 
-El:
+ErrorHandler:
         If Err.Number Then
             sMsg &= vbNewLine & "Error # " & Err.Number & "; " & Err.Description
         End If
@@ -486,7 +486,7 @@ El:
     ''' Returns False when done or when iPeriodo is 1 or less, and True after an error message.
     ''' </summary>
     Public Function pfrEF_GeneraMovPeriodo(iPeriodo As Integer) As Boolean
-        On Error GoTo El
+        On Error GoTo ErrorHandler
 
         Dim sMsg As String
         Dim sSQL As String
@@ -576,7 +576,7 @@ El:
 
         Return False
 
-El:
+ErrorHandler:
         If Err.Number Then
             sMsg &= vbNewLine & "Error # " & Err.Number & "; " & Err.Description
         End If
