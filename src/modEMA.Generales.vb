@@ -147,8 +147,7 @@ Partial Module modEMA
         Next
 
         'Regresa las cuentas separadas por guiones
-        Dim sCuentaFinal = Join(sCuSAT, "-")
-        Return sCuentaFinal
+        Return Join(sCuSAT, "-")
     End Function
 
     ''' <summary>
