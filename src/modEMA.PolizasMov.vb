@@ -14,7 +14,7 @@ Partial Module modEMA
         ' Returns False on success and True after the error message has been shown. iCantMov is
         ' raised before each block is filled, so after an error it may count slots that were never
         ' filled.
-        Dim sSql As String, dRsMov As DataSet, adpRs As OleDbDataAdapter, iInd As Integer, sInd As Integer
+        Dim sSql As String, dRsMov As DataSet, adpRs As OleDbDataAdapter, iInd As Integer, iFila As Integer
         Dim bSalir As Boolean = False, stMsg As String = "Error al abrir datos de los CFDIs de las Pólizas", oMov As Pol_XML_Compl
         Dim dRegMov As DataRow
         ' Reset first so an error in the first query leaves a count of zero.
@@ -37,9 +37,9 @@ Partial Module modEMA
         iCantMov = dRsMov.Tables("Poliza_CFDI").Rows.Count
         If iCantMov > 0 Then
             ReDim aPol_XML_Compl(iCantMov - 1)
-            For sInd = 0 To dRsMov.Tables("Poliza_CFDI").Rows.Count - 1
-                dRegMov = dRsMov.Tables("Poliza_CFDI").Rows(sInd)
-                aPol_XML_Compl(iInd + sInd) = New Pol_XML_Compl(dRegMov("IdMovCFDI"), "CN", "", "Comprobantes CFDI de origen nacional", dRegMov("UUID_CFDI"), CStr(dRegMov("RFC")), CStr(dRegMov("Emisor")), CDate(dRegMov("FechaCertificacion")),
+            For iFila = 0 To dRsMov.Tables("Poliza_CFDI").Rows.Count - 1
+                dRegMov = dRsMov.Tables("Poliza_CFDI").Rows(iFila)
+                aPol_XML_Compl(iInd + iFila) = New Pol_XML_Compl(dRegMov("IdMovCFDI"), "CN", "", "Comprobantes CFDI de origen nacional", dRegMov("UUID_CFDI"), CStr(dRegMov("RFC")), CStr(dRegMov("Emisor")), CDate(dRegMov("FechaCertificacion")),
                                                                 CDbl(dRegMov("MontoTotal")), CStr(dRegMov("Moneda")), CDbl(dRegMov("TipCamb")), "-", "-", "-", "-", "-", "-")
             Next
             ' iInd always marks the next free slot and each later block writes from there, so the
@@ -80,14 +80,14 @@ Partial Module modEMA
                 ' the CO rows go to slots 3 and 4.
                 ReDim Preserve aPol_XML_Compl(0 To iCantMov - 1)
                 iCantReg = drMov.Length - 1
-                For sInd = 0 To iCantReg
+                For iFila = 0 To iCantReg
                     ' The document number is Serie-NumDoc. Serie "A" and NumDoc 120 give "A-120",
                     ' and an empty Serie gives just "120".
-                    sXML = drMov(sInd)("Serie")
+                    sXML = drMov(iFila)("Serie")
                     If sXML <> "" Then sXML = sXML & "-"
-                    sXML = sXML & drMov(sInd)("NumDoc")
-                    aPol_XML_Compl(iInd + sInd) = New Pol_XML_Compl(drMov(sInd)("IdMov"), "CO", drMov(sInd)("Serie"), "Comprobantes CFD/CBB de origen nacional", sXML, CStr(drMov(sInd)("RFC")), CStr(drMov(sInd)("Benef")), CDate(drMov(sInd)("Fecha")),
-                                                                    CDbl(drMov(sInd)("MontoTotal")), CStr(drMov(sInd)("Moneda")), CDbl(drMov(sInd)("TipCamb")), "-", "-", "-", "-", "-", "-")
+                    sXML = sXML & drMov(iFila)("NumDoc")
+                    aPol_XML_Compl(iInd + iFila) = New Pol_XML_Compl(drMov(iFila)("IdMov"), "CO", drMov(iFila)("Serie"), "Comprobantes CFD/CBB de origen nacional", sXML, CStr(drMov(iFila)("RFC")), CStr(drMov(iFila)("Benef")), CDate(drMov(iFila)("Fecha")),
+                                                                    CDbl(drMov(iFila)("MontoTotal")), CStr(drMov(iFila)("Moneda")), CDbl(drMov(iFila)("TipCamb")), "-", "-", "-", "-", "-", "-")
                 Next
                 iInd = iCantMov
             End If
@@ -100,10 +100,10 @@ Partial Module modEMA
 
                 ReDim Preserve aPol_XML_Compl(0 To iCantMov - 1)
                 iCantReg = drMov.Length - 1
-                For sInd = 0 To iCantReg
+                For iFila = 0 To iCantReg
                     ' For foreign documents NumDoc alone is the identifier and no series is kept.
-                    aPol_XML_Compl(iInd + sInd) = New Pol_XML_Compl(drMov(sInd)("IdMov"), "CE", "", "Comprobantes de origen extranjero", drMov(sInd)("NumDoc"), CStr(drMov(sInd)("RFC")), CStr(drMov(sInd)("Benef")), CDate(drMov(sInd)("Fecha")),
-                                                                    CDbl(drMov(sInd)("MontoTotal")), CStr(drMov(sInd)("Moneda")), CDbl(drMov(sInd)("TipCamb")), "-", "-", "-", "-", "-", "-")
+                    aPol_XML_Compl(iInd + iFila) = New Pol_XML_Compl(drMov(iFila)("IdMov"), "CE", "", "Comprobantes de origen extranjero", drMov(iFila)("NumDoc"), CStr(drMov(iFila)("RFC")), CStr(drMov(iFila)("Benef")), CDate(drMov(iFila)("Fecha")),
+                                                                    CDbl(drMov(iFila)("MontoTotal")), CStr(drMov(iFila)("Moneda")), CDbl(drMov(iFila)("TipCamb")), "-", "-", "-", "-", "-", "-")
                 Next
                 iInd = iCantMov
             End If
@@ -132,12 +132,12 @@ Partial Module modEMA
 
                 ReDim Preserve aPol_XML_Compl(0 To iCantMov - 1)
                 iCantReg = drMov.Length - 1
-                For sInd = 0 To iCantReg
+                For iFila = 0 To iCantReg
                     ' "-" fills the bank and account fields a type does not carry. Cheques have
                     ' only origin data, transfers have origin and destination, and the other types
                     ' have none.
-                    aPol_XML_Compl(iInd + sInd) = New Pol_XML_Compl(drMov(sInd)("IdMov"), "CH", "", "Complemento de Cheques", drMov(sInd)("NumDoc"), CStr(drMov(sInd)("RFC")), CStr(drMov(sInd)("Benef")), CDate(drMov(sInd)("Fecha")),
-                                                                    CDbl(drMov(sInd)("MontoTotal")), CStr(drMov(sInd)("Moneda")), CDbl(drMov(sInd)("TipCamb")), CStr(drMov(sInd)("BanEmisNal")), CStr(drMov(sInd)("BanEmisExt")), CStr(drMov(sInd)("CtaOri")), "-", "-", "-")
+                    aPol_XML_Compl(iInd + iFila) = New Pol_XML_Compl(drMov(iFila)("IdMov"), "CH", "", "Complemento de Cheques", drMov(iFila)("NumDoc"), CStr(drMov(iFila)("RFC")), CStr(drMov(iFila)("Benef")), CDate(drMov(iFila)("Fecha")),
+                                                                    CDbl(drMov(iFila)("MontoTotal")), CStr(drMov(iFila)("Moneda")), CDbl(drMov(iFila)("TipCamb")), CStr(drMov(iFila)("BanEmisNal")), CStr(drMov(iFila)("BanEmisExt")), CStr(drMov(iFila)("CtaOri")), "-", "-", "-")
                 Next
                 iInd = iCantMov
             End If
@@ -150,9 +150,9 @@ Partial Module modEMA
 
                 ReDim Preserve aPol_XML_Compl(0 To iCantMov - 1)
                 iCantReg = drMov.Length - 1
-                For sInd = 0 To iCantReg
-                    aPol_XML_Compl(iInd + sInd) = New Pol_XML_Compl(drMov(sInd)("IdMov"), "TR", "", "Complemento de Transferencias bancarias", drMov(sInd)("NumDoc"), CStr(drMov(sInd)("RFC")), CStr(drMov(sInd)("Benef")), CDate(drMov(sInd)("Fecha")),
-                                                                    CDbl(drMov(sInd)("MontoTotal")), CStr(drMov(sInd)("Moneda")), CDbl(drMov(sInd)("TipCamb")), CStr(drMov(sInd)("BanEmisNal")), CStr(drMov(sInd)("BanEmisExt")), CStr(drMov(sInd)("CtaOri")), CStr(drMov(sInd)("BancoDestNal")), CStr(drMov(sInd)("BancoDestExt")), CStr(drMov(sInd)("CtaDest")))
+                For iFila = 0 To iCantReg
+                    aPol_XML_Compl(iInd + iFila) = New Pol_XML_Compl(drMov(iFila)("IdMov"), "TR", "", "Complemento de Transferencias bancarias", drMov(iFila)("NumDoc"), CStr(drMov(iFila)("RFC")), CStr(drMov(iFila)("Benef")), CDate(drMov(iFila)("Fecha")),
+                                                                    CDbl(drMov(iFila)("MontoTotal")), CStr(drMov(iFila)("Moneda")), CDbl(drMov(iFila)("TipCamb")), CStr(drMov(iFila)("BanEmisNal")), CStr(drMov(iFila)("BanEmisExt")), CStr(drMov(iFila)("CtaOri")), CStr(drMov(iFila)("BancoDestNal")), CStr(drMov(iFila)("BancoDestExt")), CStr(drMov(iFila)("CtaDest")))
                 Next
                 iInd = iCantMov
             End If
@@ -165,9 +165,9 @@ Partial Module modEMA
 
                 ReDim Preserve aPol_XML_Compl(0 To iCantMov - 1)
                 iCantReg = drMov.Length - 1
-                For sInd = 0 To iCantReg
-                    aPol_XML_Compl(iInd + sInd) = New Pol_XML_Compl(drMov(sInd)("IdMov"), "OM", drMov(sInd)("Serie"), "Complemento de Otros métodos de pago de la transacción", CStr(drMov(sInd)("NumDoc")), CStr(drMov(sInd)("RFC")), CStr(drMov(sInd)("Benef")), CDate(drMov(sInd)("Fecha")),
-                                                                    CDbl(drMov(sInd)("MontoTotal")), CStr(drMov(sInd)("Moneda")), CDbl(drMov(sInd)("TipCamb")), "-", "-", "-", "-", "-", "-")
+                For iFila = 0 To iCantReg
+                    aPol_XML_Compl(iInd + iFila) = New Pol_XML_Compl(drMov(iFila)("IdMov"), "OM", drMov(iFila)("Serie"), "Complemento de Otros métodos de pago de la transacción", CStr(drMov(iFila)("NumDoc")), CStr(drMov(iFila)("RFC")), CStr(drMov(iFila)("Benef")), CDate(drMov(iFila)("Fecha")),
+                                                                    CDbl(drMov(iFila)("MontoTotal")), CStr(drMov(iFila)("Moneda")), CDbl(drMov(iFila)("TipCamb")), "-", "-", "-", "-", "-", "-")
                 Next
                 iInd = iCantMov
             End If
