@@ -65,7 +65,7 @@ Partial Module modEMA
     ''' </summary>
     Public Function pfrCC_Cuentas() As Long
         On Error GoTo ErrorHandler
-        Dim fError As String = "Error al verificar datos del Catalogo de Cuentas"
+        Dim sError As String = "Error al verificar datos del Catalogo de Cuentas"
         Dim strSQL As String = "SELECT Catalogo_Cuentas.* FROM Catalogo_Cuentas ORDER BY Catalogo_Cuentas.NumCta"
         Dim daCatalogoCtas As New OleDb.OleDbDataAdapter(strSQL, cnnEMA)
         daCatalogoCtas.MissingSchemaAction = MissingSchemaAction.AddWithKey
@@ -83,9 +83,9 @@ Partial Module modEMA
 
 ErrorHandler:
         If Err.Number <> 0 Then
-            fError = fError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
+            sError = sError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
         End If
-        MsgBox(fError, vbInformation, "Datos del Catalogo de Cuentas")
+        MsgBox(sError, vbInformation, "Datos del Catalogo de Cuentas")
         Return -1
     End Function
 
@@ -95,7 +95,7 @@ ErrorHandler:
     ''' </summary>
     Public Function pfrCC_Cuentas_Eliminar() As Boolean
         On Error GoTo ErrorHandler
-        Dim fError As String = "Error al verificar datos del Catalogo de Cuentas"
+        Dim sError As String = "Error al verificar datos del Catalogo de Cuentas"
         Dim strSQL As String = "DELETE Catalogo_Cuentas.* FROM Catalogo_Cuentas"
         Dim cmdEliminar As New OleDb.OleDbCommand(strSQL, cnnEMA)
         cmdEliminar.ExecuteNonQuery()
@@ -103,9 +103,9 @@ ErrorHandler:
 
 ErrorHandler:
         If Err.Number <> 0 Then
-            fError = fError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
+            sError = sError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
         End If
-        MsgBox(fError, vbInformation, "Datos del Catalogo de Cuentas")
+        MsgBox(sError, vbInformation, "Datos del Catalogo de Cuentas")
         Return True
     End Function
 
@@ -115,7 +115,7 @@ ErrorHandler:
     ''' </summary>
     Public Function pfrCC_SubCuentas(ByVal IdCtaAct As Long, ByRef IdSubCtaNum As Long) As Boolean
         On Error GoTo ErrorHandler
-        Dim fError As String = "Error al verificar datos de las SubCuentas del Catalogo de Cuentas"
+        Dim sError As String = "Error al verificar datos de las SubCuentas del Catalogo de Cuentas"
         Dim strSQL As String = ""
 
         frmAP_Menu.ts2.Text = "Verificando SubCuentas"
@@ -138,10 +138,10 @@ ErrorHandler:
             pfrEM_Config_Guardar("CC_SubCta" & Format(IdSubCtaNum, "0"), Format(IdUsuarioAct, "0"))
         End If
 
-        Dim fIdSubCuenta As String = "IdSubCuenta" & Format(IdSubCtaNum, "0")
+        Dim strCampoIdSubCta As String = "IdSubCuenta" & Format(IdSubCtaNum, "0")
         ' This user's column is cleared in every row before marking, so marks left from an earlier
         ' account do not survive.
-        strSQL = "UPDATE Catalogo_SubCuentas SET " & fIdSubCuenta & " = 0"
+        strSQL = "UPDATE Catalogo_SubCuentas SET " & strCampoIdSubCta & " = 0"
         Dim cmdEliminar As New OleDb.OleDbCommand(strSQL, cnnEMA)
         cmdEliminar.ExecuteNonQuery()
 
@@ -218,12 +218,12 @@ ErrorHandler:
                     drwSubCta("IdSubCuenta3") = 0
                     drwSubCta("IdSubCuenta4") = 0
                     drwSubCta("IdSubCuenta5") = 0
-                    drwSubCta(fIdSubCuenta) = IdCtaAct
+                    drwSubCta(strCampoIdSubCta) = IdCtaAct
                     drwSubCta.EndEdit()
                     dsSubCatalogoCtas.Tables("Catalogo_SubCuentas").Rows.Add(drwSubCta)
                 Else
                     drwSubCta.BeginEdit()
-                    drwSubCta(fIdSubCuenta) = IdCtaAct
+                    drwSubCta(strCampoIdSubCta) = IdCtaAct
                     drwSubCta.EndEdit()
                 End If
                 daSubCatalogoCtas.Update(dsSubCatalogoCtas, "Catalogo_SubCuentas")
@@ -251,9 +251,9 @@ ErrorHandler:
 
 ErrorHandler:
         If Err.Number <> 0 Then
-            fError = fError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
+            sError = sError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
         End If
-        MsgBox(fError, vbInformation, "Datos de las SubCuentas del Catalogo de Cuentas")
+        MsgBox(sError, vbInformation, "Datos de las SubCuentas del Catalogo de Cuentas")
         pfrCC_SubCuentas = False
         GoTo Salir_Error
 

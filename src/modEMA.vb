@@ -11,7 +11,7 @@ Partial Module modEMA
     ''' </summary>
     Function pfrEMA_Abrir(sArchivo As String, ByRef sNomEmpresa As String, actualizacionForzada As Boolean) As Boolean
         On Error GoTo Falla
-        Dim lSQL As String, sMsg As String, oDR As DataRow, lCampo As Integer
+        Dim sSQL As String, sMsg As String, oDR As DataRow, lCampo As Integer
         Dim oDTGenerales As DataSet, oADGenerales As OleDb.OleDbDataAdapter, oDRGenerales As DataRow
         Dim sGUID As String
         Dim lCBLong As Long, sCBEstado As String
@@ -58,14 +58,14 @@ Partial Module modEMA
 
         sMsg = "Error al actualizar los datos de la selección de empresas"
 
-        lSQL = "SELECT * FROM Empresa"
-        Dim oADEmp As New OleDb.OleDbDataAdapter(lSQL, cnnEMA)
+        sSQL = "SELECT * FROM Empresa"
+        Dim oADEmp As New OleDb.OleDbDataAdapter(sSQL, cnnEMA)
         oADEmp.MissingSchemaAction = MissingSchemaAction.AddWithKey
         Dim oTBEmp As New DataSet
         oADEmp.Fill(oTBEmp, "Empresa")
 
-        lSQL = "SELECT * FROM DatosGenerales"
-        oADGenerales = New OleDb.OleDbDataAdapter(lSQL, cnnEMA)
+        sSQL = "SELECT * FROM DatosGenerales"
+        oADGenerales = New OleDb.OleDbDataAdapter(sSQL, cnnEMA)
         oADGenerales.MissingSchemaAction = MissingSchemaAction.AddWithKey
         oDTGenerales = New DataSet
         oADGenerales.Fill(oDTGenerales, "DatosGenerales")
@@ -190,9 +190,9 @@ Partial Module modEMA
 
             End If
 
-            lSQL = "SELECT * FROM DatosGenerales"
+            sSQL = "SELECT * FROM DatosGenerales"
 
-            oADGenerales = New OleDb.OleDbDataAdapter(lSQL, cnnEMA)
+            oADGenerales = New OleDb.OleDbDataAdapter(sSQL, cnnEMA)
             oADGenerales.MissingSchemaAction = MissingSchemaAction.AddWithKey
             oDTGenerales = New DataSet
             oADGenerales.Fill(oDTGenerales, "DatosGenerales")
@@ -221,8 +221,8 @@ Partial Module modEMA
                 Return True
             End If
 
-            lSQL = "SELECT * FROM DatosGenerales"
-            oADGenerales = New OleDb.OleDbDataAdapter(lSQL, cnnEMA)
+            sSQL = "SELECT * FROM DatosGenerales"
+            oADGenerales = New OleDb.OleDbDataAdapter(sSQL, cnnEMA)
             oADGenerales.MissingSchemaAction = MissingSchemaAction.AddWithKey
             oDTGenerales = New DataSet
             oADGenerales.Fill(oDTGenerales, "DatosGenerales")
@@ -287,8 +287,8 @@ Partial Module modEMA
         ' sorts in ascending order. For example, a lowest Version of 1.2 saves 3, and 1.25 also
         ' saves 3. A lowest Version below 1.2 saves nothing.
         If iVerCodAgrup < 4 Then
-            lSQL = "SELECT TOP 10 * FROM Catalogo_SAT ORDER BY Version, CodAgrup"
-            oADEmp = New OleDb.OleDbDataAdapter(lSQL, cnnEMA)
+            sSQL = "SELECT TOP 10 * FROM Catalogo_SAT ORDER BY Version, CodAgrup"
+            oADEmp = New OleDb.OleDbDataAdapter(sSQL, cnnEMA)
             oADEmp.MissingSchemaAction = MissingSchemaAction.AddWithKey
             oTBEmp = New DataSet
             oADEmp.Fill(oTBEmp, "Catalogo_SAT")
