@@ -190,20 +190,20 @@ L0:
         Dim sMsj As String
         Dim sUsu As String
         Dim sEmp As String
-        Dim sUsuBD As String
-        Dim sUsuBDP As String
+        Dim sArchivo As String
+        Dim sGUID As String
 
         On Error GoTo L0
 
         sMsj = "Error al cambiar el ejercicio de la empresa"
 
         sEmp = frmAP_Menu.txEmpresa.Text
-        sUsuBD = AP_DBus_EMA
-        sUsuBDP = AP_DBg_EMA
+        sArchivo = AP_DBus_EMA
+        sGUID = AP_DBg_EMA
 
         If pfrEMA_Cerrar(False, sFormNoCerrar) Then Return True
 
-        If pfrEMS_AbrirEjercicio(sEmp, lEjercicio, sUsuBD, sUsuBDP, 0, False, "", True, False) Then
+        If pfrEMS_AbrirEjercicio(sEmp, lEjercicio, sArchivo, sGUID, 0, False, "", True, False) Then
             pfrEMA_Cerrar_Total()
             Return True
         End If
