@@ -12,14 +12,14 @@ Partial Module modEMA
                                   Optional sFormNoCerrar As String = "-") As Boolean
         Dim rtn As Boolean
         Dim sNombreFormAnt As String
-        Dim nErrNumber As Integer
+        Dim nOpen As Integer
         Dim frmAnt As Form = Nothing
         Dim cnnEMS As OleDbConnection = Nothing
         On Error GoTo ErrorHandler
 
         rtn = True
         sNombreFormAnt = ""
-        nErrNumber = 0
+        nOpen = 0
         gsTexto = "Progreso||Descargar"
         frmAP_Menu.timerDescargasSAT.Enabled = False
         ' Each pass closes one form and then starts a new For Each, because closing a form changes
@@ -44,13 +44,13 @@ Partial Module modEMA
                     Exit For
                 End If
                 ' This counts every form skipped, summed over all passes.
-                nErrNumber = nErrNumber + 1
+                nOpen = nOpen + 1
             Next frm
         End While
         gsTexto = ""
         ' If more forms are still open than were skipped, one refused to close, so nothing more is
         ' done.
-        If Application.OpenForms.Count > nErrNumber Then Return True
+        If Application.OpenForms.Count > nOpen Then Return True
 
         'Actualizamos los datos generales de la empresa
         If Not cnnEMA Is Nothing Then
