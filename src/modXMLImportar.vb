@@ -2,7 +2,7 @@ Imports System.Xml.XPath
 Partial Module modXML
 
     Public Function pfrIMP_ContpaqDOS_CatCta(ByVal sArchivo As String, ByRef aCuentas() As String, ByRef sFormato As String) As Boolean
-        On Error GoTo hell
+        On Error GoTo ErrorHandler
         ' The flag is inverted: it starts True and becomes False only on the success path, so
         ' callers must treat True as failure.
         pfrIMP_ContpaqDOS_CatCta = True
@@ -167,7 +167,7 @@ Partial Module modXML
         End If
 ' Reached on a runtime error, on cancellation, or when no account was loaded. The message depends
 ' on which of these applies.
-hell:
+ErrorHandler:
         If Err.Number Then
             strError &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description
 
@@ -176,8 +176,8 @@ hell:
         End If
         MsgBox(strError, vbOKOnly + vbCritical, frmAP_Menu.ts1.Text)
 
-        If Err.Number Then Resume Musca
-Musca:
+        If Err.Number Then Resume Salir
+Salir:
         If nu_arc > 0 Then
             FileClose(nu_arc)
         End If
@@ -187,7 +187,7 @@ Musca:
     End Function
 
     Public Function pfrIMP_COI_v500_CatCta(ByVal sArchivo As String, ByRef aCuentas() As String, ByRef sFormato As String) As Boolean
-        On Error GoTo hell
+        On Error GoTo ErrorHandler
         pfrIMP_COI_v500_CatCta = True
         sFormato = ""
         Dim strError As String
@@ -300,7 +300,7 @@ Musca:
                 Exit Function
             End If
         End If
-hell:
+ErrorHandler:
         If Err.Number Then
             strError &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description
 
@@ -309,8 +309,8 @@ hell:
         End If
         MsgBox(strError, vbOKOnly + vbCritical, frmAP_Menu.ts1.Text)
 
-        If Err.Number Then Resume Musca
-Musca:
+        If Err.Number Then Resume Salir
+Salir:
         If nu_arc > 0 Then
             FileClose(nu_arc)
         End If
@@ -320,7 +320,7 @@ Musca:
     End Function
 
     Public Function pfrIMP_COI_ASCII_CatCta(ByVal sArchivo As String, ByRef aCuentas() As String, ByRef sFormato As String) As Boolean
-        On Error GoTo hell
+        On Error GoTo ErrorHandler
         pfrIMP_COI_ASCII_CatCta = True
         sFormato = ""
         Dim strError As String
@@ -409,7 +409,7 @@ Musca:
                 Exit Function
             End If
         End If
-hell:
+ErrorHandler:
         If Err.Number Then
             strError &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description
 
@@ -418,8 +418,8 @@ hell:
         End If
         MsgBox(strError, vbOKOnly + vbCritical, frmAP_Menu.ts1.Text)
 
-        If Err.Number Then Resume Musca
-Musca:
+        If Err.Number Then Resume Salir
+Salir:
         If nu_arc > 0 Then
             FileClose(nu_arc)
         End If
