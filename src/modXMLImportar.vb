@@ -11,7 +11,7 @@ Partial Module modXML
 
         Dim sNumero As String, sDigitos As String, sPadre As String, sNivel As String, sGrupo As String, sNombre As String, sCuenta As String
         Dim sAcumula As String, sMoneda As String, sEstatus As String
-        Dim datoAFRENTE() As String
+        Dim aCampos() As String
 
         Dim llave As String, nu_arc As Long
 
@@ -57,10 +57,10 @@ Partial Module modXML
                 ' Only lines starting with "C" are accounts. Fields sit at fixed columns: code
                 ' 3-16, name 18-47, third field 48-61.
                 If Mid(sCadena, 1, 1) = "C" Then
-                    ReDim datoAFRENTE(6)
-                    datoAFRENTE(0) = Trim(Mid(sCadena, 3, 14))
-                    datoAFRENTE(1) = Trim(Mid(sCadena, 18, 30))
-                    datoAFRENTE(2) = Trim(Mid(sCadena, 48, 14))
+                    ReDim aCampos(6)
+                    aCampos(0) = Trim(Mid(sCadena, 3, 14))
+                    aCampos(1) = Trim(Mid(sCadena, 18, 30))
+                    aCampos(2) = Trim(Mid(sCadena, 48, 14))
 
                     ' The group letter is taken from column 64, or from column 63 when 64 is
                     ' blank.
@@ -69,70 +69,70 @@ Partial Module modXML
                         sGrupo = Trim(Mid(sCadena, 63, 1))
                     End If
 
-                    datoAFRENTE(4) = "0"
-                    datoAFRENTE(5) = ""
-                    datoAFRENTE(6) = "0"
+                    aCampos(4) = "0"
+                    aCampos(5) = ""
+                    aCampos(6) = "0"
 
                     ' Letters come in pairs that share a group: the first of each pair gets nature
                     ' "D" and the second "A". Gastos pairs G with I, and Ingresos pairs H with J.
                     ' Any other letter leaves the nature and the group text empty.
                     Select Case sGrupo
                         Case "A"
-                            datoAFRENTE(3) = "D"
-                            datoAFRENTE(5) = "Activo"
+                            aCampos(3) = "D"
+                            aCampos(5) = "Activo"
                         Case "B"
-                            datoAFRENTE(3) = "A"
-                            datoAFRENTE(5) = "Activo"
+                            aCampos(3) = "A"
+                            aCampos(5) = "Activo"
                         Case "C"
-                            datoAFRENTE(3) = "D"
-                            datoAFRENTE(5) = "Pasivo"
+                            aCampos(3) = "D"
+                            aCampos(5) = "Pasivo"
                         Case "D"
-                            datoAFRENTE(3) = "A"
-                            datoAFRENTE(5) = "Pasivo"
+                            aCampos(3) = "A"
+                            aCampos(5) = "Pasivo"
                         Case "E"
-                            datoAFRENTE(3) = "D"
-                            datoAFRENTE(5) = "Capital"
+                            aCampos(3) = "D"
+                            aCampos(5) = "Capital"
                         Case "F"
-                            datoAFRENTE(3) = "A"
-                            datoAFRENTE(5) = "Capital"
+                            aCampos(3) = "A"
+                            aCampos(5) = "Capital"
                         Case "G"
-                            datoAFRENTE(3) = "D"
-                            datoAFRENTE(5) = "Gastos"
+                            aCampos(3) = "D"
+                            aCampos(5) = "Gastos"
 
                         Case "I"
-                            datoAFRENTE(3) = "A"
-                            datoAFRENTE(5) = "Gastos"
+                            aCampos(3) = "A"
+                            aCampos(5) = "Gastos"
                         Case "H"
-                            datoAFRENTE(3) = "D"
-                            datoAFRENTE(5) = "Ingresos"
+                            aCampos(3) = "D"
+                            aCampos(5) = "Ingresos"
                         Case "J"
-                            datoAFRENTE(3) = "A"
-                            datoAFRENTE(5) = "Ingresos"
+                            aCampos(3) = "A"
+                            aCampos(5) = "Ingresos"
                         Case "K"
-                            datoAFRENTE(3) = "D"
-                            datoAFRENTE(5) = "Cuentas de Orden"
+                            aCampos(3) = "D"
+                            aCampos(5) = "Cuentas de Orden"
                         Case "L"
-                            datoAFRENTE(3) = "A"
-                            datoAFRENTE(5) = "Cuentas de Orden"
+                            aCampos(3) = "A"
+                            aCampos(5) = "Cuentas de Orden"
 
                         Case "T"
-                            datoAFRENTE(3) = "D"
-                            datoAFRENTE(5) = "Costos"
+                            aCampos(3) = "D"
+                            aCampos(5) = "Costos"
                         Case "U"
-                            datoAFRENTE(3) = "A"
-                            datoAFRENTE(5) = "Costos"
+                            aCampos(3) = "A"
+                            aCampos(5) = "Costos"
                     End Select
 
                     ' A code that is empty or made only of zeros is skipped. "0000" is dropped,
                     ' but "00-00" is kept because the dash remains.
-                    llave = Replace(datoAFRENTE(0), "0", "", 1, -1, CompareMethod.Text)
+                    llave = Replace(aCampos(0), "0", "", 1, -1, CompareMethod.Text)
                     If llave <> "" Then
                         ' The format is built up across every kept code, starting from the empty
                         ' value set at entry.
-                        sFormato = subComparaFormato(datoAFRENTE(0), sFormato, False)
+                        sFormato = subComparaFormato(aCampos(0), sFormato, False)
                         ' The record layout is code||name||third field||nature||0||group||0, for
                         ' example "1101||Caja||...||D||0||Activo||0".
-                        sCadena = Join(datoAFRENTE, "||")
+                        sCadena = Join(aCampos, "||")
                         If i >= UBound(aCuentas) Then
                             ReDim Preserve aCuentas(i + 10)
                         End If
@@ -160,7 +160,7 @@ Partial Module modXML
                 ' instead.
                 gsTexto = "Progreso||Descargar"
                 obj.Close()
-                datoAFRENTE = Nothing
+                aCampos = Nothing
                 pfrIMP_ContpaqDOS_CatCta = False
                 Exit Function
             End If
@@ -194,7 +194,7 @@ Salir:
 
         Dim sCadena As String, sNumero As String, sDigitos As String, sPadre As String, sNivel As String, sGrupo As String, sNombre As String, sCuenta As String
         Dim sAcumula As String, sMoneda As String, sEstatus As String
-        Dim datoAFRENTE() As String
+        Dim aCampos() As String
 
         Dim llave As String, nu_arc As Long
 
@@ -255,22 +255,22 @@ Salir:
                     ' at least two parts, so both indexes below exist.
                     If InStr(1, sCadena, sCar, CompareMethod.Text) > 0 Then
 
-                        ReDim datoAFRENTE(6)
+                        ReDim aCampos(6)
                         sColnom = Split(sCadena, sCar, -1, CompareMethod.Text)
-                        ReDim Preserve datoAFRENTE(6)
-                        datoAFRENTE(0) = Trim(sColnom(0))
-                        datoAFRENTE(1) = Trim(sColnom(1))
+                        ReDim Preserve aCampos(6)
+                        aCampos(0) = Trim(sColnom(0))
+                        aCampos(1) = Trim(sColnom(1))
                         ' This layout gives no third field or nature, so "0" and "??" fill them
                         ' and the group stays unset.
-                        datoAFRENTE(2) = "0"
-                        datoAFRENTE(3) = "??"
-                        datoAFRENTE(4) = "0"
-                        datoAFRENTE(6) = "0"
+                        aCampos(2) = "0"
+                        aCampos(3) = "??"
+                        aCampos(4) = "0"
+                        aCampos(6) = "0"
 
-                        llave = Replace(datoAFRENTE(0), "0", "", 1, -1, CompareMethod.Text)
+                        llave = Replace(aCampos(0), "0", "", 1, -1, CompareMethod.Text)
                         If llave <> "" Then
-                            sFormato = subComparaFormato(datoAFRENTE(0), sFormato, False)
-                            sCadena = Join(datoAFRENTE, "||")
+                            sFormato = subComparaFormato(aCampos(0), sFormato, False)
+                            sCadena = Join(aCampos, "||")
                             If i >= UBound(aCuentas) Then
                                 ReDim Preserve aCuentas(i + 10)
                             End If
@@ -295,7 +295,7 @@ Salir:
 
                 gsTexto = "Progreso||Descargar"
                 obj.Close()
-                datoAFRENTE = Nothing
+                aCampos = Nothing
                 pfrIMP_COI_v500_CatCta = False
                 Exit Function
             End If
@@ -327,7 +327,7 @@ Salir:
 
         Dim sCadena As String, sNumero As String, sDigitos As String, sPadre As String, sNivel As String, sGrupo As String, sNombre As String, sCuenta As String
         Dim sAcumula As String, sMoneda As String, sEstatus As String
-        Dim datoAFRENTE() As String
+        Dim aCampos() As String
 
         Dim llave As String, nu_arc As Long
 
@@ -368,20 +368,20 @@ Salir:
                 If (Mid(sCadena, 21, 1) = "1" Or Mid(sCadena, 21, 1) = "2" Or Mid(sCadena, 21, 1) = "3" Or Mid(sCadena, 21, 1) = "4") And
                     (Mid(sCadena, 22, 1) = "A" Or Mid(sCadena, 22, 1) = "D") Then
 
-                    ReDim datoAFRENTE(6)
-                    datoAFRENTE(0) = Trim(Mid(sCadena, 1, 20))
-                    datoAFRENTE(1) = Trim(Mid(sCadena, 23, 40))
+                    ReDim aCampos(6)
+                    aCampos(0) = Trim(Mid(sCadena, 1, 20))
+                    aCampos(1) = Trim(Mid(sCadena, 23, 40))
                     ' Third field and nature are filled with "0" and "??", and the group stays
                     ' unset.
-                    datoAFRENTE(2) = "0"
-                    datoAFRENTE(3) = "??"
-                    datoAFRENTE(4) = "0"
-                    datoAFRENTE(6) = "0"
+                    aCampos(2) = "0"
+                    aCampos(3) = "??"
+                    aCampos(4) = "0"
+                    aCampos(6) = "0"
 
-                    llave = Replace(datoAFRENTE(0), "0", "", 1, -1, CompareMethod.Text)
+                    llave = Replace(aCampos(0), "0", "", 1, -1, CompareMethod.Text)
                     If llave <> "" Then
-                        sFormato = subComparaFormato(datoAFRENTE(0), sFormato, False)
-                        sCadena = Join(datoAFRENTE, "||")
+                        sFormato = subComparaFormato(aCampos(0), sFormato, False)
+                        sCadena = Join(aCampos, "||")
                         If i >= UBound(aCuentas) Then
                             ReDim Preserve aCuentas(i + 10)
                         End If
@@ -404,7 +404,7 @@ Salir:
 
                 gsTexto = "Progreso||Descargar"
                 obj.Close()
-                datoAFRENTE = Nothing
+                aCampos = Nothing
                 pfrIMP_COI_ASCII_CatCta = False
                 Exit Function
             End If
