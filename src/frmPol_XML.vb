@@ -43,10 +43,10 @@ Public Class frmPol_XML
         If e.KeyCode = Keys.Enter Then
             ' Shift+Enter moves focus backwards and plain Enter moves it forwards, wrapping at the
             ' ends.
-            Dim sgComb As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso (e.Modifiers = Keys.Shift)
+            Dim boShift As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso (e.Modifiers = Keys.Shift)
             If ActiveControl.GetType Is GetType(ComboBox) Then
                 Dim ctrl As Control = DirectCast(ActiveControl, ComboBox)
-                Me.SelectNextControl(ctrl, Not sgComb, True, True, True)
+                Me.SelectNextControl(ctrl, Not boShift, True, True, True)
             End If
             e.Handled = True
             ' Suppressing the key keeps Enter from reaching the combo after focus has moved.
@@ -494,8 +494,8 @@ Public Class frmPol_XML
     End Sub
     Private Sub dtPeriodo_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dtPeriodo.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Dim sgComb As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso (e.Modifiers = Keys.Shift)
-            Me.SelectNextControl(DirectCast(ActiveControl, DateTimePicker), Not sgComb, True, True, True)
+            Dim boShift As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso (e.Modifiers = Keys.Shift)
+            Me.SelectNextControl(DirectCast(ActiveControl, DateTimePicker), Not boShift, True, True, True)
             e.Handled = True
             e.SuppressKeyPress = True
         End If
@@ -634,10 +634,10 @@ Public Class frmPol_XML
     End Sub
     Private Sub tx_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txNumOrden.KeyDown, txNumTramite.KeyDown, txTotCtas.KeyDown, txEM_RFC.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Dim sgComb As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso (e.Modifiers = Keys.Shift)
+            Dim boShift As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso (e.Modifiers = Keys.Shift)
             If ActiveControl.GetType Is GetType(TextBox) Then
                 Dim ctrl As Control = DirectCast(ActiveControl, TextBox)
-                Me.SelectNextControl(ctrl, Not sgComb, True, True, True)
+                Me.SelectNextControl(ctrl, Not boShift, True, True, True)
             End If
             e.Handled = True
             e.SuppressKeyPress = True
