@@ -438,11 +438,11 @@ Public Class frmBal_XML
             boCerrarForm = True
         Else
             frmAP_Menu.tsmi_Bal_XML.Checked = True
-            Dim iltoAlto As Long = frmAP_Menu.Height
-            Dim iltoAncho As Long = frmAP_Menu.Width
+            Dim lAltoMenu As Long = frmAP_Menu.Height
+            Dim lAnchoMenu As Long = frmAP_Menu.Width
             ' The form takes 80% of the main menu window's size.
-            Me.Height = iltoAlto * 0.8
-            Me.Width = iltoAncho * 0.8
+            Me.Height = lAltoMenu * 0.8
+            Me.Width = lAnchoMenu * 0.8
             Me.Top = 0
             Me.Left = 0
             boEnProceso = False
@@ -544,14 +544,14 @@ Public Class frmBal_XML
             Dim CmdI As New OleDb.OleDbCommand(sCmd, cnnEMA)
             CmdI.ExecuteNonQuery()
 
-            Dim iEject As Integer = AP_Ejercicio
+            Dim iEjercicio As Integer = AP_Ejercicio
             ' The first month is January, or July when the exercise is 2014 or earlier. The last
             ' day is December 31 of the exercise.
-            dtPeriodo.MinDate = DateSerial(iEject, IIf(iEject > 2014, 1, 7), 1)
-            dtPeriodo.MaxDate = DateSerial(iEject, 12, 31)
+            dtPeriodo.MinDate = DateSerial(iEjercicio, IIf(iEjercicio > 2014, 1, 7), 1)
+            dtPeriodo.MaxDate = DateSerial(iEjercicio, 12, 31)
             ' In January, Now.Month - 1 is 0, so DateSerial rolls back to December of the previous
             ' year. That is below MinDate and gets clamped to the first month.
-            Dim dt1 As Date = DateSerial(iEject, Now.Month - 1, 1) ' Se toma el mes anterior al de hoy 
+            Dim dt1 As Date = DateSerial(iEjercicio, Now.Month - 1, 1) ' Se toma el mes anterior al de hoy 
             If dt1 < dtPeriodo.MinDate Then
                 dt1 = dtPeriodo.MinDate ' El primer mes
             End If
@@ -559,13 +559,13 @@ Public Class frmBal_XML
             If IdBalanza > 0 Then
                 dtPeriodo.Value = dt1
             Else
-                If Now.Year = iEject Then
+                If Now.Year = iEjercicio Then
                     dtPeriodo.Value = dt1
                 Else
-                    If Now.Year > iEject Then
-                        dtPeriodo.Value = DateSerial(iEject, IIf(iEject > 2014, 1, 7), 1)
+                    If Now.Year > iEjercicio Then
+                        dtPeriodo.Value = DateSerial(iEjercicio, IIf(iEjercicio > 2014, 1, 7), 1)
                     Else
-                        dtPeriodo.Value = DateSerial(iEject, 12, 1)
+                        dtPeriodo.Value = DateSerial(iEjercicio, 12, 1)
                     End If
                 End If
             End If
@@ -599,7 +599,7 @@ Public Class frmBal_XML
             ReDim aDatosMostrar(iCtasMostrar)
             ' Defaults to "Solo Título". It moves to the "Niveles 1 y 2" option when that option
             ' exists.
-            Dim ino As Integer = 3 ' Por default (Solo si no hay registros)
+            Dim iMostrarDefault As Integer = 3 ' Por default (Solo si no hay registros)
             aMostrar(0) = "Todos los Movimientos" : aDatosMostrar(0) = "To"
             aMostrar(1) = "Mayor y Título" : aDatosMostrar(1) = "MT"
             aMostrar(2) = "Solo Mayor" : aDatosMostrar(2) = "SM"
@@ -611,7 +611,7 @@ Public Class frmBal_XML
                     iPos += 1
                     aMostrar(iPos) = "Niveles 1 y 2"
                     aDatosMostrar(iPos) = "XN2"
-                    ino = iPos
+                    iMostrarDefault = iPos
                 End If
                 For i1 = iCC_Ini + 1 To iCC_Fin
                     iPos += 1
@@ -620,7 +620,7 @@ Public Class frmBal_XML
                     aMostrar(iPos) = "Niveles " & iCC_Ini & IIf(i1 = iCC_Ini + 1, " y ", " a ") & i1
                     aDatosMostrar(iPos) = "N" & Format(i1, "0")
                     If iCC_Ini = 1 And i1 = 2 Then
-                        ino = iPos
+                        iMostrarDefault = iPos
                     End If
                 Next i1
             Else
@@ -638,12 +638,12 @@ Public Class frmBal_XML
             ' Mostrar el ultimo acceso
             sCmd = pfrEM_Config("Bal_Cfg2")
             If sCmd = "" Then
-                iMostrar = ino
+                iMostrar = iMostrarDefault
             Else
                 ' An unknown saved code falls back to the default option.
                 iMostrar = System.Array.IndexOf(aDatosMostrar, sCmd)
                 If iMostrar = -1 Then
-                    iMostrar = ino
+                    iMostrar = iMostrarDefault
                 End If
             End If
             cbMostrar.SelectedIndex = iMostrar
@@ -651,7 +651,7 @@ Public Class frmBal_XML
             If AP_Cierre_Ejercicio Then ' Si está definido el cierre del ejercicio se agrega el mes 13
                 iFin = 99
             End If
-            pfaCB_Periodo(cbPeriodo, iEject, iFin)
+            pfaCB_Periodo(cbPeriodo, iEjercicio, iFin)
             iCB_Periodo = iPeriodo
             cbPeriodo.SelectedValue = iCB_Periodo
             ' An empty value also means period mode.
@@ -827,29 +827,29 @@ subError:
         Dim iPeriodo As Integer = 0
         Dim IdBalanzaNueva As Long = pfrBal_Verif(dt1, iPeriodo) ' Crear la nueva Balanza y el periodo
         Dim daB As New OleDb.OleDbDataAdapter
-        Dim h_cn As New DataSet ' Movimientos de la balanza de comprobación del mes siguiente
+        Dim dsMesSiguiente As New DataSet ' Movimientos de la balanza de comprobación del mes siguiente
         Dim sCmd As String
         sCmd = "SELECT * FROM Balanza_Movimientos WHERE (IdBalanza = " & CStr(IdBalanzaNueva) & ")"
-        If pfrBal_Mov_DataSet(daB, h_cn, sCmd) Then
+        If pfrBal_Mov_DataSet(daB, dsMesSiguiente, sCmd) Then
             Exit Sub
         End If
-        If h_cn.Tables("Balanza_Movimientos").Rows.Count > 0 Then
+        If dsMesSiguiente.Tables("Balanza_Movimientos").Rows.Count > 0 Then
             MsgBox("Ya existen movimientos en la Balanza de comprobación del mes de : " & pffFecha(dt1, "FMA", True))
             Exit Sub
         End If
         ' Obtener los registros del mes actual
         Dim daA As New OleDb.OleDbDataAdapter
-        Dim cn As New DataSet ' Movimientos de la balanza de comprobación del mes actual
+        Dim dsMesActual As New DataSet ' Movimientos de la balanza de comprobación del mes actual
         sCmd = "SELECT * FROM Balanza_Movimientos WHERE (IdBalanza = " & CStr(IdBalanza) & ")"
-        If pfrBal_Mov_DataSet(daA, cn, sCmd) Then
+        If pfrBal_Mov_DataSet(daA, dsMesActual, sCmd) Then
             Exit Sub
         End If
         Dim iCtas As Integer = 0
-        For i1 = 0 To cn.Tables("Balanza_Movimientos").Rows.Count - 1
+        For i1 = 0 To dsMesActual.Tables("Balanza_Movimientos").Rows.Count - 1
             Dim b As New OleDb.OleDbCommandBuilder(daB)
             Dim Reg As DataRow
-            Reg = cn.Tables("Balanza_Movimientos").Rows(i1)
-            Dim RegNuevo As DataRow = h_cn.Tables("Balanza_Movimientos").NewRow
+            Reg = dsMesActual.Tables("Balanza_Movimientos").Rows(i1)
+            Dim RegNuevo As DataRow = dsMesSiguiente.Tables("Balanza_Movimientos").NewRow
             With RegNuevo
                 .BeginEdit()
                 .Item("IdBalanza") = IdBalanzaNueva
@@ -860,16 +860,16 @@ subError:
                 .Item("SaldoFin") = Reg.Item("SaldoFin")
                 .EndEdit()
             End With
-            h_cn.Tables("Balanza_Movimientos").Rows.Add(RegNuevo)
+            dsMesSiguiente.Tables("Balanza_Movimientos").Rows.Add(RegNuevo)
             ' Each row is saved right away. An error midway keeps the rows already saved.
-            daB.Update(h_cn, "Balanza_Movimientos")
-            h_cn.AcceptChanges()
+            daB.Update(dsMesSiguiente, "Balanza_Movimientos")
+            dsMesSiguiente.AcceptChanges()
             iCtas += 1
         Next
         daA.Dispose()
         daB.Dispose()
-        cn.Dispose()
-        h_cn.Dispose()
+        dsMesActual.Dispose()
+        dsMesSiguiente.Dispose()
         If dt1.Year = dtPeriodo.Value.Year Then
             dtPeriodo.Value = dt1
             subCargarDatos(False)
