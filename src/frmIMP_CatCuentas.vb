@@ -45,13 +45,13 @@ Public Class frmIMP_CatCuentas
         If e.KeyCode <> 13 Then Exit Sub
 
         ' Shift+Enter moves focus backwards and plain Enter moves it forwards.
-        Dim bMenos As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Enter) And (e.Modifiers = Keys.Shift)
+        Dim boShift As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Enter) And (e.Modifiers = Keys.Shift)
         If TypeOf sender Is ComboBox Then
-            Me.SelectNextControl(CType(Me.ActiveControl, ComboBox), Not bMenos, True, True, True)
+            Me.SelectNextControl(CType(Me.ActiveControl, ComboBox), Not boShift, True, True, True)
         ElseIf TypeOf sender Is DateTimePicker Then
-            Me.SelectNextControl(CType(Me.ActiveControl, DateTimePicker), Not bMenos, True, True, True)
+            Me.SelectNextControl(CType(Me.ActiveControl, DateTimePicker), Not boShift, True, True, True)
         ElseIf TypeOf sender Is TextBox Then
-            Me.SelectNextControl(CType(Me.ActiveControl, TextBox), Not bMenos, True, True, True)
+            Me.SelectNextControl(CType(Me.ActiveControl, TextBox), Not boShift, True, True, True)
         End If
 
         ' Marks Enter as consumed so the control itself does not also act on it.
@@ -114,7 +114,7 @@ Public Class frmIMP_CatCuentas
             Dim sFiltro As String = "Archivos de " & cbTipoImp1.Text & "|*.txt"
             Dim sExt As String = "txt"
 
-            Dim esArk As Boolean = False
+            Dim esCarpeta As Boolean = False
             Dim esGuardar As Boolean = False
 
             Dim boSale As Boolean = False
@@ -139,10 +139,10 @@ Public Class frmIMP_CatCuentas
                     ' of an open dialog.
                     esGuardar = (cbTipoImp2.SelectedIndex = 1)
                 Case 4 'Excel
-                    ' Sample Excel formats (3 and 4) show no dialog, so sArk stays empty.
+                    ' Sample Excel formats (3 and 4) show no dialog, so sArchivo stays empty.
                     If cbTipoImp2.SelectedIndex = 3 Or cbTipoImp2.SelectedIndex = 4 Then 'Es ejemplo
                         sFiltro = ""
-                        esArk = False
+                        esCarpeta = False
                     Else
                         sFiltro = cbTipoImp2.Text & "|*.xl*"
                         sExt = "xl*"
@@ -156,26 +156,26 @@ Public Class frmIMP_CatCuentas
                             sExt = "xl*"
                         Case 10 'ContaPlus
                             sFiltro = "Carpeta con los Archivos del Programa " & Chr(34) & "ContaPlus" & Chr(34)
-                            esArk = True
+                            esCarpeta = True
                         Case 11 'ContaW
                             sFiltro = cbTipoImp2.Text & "|*.txt;*.dat"
                         Case 12 'Contable Facil
                             sFiltro = "Carpeta con los Archivos del Programa " & Chr(34) & "Contable FACIL (DOS)" & Chr(34)
-                            esArk = True
+                            esCarpeta = True
                     End Select
             End Select
 
-            Dim sArk As String = ""
-            If esArk Then
+            Dim sArchivo As String = ""
+            If esCarpeta Then
                 Dim oObjBA As New FolderBrowserDialog
                 oObjBA.Description = sFiltro
                 If oObjBA.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
 
-                sArk = oObjBA.SelectedPath
+                sArchivo = oObjBA.SelectedPath
 
-                Call modACE_Comun.pfwPath_DirVerif(sArk)
-                If Not My.Computer.FileSystem.DirectoryExists(sArk) Then
-                    MsgBox("No se puede localizar la carpeta: " & sArk, MsgBoxStyle.Critical, Me.Text)
+                Call modACE_Comun.pfwPath_DirVerif(sArchivo)
+                If Not My.Computer.FileSystem.DirectoryExists(sArchivo) Then
+                    MsgBox("No se puede localizar la carpeta: " & sArchivo, MsgBoxStyle.Critical, Me.Text)
                     Exit Sub
                 End If
             Else
@@ -202,24 +202,24 @@ Public Class frmIMP_CatCuentas
                         .InitialDirectory() = sUbic
 
                         If .ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
-                        sArk = .FileName
+                        sArchivo = .FileName
 
                         If esGuardar Then
                             ' Any existing file is deleted first. If it is still there afterwards,
                             ' the sample is not written.
-                            If My.Computer.FileSystem.FileExists(sArk) Then Call modACE_Comun.pfw_Archivo_Eliminar(sArk)
-                            If My.Computer.FileSystem.FileExists(sArk) Then
-                                MsgBox("El archivo ya existe" & vbNewLine & "Archivo: " & sArk, MsgBoxStyle.Critical, "Ejemplo catálogo de cuentas")
+                            If My.Computer.FileSystem.FileExists(sArchivo) Then Call modACE_Comun.pfw_Archivo_Eliminar(sArchivo)
+                            If My.Computer.FileSystem.FileExists(sArchivo) Then
+                                MsgBox("El archivo ya existe" & vbNewLine & "Archivo: " & sArchivo, MsgBoxStyle.Critical, "Ejemplo catálogo de cuentas")
                                 Exit Sub
                             End If
                         Else
-                            If Not My.Computer.FileSystem.FileExists(sArk) Then
-                                MsgBox("El archivo con los datos del catálogo de cuentas no existe" & vbNewLine & "Archivo: " & sArk, MsgBoxStyle.Critical, "Cargar catálogo de cuentas")
+                            If Not My.Computer.FileSystem.FileExists(sArchivo) Then
+                                MsgBox("El archivo con los datos del catálogo de cuentas no existe" & vbNewLine & "Archivo: " & sArchivo, MsgBoxStyle.Critical, "Cargar catálogo de cuentas")
                                 Exit Sub
                             End If
                         End If
 
-                        sUbic = modACE_Comun.pfwPath_Dir(sArk)
+                        sUbic = modACE_Comun.pfwPath_Dir(sArchivo)
                         Call modContadorExpress100.pfaUbic("Ubic_ImpCatCtas", sUbic, True)
                     End With
                 End If
@@ -227,52 +227,52 @@ Public Class frmIMP_CatCuentas
 
             frmAP_Menu.ts1.Text = "Importando datos de " & cbTipoImp1.Text & ". " & cbTipoImp2.Text
 
-            Dim sFor As String = ""
+            Dim sFormato As String = ""
             Select Case cbTipoImp1.SelectedIndex
                 Case 0 'ZenroRel
                     Select Case cbTipoImp2.SelectedIndex
                         Case 0 'Excel
                             ' A True result from an importer stops here and leaves this form open.
-                            If modXML.pfrIMP_Excel_CatCta(sArk, aCuentas, True, sFor) Then Exit Sub
+                            If modXML.pfrIMP_Excel_CatCta(sArchivo, aCuentas, True, sFormato) Then Exit Sub
                         Case 1 'Texto
-                            If modXML.pfrIMP_TXT_CatCta(sArk, aCuentas, "|", sFor) Then Exit Sub
+                            If modXML.pfrIMP_TXT_CatCta(sArchivo, aCuentas, "|", sFormato) Then Exit Sub
                     End Select
                 Case 1 'Contpaq
                     Select Case cbTipoImp2.SelectedIndex
                         Case 0 'Excel
-                            If modXML.pfrIMP_Contpaqi_Excel_CatCta(sArk, aCuentas, sFor) Then Exit Sub
+                            If modXML.pfrIMP_Contpaqi_Excel_CatCta(sArchivo, aCuentas, sFormato) Then Exit Sub
                         Case 1 'Windows
-                            If modXML.pfrIMP_ContpaqW_CatCta(sArk, aCuentas, sFor) Then Exit Sub
+                            If modXML.pfrIMP_ContpaqW_CatCta(sArchivo, aCuentas, sFormato) Then Exit Sub
                         Case 2 'DOS
-                            If modXML.pfrIMP_ContpaqDOS_CatCta(sArk, aCuentas, sFor) Then Exit Sub
+                            If modXML.pfrIMP_ContpaqDOS_CatCta(sArchivo, aCuentas, sFormato) Then Exit Sub
                     End Select
                 Case 2 'COI
                     Select Case cbTipoImp2.SelectedIndex
                         Case 0 'v5.00
-                            If modXML.pfrIMP_COI_v500_CatCta(sArk, aCuentas, sFor) Then Exit Sub
+                            If modXML.pfrIMP_COI_v500_CatCta(sArchivo, aCuentas, sFormato) Then Exit Sub
                         Case 1 'ASCII
-                            If modXML.pfrIMP_COI_ASCII_CatCta(sArk, aCuentas, sFor) Then Exit Sub
+                            If modXML.pfrIMP_COI_ASCII_CatCta(sArchivo, aCuentas, sFormato) Then Exit Sub
                         Case 2 'ASCII delimitado
-                            If modXML.pfrIMP_COI_ASCII_Delim_CatCta(sArk, aCuentas, sFor) Then Exit Sub
+                            If modXML.pfrIMP_COI_ASCII_Delim_CatCta(sArchivo, aCuentas, sFormato) Then Exit Sub
                     End Select
                 Case 3 'Texto
                     Select Case cbTipoImp2.SelectedIndex
                         Case 0 'Texto
-                            If modXML.pfrIMP_TXT_CatCta(sArk, aCuentas, Me.txImpChr.Text, sFor) Then Exit Sub
+                            If modXML.pfrIMP_TXT_CatCta(sArchivo, aCuentas, Me.txImpChr.Text, sFormato) Then Exit Sub
                         Case 1 'Ejemplo
                             ' Creating a sample ends the action without loading accounts or
                             ' closing the form.
-                            Call modXML.pfrIMP_TXT_CatCta_Ej(sArk, Me.txImpChr.Text)
+                            Call modXML.pfrIMP_TXT_CatCta_Ej(sArchivo, Me.txImpChr.Text)
                             Exit Sub
                     End Select
                 Case 4 'Excel
                     Select Case cbTipoImp2.SelectedIndex
                         Case 0 'Formato Contpaq
-                            If modXML.pfrIMP_Contpaqi_Excel_CatCta(sArk, aCuentas, sFor) Then Exit Sub
+                            If modXML.pfrIMP_Contpaqi_Excel_CatCta(sArchivo, aCuentas, sFormato) Then Exit Sub
                         Case 1 'Archivo Excel con Encabezado
-                            If modXML.pfrIMP_Excel_CatCta(sArk, aCuentas, True, sFor) Then Exit Sub
+                            If modXML.pfrIMP_Excel_CatCta(sArchivo, aCuentas, True, sFormato) Then Exit Sub
                         Case 2 'Archivo Excel sin Encabezado
-                            If modXML.pfrIMP_Excel_CatCta(sArk, aCuentas, False, sFor) Then Exit Sub
+                            If modXML.pfrIMP_Excel_CatCta(sArchivo, aCuentas, False, sFormato) Then Exit Sub
                         Case 3 'Formato con Encabezados
                             Call modXML.pfrIMP_Excel_CatCta_Ej(True)
                             Exit Sub
@@ -283,9 +283,9 @@ Public Class frmIMP_CatCuentas
                 Case 5 'Otros programas
                     Select Case cbTipoImp2.SelectedIndex
                         Case 0 'Softland
-                            If modXML.pfrIMP_Softland_TXT_CatCta(sArk, aCuentas, sFor) Then Exit Sub
+                            If modXML.pfrIMP_Softland_TXT_CatCta(sArchivo, aCuentas, sFormato) Then Exit Sub
                         Case 1 'Peachtree
-                            If modXML.pfrIMP_PeachTree_CatCta(sArk, aCuentas, True, sFor) Then Exit Sub
+                            If modXML.pfrIMP_PeachTree_CatCta(sArchivo, aCuentas, True, sFormato) Then Exit Sub
                         Case 10 'ContaPlus
                         Case 11 'ContaW
                         Case 12 'Contable Facil
@@ -300,9 +300,9 @@ Public Class frmIMP_CatCuentas
                 ' Removing every "0" leaves nothing only when the file reported no format or a
                 ' format made of zeros alone. For example, "0000" becomes "" and its codes are
                 ' reformatted, while "000-00" becomes "-" and is kept as is.
-                sFiltro = Replace(sFor, "0", "", 1, -1, CompareMethod.Text)
+                sFiltro = Replace(sFormato, "0", "", 1, -1, CompareMethod.Text)
                 If sFiltro Is Nothing OrElse sFiltro = "" Then
-                    sFor = modDef.AP_CCF_Txt
+                    sFormato = modDef.AP_CCF_Txt
                     sFiltro = modDef.AP_CC_Formato
 
                     For X As Integer = 0 To aCuentas.GetUpperBound(0)
@@ -325,13 +325,13 @@ Public Class frmIMP_CatCuentas
 
                 ' Zeros become X so the file's format can be compared with AP_CCF_Txt. For
                 ' example, "000-00" becomes "XXX-XX".
-                sFor = Replace(sFor, "0", "X", 1, -1, CompareMethod.Text)
+                sFormato = Replace(sFormato, "0", "X", 1, -1, CompareMethod.Text)
 
                 ' An empty current format or "Formato Libre" accepts any file format.
-                If modDef.AP_CCF_Txt <> sFor And modDef.AP_CCF_Txt <> "" And modDef.AP_CCF_Txt <> "Formato Libre" Then
+                If modDef.AP_CCF_Txt <> sFormato And modDef.AP_CCF_Txt <> "" And modDef.AP_CCF_Txt <> "Formato Libre" Then
                     MsgBox("No fue posible cargar datos de cuentas desde el archivo seleccionado debido a que los formato de cuenta no coinciden" & vbNewLine &
                            "Formato actual del catálogo de cuentas: " & modDef.AP_CCF_Txt & vbNewLine &
-                           "Formato del archivo de importacion: " & sFor, MsgBoxStyle.Critical, Me.Text)
+                           "Formato del archivo de importacion: " & sFormato, MsgBoxStyle.Critical, Me.Text)
                 Else
                     ' Stores the choice as "program-format", for example "4-1", which subCtrIni
                     ' reads back on the next open.
