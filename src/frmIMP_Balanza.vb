@@ -11,18 +11,18 @@ Public Class frmIMP_Balanza
 
     Private Sub cbTipoImp1_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txImpChr.GotFocus, cbTipoImp1.GotFocus, cbTipoImp2.GotFocus
         'Rutina que controla la actividad de la rejilla al recibir el foco
-        Dim frmFORM As Control = sender
+        Dim oObj As Control = sender
 
         ' The label is found by naming convention: the first two letters of the control name are
         ' replaced with "lb", so "cbTipoImp1" gives "lbTipoImp1" and "txImpChr" gives "lbImpChr".
         ' A new control needs a label named the same way in the same parent.
-        Dim lbND As String = frmFORM.Name
-        lbND = "lb" & Mid(lbND, 3)
-        Dim lbETIQ As Label = frmFORM.Parent.Controls.Item(lbND)
-        If TypeOf frmFORM Is TextBox Then
-            pfcTx_Foco(lbETIQ, "Az2", True, frmFORM, False, Nothing, 0, 0) 'Texto en Azul Fuerte
+        Dim sNamObj As String = oObj.Name
+        sNamObj = "lb" & Mid(sNamObj, 3)
+        Dim oLb As Label = oObj.Parent.Controls.Item(sNamObj)
+        If TypeOf oObj Is TextBox Then
+            pfcTx_Foco(oLb, "Az2", True, oObj, False, Nothing, 0, 0) 'Texto en Azul Fuerte
         Else
-            pfcTx_Foco(lbETIQ, "Az2", False, Nothing, False, Nothing, 0, 0) 'Texto en Azul Fuerte
+            pfcTx_Foco(oLb, "Az2", False, Nothing, False, Nothing, 0, 0) 'Texto en Azul Fuerte
         End If
     End Sub
 
@@ -30,14 +30,14 @@ Public Class frmIMP_Balanza
         If e.KeyCode = Keys.Enter Then
             ' This is True only for Shift+Enter, which makes SelectNextControl move backward.
             ' Plain Enter moves forward.
-            Dim bObjetoSiguiente As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+            Dim boShift As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
 
             If TypeOf sender Is ComboBox Then
-                Me.SelectNextControl(CType(Me.ActiveControl, ComboBox), (Not bObjetoSiguiente), True, True, True)
+                Me.SelectNextControl(CType(Me.ActiveControl, ComboBox), (Not boShift), True, True, True)
             ElseIf TypeOf sender Is DateTimePicker Then
-                Me.SelectNextControl(CType(Me.ActiveControl, DateTimePicker), (Not bObjetoSiguiente), True, True, True)
+                Me.SelectNextControl(CType(Me.ActiveControl, DateTimePicker), (Not boShift), True, True, True)
             ElseIf TypeOf sender Is TextBox Then
-                Me.SelectNextControl(CType(Me.ActiveControl, TextBox), (Not bObjetoSiguiente), True, True, True)
+                Me.SelectNextControl(CType(Me.ActiveControl, TextBox), (Not boShift), True, True, True)
             End If
 
             ' Marking the key handled stops Enter from reaching the combo or text box after focus
@@ -49,15 +49,15 @@ Public Class frmIMP_Balanza
 
     Private Sub cbTipoImp1_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txImpChr.LostFocus, cbTipoImp1.LostFocus, cbTipoImp2.LostFocus
         'Rutina que controla la actividad de la rejilla al perder el foco
-        Dim frmFORM As Control = sender
+        Dim oObj As Control = sender
 
-        Dim lbND As String = frmFORM.Name
-        lbND = "lb" & Mid(lbND, 3)
-        Dim lbETIQ As Label = frmFORM.Parent.Controls.Item(lbND)
-        If TypeOf frmFORM Is TextBox Then
-            pfcTx_Foco(lbETIQ, "Neg", False, frmFORM, False, Nothing, 0, 0) 'Texto en Negro
+        Dim sNamObj As String = oObj.Name
+        sNamObj = "lb" & Mid(sNamObj, 3)
+        Dim oLb As Label = oObj.Parent.Controls.Item(sNamObj)
+        If TypeOf oObj Is TextBox Then
+            pfcTx_Foco(oLb, "Neg", False, oObj, False, Nothing, 0, 0) 'Texto en Negro
         Else
-            pfcTx_Foco(lbETIQ, "Neg", False, Nothing, False, Nothing, 0, 0) 'Texto en Negro
+            pfcTx_Foco(oLb, "Neg", False, Nothing, False, Nothing, 0, 0) 'Texto en Negro
 
         End If
     End Sub
@@ -104,7 +104,7 @@ Public Class frmIMP_Balanza
     Private Sub cmdImportar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdExportar.Click, cmdImportar.Click
         'CARGAR LA BALANZA DE COMPROBACION
         Try
-            Dim sArjFiltro As String = "Archivos de " & cbTipoImp1.Text & "|*.txt"
+            Dim sFiltro As String = "Archivos de " & cbTipoImp1.Text & "|*.txt"
             Dim sDefExt As String = "txt"
             Dim boFolder As Boolean = False
             Dim boGuardar As Boolean = False
@@ -113,7 +113,7 @@ Public Class frmIMP_Balanza
             Select Case cbTipoImp1.SelectedIndex
                 Case 0 'Contpaq
                     If cbTipoImp2.SelectedIndex = 0 Then
-                        sArjFiltro = "Archivos de " & cbTipoImp2.Text & "|*.xl*"
+                        sFiltro = "Archivos de " & cbTipoImp2.Text & "|*.xl*"
                     End If
                 Case 1 'Archivo de Texto
                     ' Only the sample delimited file is written, so only it uses a SaveFileDialog.
@@ -122,25 +122,25 @@ Public Class frmIMP_Balanza
                     ' Excel samples use an empty filter, so no dialog is shown and sArchivo stays
                     ' "".
                     If cbTipoImp2.SelectedIndex = 2 Or cbTipoImp2.SelectedIndex = 3 Then
-                        sArjFiltro = ""
+                        sFiltro = ""
                         boFolder = False
                     Else
-                        sArjFiltro = cbTipoImp2.Text & "|*.xl*"
+                        sFiltro = cbTipoImp2.Text & "|*.xl*"
                         sDefExt = "xl*"
                     End If
                 Case 3 'Otros Programas
                     Select Case cbTipoImp2.SelectedIndex
                         Case 0
-                            sArjFiltro = "Archivos de " & cbTipoImp2.Text & "|*.txt"
+                            sFiltro = "Archivos de " & cbTipoImp2.Text & "|*.txt"
                         Case 1
-                            sArjFiltro = "Archivos de " & cbTipoImp2.Text & "|*.xl*"
+                            sFiltro = "Archivos de " & cbTipoImp2.Text & "|*.xl*"
                         Case 10
-                            sArjFiltro = ""
+                            sFiltro = ""
                             boFolder = False
                         Case 11
-                            sArjFiltro = cbTipoImp2.Text & "|*.txt;*.dat"
+                            sFiltro = cbTipoImp2.Text & "|*.txt;*.dat"
                         Case 12
-                            sArjFiltro = "Carpeta con los Archivos del Programa ""Contable FACIL (DOS)"""
+                            sFiltro = "Carpeta con los Archivos del Programa ""Contable FACIL (DOS)"""
                             boFolder = True
                     End Select
             End Select
@@ -148,7 +148,7 @@ Public Class frmIMP_Balanza
             Dim sArchivo As String = ""
             If boFolder Then
                 Dim dialog As New System.Windows.Forms.FolderBrowserDialog()
-                dialog.Description = sArjFiltro
+                dialog.Description = sFiltro
                 If dialog.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                     sArchivo = dialog.SelectedPath
                     pfwPath_DirVerif(sArchivo)
@@ -160,7 +160,7 @@ Public Class frmIMP_Balanza
                     Exit Sub
                 End If
 
-            ElseIf sArjFiltro <> "" Then
+            ElseIf sFiltro <> "" Then
                 ' Declared As Object so one variable can hold either dialog type. The property
                 ' calls depend on late binding under Option Strict Off.
                 Dim openFileDialog1 As Object
@@ -171,7 +171,7 @@ Public Class frmIMP_Balanza
                 End If
                 openFileDialog1.Title = Me.Name
                 openFileDialog1.DefaultExt = sDefExt
-                openFileDialog1.Filter = sArjFiltro
+                openFileDialog1.Filter = sFiltro
                 openFileDialog1.FileName = ""
                 ' When saving, a file name that does not exist yet must be accepted.
                 openFileDialog1.CheckFileExists = Not boGuardar
