@@ -48,14 +48,14 @@ Public Class frmCC_XML
             txEM_RFC.KeyDown
         If e.KeyCode = Keys.Enter Then
             ' True only for Shift+Enter, which moves focus backwards; plain Enter moves forwards.
-            Dim bo As Boolean = (e.KeyCode And (Not Keys.Modifiers)) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+            Dim boShift As Boolean = (e.KeyCode And (Not Keys.Modifiers)) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
 
             If TypeOf sender Is ComboBox Then
-                Me.SelectNextControl(CType(Me.ActiveControl, ComboBox), Not bo, True, True, True)
+                Me.SelectNextControl(CType(Me.ActiveControl, ComboBox), Not boShift, True, True, True)
             ElseIf TypeOf sender Is DateTimePicker Then
-                Me.SelectNextControl(CType(Me.ActiveControl, DateTimePicker), Not bo, True, True, True)
+                Me.SelectNextControl(CType(Me.ActiveControl, DateTimePicker), Not boShift, True, True, True)
             ElseIf TypeOf sender Is TextBox Then
-                Me.SelectNextControl(CType(Me.ActiveControl, TextBox), Not bo, True, True, True)
+                Me.SelectNextControl(CType(Me.ActiveControl, TextBox), Not boShift, True, True, True)
             End If
             ' Marks Enter as used up so the control does not also act on the key.
             e.Handled = True
