@@ -4,28 +4,28 @@ Partial Module modXML
         On Error GoTo MError
         Dim bAbierto As Boolean
         Dim oXL As Object = New Object
-        Dim sOpc As String
-        Dim sNomTab As String, sFile As String
-        Dim aRngo(6) As Long, i2 As Integer, l2 As Long, iEncs As Long
-        Dim iT As String()
-        Dim iR As Long, iU As Long, iR0 As Integer, iF0 As Long
+        Dim sMsgError As String
+        Dim sTexto As String, sFile As String
+        Dim aColumnas(6) As Long, i2 As Integer, lRenglon As Long, lEncabezados As Long
+        Dim aCampos As String()
+        Dim iR As Long, lCuentas As Long, iR0 As Integer, iF0 As Long
         Dim sFormato_orig As String = "-0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         ' Success returns False, and only after at least one account is loaded; every error or
         ' cancel path leaves this True.
         pfrIMP_Contpaqi_Excel_CatCta = True
         sFormato = ""
 
-        sOpc = "Error al abrir el archivo seleccionado."
+        sMsgError = "Error al abrir el archivo seleccionado."
         frmAP_Menu.ts2.Text = "Abriendo archivo : " & sArchivo
 
         ' Proceso
         gsTexto = "PROCESO"
-        Dim fP As New frmUTC_Proceso
-        fP.Show()
-        fP.Text = frmAP_Menu.ts1.Text
-        fP.lbEstado.Text = "Abriendo: " & sArchivo
-        Call pfw_Proceso(fP, 0, "Abriendo Archivo seleccionado")
-        fP.Visible = True
+        Dim frmProceso As New frmUTC_Proceso
+        frmProceso.Show()
+        frmProceso.Text = frmAP_Menu.ts1.Text
+        frmProceso.lbEstado.Text = "Abriendo: " & sArchivo
+        Call pfw_Proceso(frmProceso, 0, "Abriendo Archivo seleccionado")
+        frmProceso.Visible = True
         '---------
 
         If gsTexto = "Progreso-Cancelar" Then
@@ -34,14 +34,14 @@ Partial Module modXML
         '-------
 
         ' Abre Aplicación de Excel
-        sOpc = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 - 2013 " &
+        sMsgError = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 - 2013 " &
                    "para poder realizar la exportación. Favor de Verificar...."
         oXL = CreateObject("Excel.Application")
 
         bAbierto = True
 
         ' Abre el archivo
-        sOpc = "Error al abrir el archivo de Excel"
+        sMsgError = "Error al abrir el archivo de Excel"
 
         oXL.Workbooks.Open(FileName:=sArchivo, ReadOnly:=True, IgnoreReadOnlyRecommended:=True)
 
@@ -49,109 +49,109 @@ Partial Module modXML
         ' If the active workbook is not the one just opened, the cells read below would belong to
         ' another file, so loading stops.
         If sFile <> oXL.ActiveWorkbook.Name Then
-            sOpc = "No fue posible cargar el archivo : " & sArchivo
+            sMsgError = "No fue posible cargar el archivo : " & sArchivo
             GoTo MError
         End If
 
         ' Realiza revisión si es movimientos con encabezados validos
-        sOpc = "Error al verificar el archivo de Excel"
+        sMsgError = "Error al verificar el archivo de Excel"
 
-        fP.lbEstado.Text = "Cargando: " & sArchivo
-        Call pfw_Proceso(fP, 0.035, "Verificando Catálogo")
+        frmProceso.lbEstado.Text = "Cargando: " & sArchivo
+        Call pfw_Proceso(frmProceso, 0.035, "Verificando Catálogo")
         frmAP_Menu.ts2.Text = "Verificando Catálogo"
 
         iR = 0
-        iU = 0
+        lCuentas = 0
         iF0 = 0
         ReDim aCuentas(100)
 
         ' @@@@@@@@@@@@@@@@@@@
         ' Revisión del catálogo
         i2 = 0
-        ReDim aRngo(6)
+        ReDim aColumnas(6)
         iR0 = 0
-        iEncs = 0
-        l2 = 1
+        lEncabezados = 0
+        lRenglon = 1
 
-        ' Scans at most 11 rows of 50 columns. It stops once all seven headers are found, or once
+        ' Scans at most 11 rows of 50 columns. aCampos stops once all seven headers are found, or once
         ' number, name, nature and level are found and the row after the deepest header row has
         ' been passed.
-        Do While aRngo(0) = 0 Or aRngo(1) = 0 Or aRngo(2) = 0 Or aRngo(3) = 0 Or aRngo(4) = 0
+        Do While aColumnas(0) = 0 Or aColumnas(1) = 0 Or aColumnas(2) = 0 Or aColumnas(3) = 0 Or aColumnas(4) = 0
             i2 = 1
             Do While i2 <= 50
-                sNomTab = oXL.Cells(l2, i2).Value
+                sTexto = oXL.Cells(lRenglon, i2).Value
 
-                If sNomTab <> "" Then
-                    sNomTab = CS_QuitarAcentos(sNomTab)
-                    sNomTab = sNomTab.ToLower
+                If sTexto <> "" Then
+                    sTexto = CS_QuitarAcentos(sTexto)
+                    sTexto = sTexto.ToLower
 
                     ' Example: "Cuenta de Mayor" becomes "cuentamayor" and "Num. Cta." becomes
                     ' "numcta" before matching.
-                    sNomTab = Replace(sNomTab, ".", "", Compare:=CompareMethod.Text)
-                    sNomTab = Replace(sNomTab, ",", "", Compare:=CompareMethod.Text)
-                    sNomTab = Replace(sNomTab, "/", "", Compare:=CompareMethod.Text)
-                    sNomTab = Replace(sNomTab, " de ", "", Compare:=CompareMethod.Text)
-                    sNomTab = Replace(sNomTab, " de", "", Compare:=CompareMethod.Text)
-                    sNomTab = Replace(sNomTab, " la ", "", Compare:=CompareMethod.Text)
-                    sNomTab = Replace(sNomTab, " ", "", Compare:=CompareMethod.Text)
+                    sTexto = Replace(sTexto, ".", "", Compare:=CompareMethod.Text)
+                    sTexto = Replace(sTexto, ",", "", Compare:=CompareMethod.Text)
+                    sTexto = Replace(sTexto, "/", "", Compare:=CompareMethod.Text)
+                    sTexto = Replace(sTexto, " de ", "", Compare:=CompareMethod.Text)
+                    sTexto = Replace(sTexto, " de", "", Compare:=CompareMethod.Text)
+                    sTexto = Replace(sTexto, " la ", "", Compare:=CompareMethod.Text)
+                    sTexto = Replace(sTexto, " ", "", Compare:=CompareMethod.Text)
 
-                    Select Case sNomTab
+                    Select Case sTexto
                         Case "numerocuenta", "numcuenta", "cuenta", "clavecuenta", "clave", "numcta", "cta", "codigo"
-                            If aRngo(0) = 0 Then
-                                aRngo(0) = i2
-                                If l2 > iEncs Then iEncs = l2
+                            If aColumnas(0) = 0 Then
+                                aColumnas(0) = i2
+                                If lRenglon > lEncabezados Then lEncabezados = lRenglon
                             End If
                         Case "nombrecuenta", "nomcuenta", "nomcta", "descripcioncuenta", "descta", "desccuenta", "desc", "nombre", "descripcion"
-                            ' If the name column equals the number column, it is cleared so this
-                            ' match can take it. The same applies to the subaccount and type
+                            ' If the name column equals the number column, aCampos is cleared so this
+                            ' match can take aCampos. The same applies to the subaccount and type
                             ' checks below.
-                            If aRngo(0) = aRngo(1) Then aRngo(1) = 0
-                            If aRngo(1) = 0 Then
-                                aRngo(1) = i2
-                                If l2 > iEncs Then iEncs = l2
+                            If aColumnas(0) = aColumnas(1) Then aColumnas(1) = 0
+                            If aColumnas(1) = 0 Then
+                                aColumnas(1) = i2
+                                If lRenglon > lEncabezados Then lEncabezados = lRenglon
                             End If
                         Case "subcuentade", "subcuenta", "cuentamayor", "ctamayor", "cuentamayorpertenece", "ctasup"
-                            If aRngo(0) = aRngo(2) Or aRngo(1) = aRngo(2) Then aRngo(2) = 0
-                            If aRngo(2) = 0 Then
-                                aRngo(2) = i2
-                                If l2 > iEncs Then iEncs = l2
+                            If aColumnas(0) = aColumnas(2) Or aColumnas(1) = aColumnas(2) Then aColumnas(2) = 0
+                            If aColumnas(2) = 0 Then
+                                aColumnas(2) = i2
+                                If lRenglon > lEncabezados Then lEncabezados = lRenglon
                             End If
                         Case "naturaleza", "acredoradeudora"
-                            If aRngo(3) = 0 Then
-                                aRngo(3) = i2
-                                If l2 > iEncs Then iEncs = l2
+                            If aColumnas(3) = 0 Then
+                                aColumnas(3) = i2
+                                If lRenglon > lEncabezados Then lEncabezados = lRenglon
                             End If
                         Case "nivel", "nivelcuenta", "nivelcta"
-                            If aRngo(4) = 0 Then
-                                aRngo(4) = i2
-                                If l2 > iEncs Then iEncs = l2
+                            If aColumnas(4) = 0 Then
+                                aColumnas(4) = i2
+                                If lRenglon > lEncabezados Then lEncabezados = lRenglon
                             End If
                         Case "tipo", "tipocuenta", "tipocta"
-                            If aRngo(0) = aRngo(5) Or aRngo(1) = aRngo(5) Or aRngo(2) = aRngo(5) Or aRngo(3) = aRngo(5) Or aRngo(4) = aRngo(5) Then aRngo(5) = 0
-                            If aRngo(5) = 0 Then
-                                aRngo(5) = i2
-                                If l2 > iEncs Then iEncs = l2
+                            If aColumnas(0) = aColumnas(5) Or aColumnas(1) = aColumnas(5) Or aColumnas(2) = aColumnas(5) Or aColumnas(3) = aColumnas(5) Or aColumnas(4) = aColumnas(5) Then aColumnas(5) = 0
+                            If aColumnas(5) = 0 Then
+                                aColumnas(5) = i2
+                                If lRenglon > lEncabezados Then lEncabezados = lRenglon
                             End If
                         Case "codigoagrupadorsat", "codigoagrupador", "agrupadorsat", "sat", "codigosat", "idagrupadorsat"
                             ' Para archivos con la penúltima version de los catálogos del SAT, por el cual se cambio el formato
-                            If aRngo(6) = 0 Then
-                                aRngo(6) = i2
-                                If l2 > iEncs Then iEncs = l2
+                            If aColumnas(6) = 0 Then
+                                aColumnas(6) = i2
+                                If lRenglon > lEncabezados Then lEncabezados = lRenglon
                             End If
                     End Select
                 End If
 
-                If (aRngo(0) > 0 And aRngo(1) > 0 And aRngo(2) > 0 And aRngo(3) > 0 And aRngo(4) > 0 And aRngo(5) > 0 And aRngo(6) > 0) Then
+                If (aColumnas(0) > 0 And aColumnas(1) > 0 And aColumnas(2) > 0 And aColumnas(3) > 0 And aColumnas(4) > 0 And aColumnas(5) > 0 And aColumnas(6) > 0) Then
                     Exit Do
                 End If
 
                 i2 += 1
             Loop
 
-            l2 += 1
+            lRenglon += 1
 
-            If aRngo(0) > 0 And aRngo(1) > 0 And aRngo(3) > 0 And aRngo(4) > 0 Then
-                If l2 > (iEncs + 1) Then Exit Do
+            If aColumnas(0) > 0 And aColumnas(1) > 0 And aColumnas(3) > 0 And aColumnas(4) > 0 Then
+                If lRenglon > (lEncabezados + 1) Then Exit Do
             End If
 
             iR0 += 1
@@ -164,58 +164,58 @@ Partial Module modXML
         iR0 = 0
         ' With no nature column, the type column is read instead, because its letter codes carry
         ' the nature too.
-        If (aRngo(3) = 0 And aRngo(5) > 0) Then aRngo(3) = aRngo(5)
-        If (aRngo(0) = 0 Or aRngo(1) = 0 Or aRngo(3) = 0 Or aRngo(4) = 0) Then
+        If (aColumnas(3) = 0 And aColumnas(5) > 0) Then aColumnas(3) = aColumnas(5)
+        If (aColumnas(0) = 0 Or aColumnas(1) = 0 Or aColumnas(3) = 0 Or aColumnas(4) = 0) Then
             ' No fue posible encontrar los encabezados en los datos
-            sOpc = "No fue posible encontrar los encabezados del"
+            sMsgError = "No fue posible encontrar los encabezados del"
 
-            If aRngo(0) = 0 And aRngo(1) = 0 Then
-                sOpc &= " número y nombre de las cuentas" : iR0 = 2
-            ElseIf aRngo(0) = 0 Then
-                sOpc &= " número de las cuentas" : iR0 = 1
-            ElseIf aRngo(1) = 0 Then
-                sOpc &= " nombre de las cuentas" : iR0 = 1
+            If aColumnas(0) = 0 And aColumnas(1) = 0 Then
+                sMsgError &= " número y nombre de las cuentas" : iR0 = 2
+            ElseIf aColumnas(0) = 0 Then
+                sMsgError &= " número de las cuentas" : iR0 = 1
+            ElseIf aColumnas(1) = 0 Then
+                sMsgError &= " nombre de las cuentas" : iR0 = 1
             End If
 
-            If aRngo(2) = 0 Then
-                If iR0 > 0 Then sOpc &= ","
-                sOpc &= " Subcuenta De" : iR0 += 1
+            If aColumnas(2) = 0 Then
+                If iR0 > 0 Then sMsgError &= ","
+                sMsgError &= " Subcuenta De" : iR0 += 1
             End If
 
-            If aRngo(3) = 0 Then
-                If iR0 > 0 Then sOpc &= ","
-                sOpc &= " Acredora / Deudora" : iR0 += 1
+            If aColumnas(3) = 0 Then
+                If iR0 > 0 Then sMsgError &= ","
+                sMsgError &= " Acredora / Deudora" : iR0 += 1
             End If
 
-            If aRngo(4) = 0 Then
-                If iR0 > 0 Then sOpc &= ","
-                sOpc &= " Nivel" : iR0 += 1
+            If aColumnas(4) = 0 Then
+                If iR0 > 0 Then sMsgError &= ","
+                sMsgError &= " Nivel" : iR0 += 1
             End If
 
-            If aRngo(5) = 0 Then
-                If iR0 > 0 Then sOpc &= ","
-                sOpc &= " Tipo de Cuenta" : iR0 += 1
+            If aColumnas(5) = 0 Then
+                If iR0 > 0 Then sMsgError &= ","
+                sMsgError &= " Tipo de Cuenta" : iR0 += 1
             End If
 
             ' Para archivos con la penúltima version de los catálogos del SAT, por el cual se cambio el formato
-            If aRngo(6) = 0 Then
-                If iR0 > 0 Then sOpc &= ","
-                sOpc &= " Código Agrupador del SAT" : iR0 += 1
+            If aColumnas(6) = 0 Then
+                If iR0 > 0 Then sMsgError &= ","
+                sMsgError &= " Código Agrupador del SAT" : iR0 += 1
             End If
 
-            sOpc &= ", en caso de tener dudas de como deben llamarse los encabezados utilice el ejemplo de como Importar desde Excel."
+            sMsgError &= ", en caso de tener dudas de como deben llamarse los encabezados utilice el ejemplo de como Importar desde Excel."
 
             ' The user may continue only when level is the only one of the seven headers missing.
             ' Any other gap aborts.
-            If (iR0 = 1 And aRngo(4) = 0) Then
+            If (iR0 = 1 And aColumnas(4) = 0) Then
                 ' Si falta solo el column del nivel, pide autorización para continuar
-                If MsgBox(sOpc, MsgBoxStyle.Critical + MsgBoxStyle.OkCancel + MsgBoxStyle.DefaultButton2, frmAP_Menu.ts1.Text) <> MsgBoxResult.Ok Then
+                If MsgBox(sMsgError, MsgBoxStyle.Critical + MsgBoxStyle.OkCancel + MsgBoxStyle.DefaultButton2, frmAP_Menu.ts1.Text) <> MsgBoxResult.Ok Then
                     ' Clearing the message avoids a second dialog after the user declines.
-                    sOpc = ""
+                    sMsgError = ""
                     GoTo MError
                 Else
                     ' -1 means the level is stored as empty for every row.
-                    aRngo(4) = -1 ' Marca para omitir
+                    aColumnas(4) = -1 ' Marca para omitir
                 End If
             Else
                 GoTo MError
@@ -226,125 +226,125 @@ Partial Module modXML
         ' Carga los datos del catálogo
         i2 = 0
         ' Data starts on the row after the lowest row where a header was found.
-        l2 = iEncs + 1
+        lRenglon = lEncabezados + 1
 
         ' Ends after 10 consecutive rows with an empty account number. Any non-empty number resets
-        ' the count, even if it is rejected.
+        ' the count, even if aCampos is rejected.
         Do While i2 < 10
 
             ' iR is capped at 100, so this step moves the progress bar between 0.05 and 0.43.
             If iR > 100 Then iR = 100
 
-            Call pfw_Proceso(fP, 0.05 + (0.38 * (iR / 100)), "Cargando Cuentas")
-            frmAP_Menu.ts2.Text = "Cargando Cuentas - Datos del Renglon " & l2
+            Call pfw_Proceso(frmProceso, 0.05 + (0.38 * (iR / 100)), "Cargando Cuentas")
+            frmAP_Menu.ts2.Text = "Cargando Cuentas - Datos del Renglon " & lRenglon
             If gsTexto = "Progreso-Cancelar" Then
                 GoTo MError
             End If
 
-            ReDim iT(6)
+            ReDim aCampos(6)
 
-            iT(0) = oXL.Cells(l2, aRngo(0)).Value
-            iT(1) = oXL.Cells(l2, aRngo(1)).Value
+            aCampos(0) = oXL.Cells(lRenglon, aColumnas(0)).Value
+            aCampos(1) = oXL.Cells(lRenglon, aColumnas(1)).Value
 
-            If aRngo(2) > 0 Then
-                iT(2) = oXL.Cells(l2, aRngo(2)).Value
+            If aColumnas(2) > 0 Then
+                aCampos(2) = oXL.Cells(lRenglon, aColumnas(2)).Value
             End If
-            iT(3) = oXL.Cells(l2, aRngo(3)).Value
-            If (aRngo(4) = -1) Then
-                iT(4) = ""
+            aCampos(3) = oXL.Cells(lRenglon, aColumnas(3)).Value
+            If (aColumnas(4) = -1) Then
+                aCampos(4) = ""
             Else
-                iT(4) = oXL.Cells(l2, aRngo(4)).Value
+                aCampos(4) = oXL.Cells(lRenglon, aColumnas(4)).Value
             End If
 
-            sNomTab = iT(3)
+            sTexto = aCampos(3)
 
-            If sNomTab = "" And aRngo(5) > 0 Then
-                If Not (oXL.Cells(l2, aRngo(5)).Value Is Nothing) Then
-                    If oXL.Cells(l2, aRngo(5)).Value <> "" Then
-                        sNomTab = oXL.Cells(l2, aRngo(5)).Value
-                        sNomTab = sNomTab.ToUpper
+            If sTexto = "" And aColumnas(5) > 0 Then
+                If Not (oXL.Cells(lRenglon, aColumnas(5)).Value Is Nothing) Then
+                    If oXL.Cells(lRenglon, aColumnas(5)).Value <> "" Then
+                        sTexto = oXL.Cells(lRenglon, aColumnas(5)).Value
+                        sTexto = sTexto.ToUpper
                     End If
                 End If
             End If
 
-            If sNomTab <> "" Then
+            If sTexto <> "" Then
                 ' A spelled-out nature is replaced by the first letter of the type column, which
                 ' is then decoded below.
-                If (InStr(sNomTab, "DEUDORA", CompareMethod.Text) > 0 Or InStr(sNomTab, "ACREEDORA", CompareMethod.Text) > 0) Then
-                    sNomTab = Mid(oXL.Cells(l2, aRngo(5)).Value, 1, 1).ToUpper
+                If (InStr(sTexto, "DEUDORA", CompareMethod.Text) > 0 Or InStr(sTexto, "ACREEDORA", CompareMethod.Text) > 0) Then
+                    sTexto = Mid(oXL.Cells(lRenglon, aColumnas(5)).Value, 1, 1).ToUpper
                 End If
             End If
 
             ' Each letter sets nature D or A plus the type. For example, "C" gives D and Pasivo,
             ' and "I" gives A and Gastos. Unlisted values leave the nature as read and the type
             ' empty.
-            Select Case sNomTab
-                Case "A" : iT(3) = "D" : iT(5) = "Activo"
-                Case "B" : iT(3) = "A" : iT(5) = "Activo"
-                Case "C" : iT(3) = "D" : iT(5) = "Pasivo"
-                Case "D" : iT(3) = "A" : iT(5) = "Pasivo"
-                Case "E" : iT(3) = "D" : iT(5) = "Capital"
-                Case "F" : iT(3) = "A" : iT(5) = "Capital"
-                Case "G" : iT(3) = "D" : iT(5) = "Gastos"
-                Case "I" : iT(3) = "A" : iT(5) = "Gastos"
-                Case "H" : iT(3) = "D" : iT(5) = "Ingresos"
-                Case "J" : iT(3) = "A" : iT(5) = "Ingresos"
-                Case "K" : iT(3) = "D" : iT(5) = "Cuentas de Orden"
-                Case "L" : iT(3) = "A" : iT(5) = "Cuentas de Orden"
-                Case "T" : iT(3) = "D" : iT(5) = "Costos"
-                Case "U" : iT(3) = "A" : iT(5) = "Costos"
+            Select Case sTexto
+                Case "A" : aCampos(3) = "D" : aCampos(5) = "Activo"
+                Case "B" : aCampos(3) = "A" : aCampos(5) = "Activo"
+                Case "C" : aCampos(3) = "D" : aCampos(5) = "Pasivo"
+                Case "D" : aCampos(3) = "A" : aCampos(5) = "Pasivo"
+                Case "E" : aCampos(3) = "D" : aCampos(5) = "Capital"
+                Case "F" : aCampos(3) = "A" : aCampos(5) = "Capital"
+                Case "G" : aCampos(3) = "D" : aCampos(5) = "Gastos"
+                Case "I" : aCampos(3) = "A" : aCampos(5) = "Gastos"
+                Case "H" : aCampos(3) = "D" : aCampos(5) = "Ingresos"
+                Case "J" : aCampos(3) = "A" : aCampos(5) = "Ingresos"
+                Case "K" : aCampos(3) = "D" : aCampos(5) = "Cuentas de Orden"
+                Case "L" : aCampos(3) = "A" : aCampos(5) = "Cuentas de Orden"
+                Case "T" : aCampos(3) = "D" : aCampos(5) = "Costos"
+                Case "U" : aCampos(3) = "A" : aCampos(5) = "Costos"
             End Select
 
 
             ' When no letter code set the type, plain names or three-letter abbreviations in the
             ' type column are tried.
-            If (aRngo(5) > 0 And iT(5) = "") Then
-                sNomTab = oXL.Cells(l2, aRngo(5)).Value
-                If sNomTab Is Nothing Then sNomTab = ""
-                Select Case sNomTab.ToLower
-                    Case "act", "activo" : iT(5) = "Activo"
-                    Case "pas", "pasivo" : iT(5) = "Pasivo"
-                    Case "cap", "capital" : iT(5) = "Capital"
-                    Case "ing", "ingresos" : iT(5) = "Ingresos"
-                    Case "cos", "costos" : iT(5) = "Costos"
-                    Case "gas", "gastos" : iT(5) = "Gastos"
-                    Case "ord", "cuentas de orden" : iT(5) = "Cuentas de Orden"
+            If (aColumnas(5) > 0 And aCampos(5) = "") Then
+                sTexto = oXL.Cells(lRenglon, aColumnas(5)).Value
+                If sTexto Is Nothing Then sTexto = ""
+                Select Case sTexto.ToLower
+                    Case "act", "activo" : aCampos(5) = "Activo"
+                    Case "pas", "pasivo" : aCampos(5) = "Pasivo"
+                    Case "cap", "capital" : aCampos(5) = "Capital"
+                    Case "ing", "ingresos" : aCampos(5) = "Ingresos"
+                    Case "cos", "costos" : aCampos(5) = "Costos"
+                    Case "gas", "gastos" : aCampos(5) = "Gastos"
+                    Case "ord", "cuentas de orden" : aCampos(5) = "Cuentas de Orden"
                 End Select
             End If
 
             ' Para archivos con la penúltima version de los catálogos del SAT, por el cual se cambio el formato
-            iT(6) = "0"
-            If aRngo(6) > 0 Then
-                If Not (oXL.Cells(l2, aRngo(6)).Value Is Nothing) Then
-                    If (IsNumeric(oXL.Cells(l2, aRngo(6)).Value.ToString)) Then
-                        iT(6) = oXL.Cells(l2, aRngo(6)).Value.ToString
+            aCampos(6) = "0"
+            If aColumnas(6) > 0 Then
+                If Not (oXL.Cells(lRenglon, aColumnas(6)).Value Is Nothing) Then
+                    If (IsNumeric(oXL.Cells(lRenglon, aColumnas(6)).Value.ToString)) Then
+                        aCampos(6) = oXL.Cells(lRenglon, aColumnas(6)).Value.ToString
                     End If
                 End If
             End If
 
-            If iT(0) = "" Then
+            If aCampos(0) = "" Then
                 i2 += 1
             Else
                 ' Numbers rejected by CS_AllowChars against sFormato_orig are skipped without
                 ' being counted.
-                If CS_AllowChars(iT(0), sFormato_orig) Then
-                    sFormato = subComparaFormato(iT(0), sFormato, False)
+                If CS_AllowChars(aCampos(0), sFormato_orig) Then
+                    sFormato = subComparaFormato(aCampos(0), sFormato, False)
                     ' Stored as number||name||parent||nature||level||type||SAT, for example
                     ' "1101||Caja||1100||D||2||Activo||0".
-                    sNomTab = Join(iT, "||")
+                    sTexto = Join(aCampos, "||")
 
                     ' Grows by 10 when full. The unused tail is trimmed before returning.
-                    If iU >= UBound(aCuentas) Then
-                        ReDim Preserve aCuentas(iU + 10)
+                    If lCuentas >= UBound(aCuentas) Then
+                        ReDim Preserve aCuentas(lCuentas + 10)
                     End If
-                    aCuentas(iU) = sNomTab
+                    aCuentas(lCuentas) = sTexto
 
-                    iU += 1
+                    lCuentas += 1
                     i2 = 0
                     iF0 += 1
 
-                    If iU < 100 Then
-                        iR = iU
+                    If lCuentas < 100 Then
+                        iR = lCuentas
                     Else
                         iR = 100
                     End If
@@ -353,14 +353,14 @@ Partial Module modXML
                 End If
             End If
 
-            l2 += 1
+            lRenglon += 1
             iR += 1
 
-            If l2 >= 65536 Then i2 = 10
+            If lRenglon >= 65536 Then i2 = 10
         Loop
 
         ' @@@@@@@@@@@@@@@@@@@
-        Call pfw_Proceso(fP, 0.4, "Cerrando Catálogo")
+        Call pfw_Proceso(frmProceso, 0.4, "Cerrando Catálogo")
         frmAP_Menu.ts2.Text = "Cerrando Catálogo"
 
         ' Alerts are off so that closing and quitting do not prompt the user.
@@ -372,15 +372,15 @@ Partial Module modXML
         oXL.DisplayAlerts = True
 
         bAbierto = False
-        If iU = 0 Then
-            sOpc = "No fue posible cargar cuentas del archivo : " & sArchivo
+        If lCuentas = 0 Then
+            sMsgError = "No fue posible cargar cuentas del archivo : " & sArchivo
             GoTo MError
         Else
             ' Trims the array to exactly the accounts loaded.
-            ReDim Preserve aCuentas(iU - 1)
+            ReDim Preserve aCuentas(lCuentas - 1)
             gsTexto = "Progreso||Descargar"
-            fP.Close()
-            Erase iT
+            frmProceso.Close()
+            Erase aCampos
             Return False
         End If
 
@@ -388,16 +388,16 @@ Partial Module modXML
 
 MError:
         If Err.Number <> 0 Then
-            sOpc &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description
+            sMsgError &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         ElseIf gsTexto = "Progreso-Cancelar" Then
-            sOpc = "Cancelación por el Usuario del proceso de importación"
+            sMsgError = "Cancelación por el Usuario del proceso de importación"
         End If
 
-        If sOpc <> "" Then
-            MsgBox(sOpc, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
+        If sMsgError <> "" Then
+            MsgBox(sMsgError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
         End If
 
-        ' Resume clears the error state before cleanup. Excel is quit only if it was started and
+        ' Resume clears the error state before cleanup. Excel is quit only if aCampos was started and
         ' not already closed.
         If Err.Number <> 0 Then Resume SalFun
 SalFun:
@@ -410,7 +410,7 @@ SalFun:
 
         ' Proceso
         gsTexto = "Progreso||Cancelar"
-        fP.Close()
+        frmProceso.Close()
     End Function
 
 End Module
