@@ -18,12 +18,12 @@ Partial Module modXML
 
         Dim hFileCta As Long
         Dim sLinea As String
-        Dim aCte() As String
+        Dim aCampos() As String
         Dim lCuentas As Long
         Dim lLenDatos As Long
         Dim lPosicion As Long
         Dim sMensaje As String
-        Dim lNumCampos As Long
+        Dim lPos As Long
         Dim objProceso As frmUTC_Proceso
         Dim bResultado As Boolean
 
@@ -77,9 +77,9 @@ Partial Module modXML
             ' The account code is the first 33 characters, trimmed and cut at the first space.
             sCuenta = Mid(sLinea, 1, 33)
             sCuenta = CS_Trim(sCuenta)
-            lNumCampos = InStr(sCuenta, " ", CompareMethod.Text)
-            If lNumCampos > 1 Then
-                sCuenta = Mid(sCuenta, 1, lNumCampos - 1)
+            lPos = InStr(sCuenta, " ", CompareMethod.Text)
+            If lPos > 1 Then
+                sCuenta = Mid(sCuenta, 1, lPos - 1)
             End If
 
             ' A code must start with a digit (ASCII 48 to 57); otherwise the line is treated as a
@@ -91,8 +91,8 @@ Partial Module modXML
                 If sCuenta <> "" Then
                     ' This becomes the 1-based position just after the code, where the name
                     ' starts. For example, code "1101" found at position 3 gives 3 + 4 = 7.
-                    lNumCampos = InStr(sLinea, sCuenta, CompareMethod.Text)
-                    lNumCampos = lNumCampos + sCuenta.Length
+                    lPos = InStr(sLinea, sCuenta, CompareMethod.Text)
+                    lPos = lPos + sCuenta.Length
                 End If
             End If
 
@@ -102,10 +102,10 @@ Partial Module modXML
             If (sCuenta <> "" AndAlso IsNumeric(sCuenta) = True) And Len(sCuenta) < 5 Then
                 ' Record fields are code, name, empty, nature, level, type and "0", joined with
                 ' "||".
-                ReDim aCte(6)
-                aCte(0) = sCuenta
+                ReDim aCampos(6)
+                aCampos(0) = sCuenta
 
-                sValor = Mid(sLinea, lNumCampos, 104)
+                sValor = Mid(sLinea, lPos, 104)
                 sValor = CS_Trim(sValor)
                 ' The flag is recomputed only for level 1 accounts under the ACTIVO header.
                 ' Elsewhere it keeps the value set by the last header or level 1 account, and
@@ -116,34 +116,34 @@ Partial Module modXML
                               InStr(sCuenta2, "amortizacion", CompareMethod.Text) > 0
                 End If
 
-                aCte(1) = sValor
+                aCampos(1) = sValor
 
                 sValor = Mid(sLinea, 121, 10)
-                aCte(2) = ""
+                aCampos(2) = ""
                 ' Nature is "A" when the flag is set and "D" otherwise.
-                aCte(3) = IIf(bDepreciacion, "A", "D")
+                aCampos(3) = IIf(bDepreciacion, "A", "D")
 
-                aCte(4) = "1"
+                aCampos(4) = "1"
                 ' The type comes from the first digit of the code. A code starting with 0 leaves
                 ' the type empty.
-                Select Case Mid(aCte(0), 1, 1)
-                    Case "1" : aCte(5) = "Activo"
-                    Case "2" : aCte(5) = "Pasivo"
-                    Case "3" : aCte(5) = "Capital"
-                    Case "4" : aCte(5) = "Ingresos"
-                    Case "5" : aCte(5) = "Costos"
-                    Case "6" : aCte(5) = "Gastos"
-                    Case "7" : aCte(5) = "Cuentas de Orden"
-                    Case "8" : aCte(5) = "Cuentas de Orden"
-                    Case "9" : aCte(5) = "Cuentas de Orden"
+                Select Case Mid(aCampos(0), 1, 1)
+                    Case "1" : aCampos(5) = "Activo"
+                    Case "2" : aCampos(5) = "Pasivo"
+                    Case "3" : aCampos(5) = "Capital"
+                    Case "4" : aCampos(5) = "Ingresos"
+                    Case "5" : aCampos(5) = "Costos"
+                    Case "6" : aCampos(5) = "Gastos"
+                    Case "7" : aCampos(5) = "Cuentas de Orden"
+                    Case "8" : aCampos(5) = "Cuentas de Orden"
+                    Case "9" : aCampos(5) = "Cuentas de Orden"
                 End Select
-                aCte(6) = "0"
+                aCampos(6) = "0"
 
                 ' sFormato starts empty and is refined with every accepted code.
-                sFormato = subComparaFormato(aCte(0), sFormato, False)
+                sFormato = subComparaFormato(aCampos(0), sFormato, False)
 
 
-                sLinea = Join(aCte, "||")
+                sLinea = Join(aCampos, "||")
                 ' The array starts with 101 slots and grows by 10 when full. The unused tail is
                 ' trimmed after the loop.
                 If lCuentas >= UBound(aCuentas) Then
@@ -153,34 +153,34 @@ Partial Module modXML
                 lCuentas = lCuentas + 1
 
             ElseIf sCuenta <> "" AndAlso IsNumeric(sCuenta) = True Then
-                ReDim aCte(6)
-                aCte(0) = sCuenta
+                ReDim aCampos(6)
+                aCampos(0) = sCuenta
 
-                sValor = Mid(sLinea, lNumCampos, 70)
-                aCte(1) = CS_Trim(sValor)
-                aCte(2) = ""
-                aCte(3) = IIf(bDepreciacion, "A", "D")
-                aCte(4) = "2"
-                Select Case Mid(aCte(0), 1, 1)
-                    Case "1" : aCte(5) = "Activo"
-                    Case "2" : aCte(5) = "Pasivo"
-                    Case "3" : aCte(5) = "Capital"
-                    Case "4" : aCte(5) = "Ingresos"
-                    Case "5" : aCte(5) = "Costos"
-                    Case "6" : aCte(5) = "Gastos"
-                    Case "7" : aCte(5) = "Cuentas de Orden"
-                    Case "8" : aCte(5) = "Cuentas de Orden"
-                    Case "9" : aCte(5) = "Cuentas de Orden"
+                sValor = Mid(sLinea, lPos, 70)
+                aCampos(1) = CS_Trim(sValor)
+                aCampos(2) = ""
+                aCampos(3) = IIf(bDepreciacion, "A", "D")
+                aCampos(4) = "2"
+                Select Case Mid(aCampos(0), 1, 1)
+                    Case "1" : aCampos(5) = "Activo"
+                    Case "2" : aCampos(5) = "Pasivo"
+                    Case "3" : aCampos(5) = "Capital"
+                    Case "4" : aCampos(5) = "Ingresos"
+                    Case "5" : aCampos(5) = "Costos"
+                    Case "6" : aCampos(5) = "Gastos"
+                    Case "7" : aCampos(5) = "Cuentas de Orden"
+                    Case "8" : aCampos(5) = "Cuentas de Orden"
+                    Case "9" : aCampos(5) = "Cuentas de Orden"
                 End Select
-                aCte(6) = "0"
+                aCampos(6) = "0"
 
-                If aCte(0).Length > lLenMax Then lLenMax = aCte(0).Length
+                If aCampos(0).Length > lLenMax Then lLenMax = aCampos(0).Length
 
-                If aCte(0).Length > 0 Then
+                If aCampos(0).Length > 0 Then
 
-                    sFormato = subComparaFormato(aCte(0), sFormato, False)
+                    sFormato = subComparaFormato(aCampos(0), sFormato, False)
 
-                    sLinea = Join(aCte, "||")
+                    sLinea = Join(aCampos, "||")
                     If lCuentas >= UBound(aCuentas) Then
                         ReDim Preserve aCuentas(lCuentas + 10)
                     End If
@@ -219,7 +219,7 @@ Partial Module modXML
 
         gsTexto = "Progreso||Descargar"
         objProceso.Close()
-        aCte = Nothing
+        aCampos = Nothing
         pfrIMP_Softland_TXT_CatCta = False
         Exit Function
 
@@ -255,7 +255,7 @@ salir:
 
         Dim hFileCta As Long
         Dim sLinea As String
-        Dim aCte() As String
+        Dim aCampos() As String
         Dim lCuentas As Long
         Dim lLenDatos As Long
         Dim lPosicion As Long
@@ -300,23 +300,23 @@ salir:
 
             pfw_Proceso(objProceso, 0.05 + 0.38 * (lPosicion / LOF(hFileCta)), "Cargando Cuentas")
 
-            ReDim aCte(6)
+            ReDim aCampos(6)
 
             ' Fixed columns: the code is in characters 1 to 12 and the name runs from 13 to the
             ' end. Type is never set and nature is "??".
-            aCte(0) = Trim(Mid(sLinea, 1, 12))
-            aCte(1) = Trim(Mid(sLinea, 13))
-            aCte(2) = "0"
-            aCte(3) = "??"
-            aCte(4) = "0"
-            aCte(6) = "0"
+            aCampos(0) = Trim(Mid(sLinea, 1, 12))
+            aCampos(1) = Trim(Mid(sLinea, 13))
+            aCampos(2) = "0"
+            aCampos(3) = "??"
+            aCampos(4) = "0"
+            aCampos(6) = "0"
 
             ' Only lines whose code gives a nonzero CS_SoloNumeros become accounts.
-            If CS_SoloNumeros(aCte(0)) <> 0 Then
+            If CS_SoloNumeros(aCampos(0)) <> 0 Then
 
-                sFormato = subComparaFormato(aCte(0), sFormato, False)
+                sFormato = subComparaFormato(aCampos(0), sFormato, False)
 
-                sLinea = Join(aCte, "||")
+                sLinea = Join(aCampos, "||")
 
                 If lCuentas >= UBound(aCuentas) Then
                     ReDim Preserve aCuentas(lCuentas + 10)
@@ -339,7 +339,7 @@ salir:
 
         gsTexto = "Progreso||Descargar"
         objProceso.Close()
-        aCte = Nothing
+        aCampos = Nothing
         pfrIMP_OPr_ContaFacil_CatCta = False
         Exit Function
 
