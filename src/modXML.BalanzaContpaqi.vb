@@ -9,39 +9,39 @@ Partial Module modXML
         pfrIMP_Contpaqi_Excel_Balanza = True
 
         Dim oExcel As New Object
-        Dim sREferencia As String
+        Dim sMsgError As String
         Dim sCadena As String
-        Dim lCruces(6) As Long
+        Dim lColumnas(6) As Long
 
         Dim lRow As Long
         Dim lItem As Long
 
         Dim bCerrado As Boolean
-        Dim bError As Boolean
+        Dim bAbierto As Boolean
 
-        sREferencia = "Error al abrir el archivo seleccionado."
+        sMsgError = "Error al abrir el archivo seleccionado."
         frmAP_Menu.ts2.Text = "Abriendo archivo : " & sArchivo
 
         gsTexto = "PROCESO"
 
-        Dim frmX As New frmUTC_Proceso
-        frmX.Show()
-        frmX.Text = frmAP_Menu.ts1.Text
-        frmX.lbEstado.Text = "Abriendo: " & sArchivo
-        pfw_Proceso(frmX, 0, "Abriendo Archivo seleccionado")
-        frmX.Visible = True
+        Dim frmProceso As New frmUTC_Proceso
+        frmProceso.Show()
+        frmProceso.Text = frmAP_Menu.ts1.Text
+        frmProceso.lbEstado.Text = "Abriendo: " & sArchivo
+        pfw_Proceso(frmProceso, 0, "Abriendo Archivo seleccionado")
+        frmProceso.Visible = True
 
-        ' A cancel at this point happens before Excel is created, so bError is still False and
+        ' A cancel at this point happens before Excel is created, so bAbierto is still False and
         ' there is nothing to quit.
         If gsTexto = "Progreso-Cancelar" Then GoTo Err_Renamed
 
-        sREferencia = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 - 2013 para poder realizar la exportación. Favor de Verificar...."
+        sMsgError = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 - 2013 para poder realizar la exportación. Favor de Verificar...."
         oExcel = CreateObject("Excel.Application")
 
         ' From here on, an Excel instance exists, so the error path must quit it. This is cleared
         ' once Excel has been closed normally.
-        bError = True
-        sREferencia = "Error al abrir el archivo de Excel"
+        bAbierto = True
+        sMsgError = "Error al abrir el archivo de Excel"
 
         With oExcel
             .Workbooks.Open(FileName:=sArchivo, ReadOnly:=True, IgnoreReadOnlyRecommended:=True)
@@ -52,14 +52,14 @@ Partial Module modXML
         ' The load is treated as failed when the active workbook name differs from what
         ' pfwPath_Archivo returns for the path.
         If sCadena <> oExcel.ActiveWorkbook.Name Then
-            sREferencia = "No fue posible cargar el archivo : " & sArchivo
+            sMsgError = "No fue posible cargar el archivo : " & sArchivo
             GoTo Err_Renamed
         End If
 
-        sREferencia = "Error al verificar el archivo de Excel"
+        sMsgError = "Error al verificar el archivo de Excel"
 
-        frmX.lbEstado.Text = "Cargando: " & sArchivo
-        pfw_Proceso(frmX, 0.035, "Verificando Catálogo")
+        frmProceso.lbEstado.Text = "Cargando: " & sArchivo
+        pfw_Proceso(frmProceso, 0.035, "Verificando Catálogo")
 
         lItem = 0
         Dim lCta As Long = 0
@@ -88,8 +88,8 @@ Partial Module modXML
             iItem = 0
             ' This resets all six slots to zero. Slots 0 to 5 hold the columns for account number,
             ' name, opening balance, debit, credit and closing balance.
-            ReDim lCruces(5)
-            Do While lCruces(0) = 0 Or lCruces(1) = 0 Or lCruces(2) = 0 Or lCruces(3) = 0 Or lCruces(4) = 0 Or lCruces(5) = 0
+            ReDim lColumnas(5)
+            Do While lColumnas(0) = 0 Or lColumnas(1) = 0 Or lColumnas(2) = 0 Or lColumnas(3) = 0 Or lColumnas(4) = 0 Or lColumnas(5) = 0
                 For iColumna = 1 To 50
                     sCadena = .Cells(lRow, iColumna).Value
                     If sCadena Is Nothing Then sCadena = ""
@@ -120,40 +120,40 @@ Partial Module modXML
                         sCadena = Replace(sCadena, " ", "", 1, -1, CompareMethod.Text)
                         Select Case sCadena
                             Case "numerocuenta", "numcuenta", "cuenta", "clavecuenta", "clave", "numcta", "cta"
-                                If lCruces(0) = 0 Then
-                                    lCruces(0) = iColumna
+                                If lColumnas(0) = 0 Then
+                                    lColumnas(0) = iColumna
                                     ' iMaxRow keeps the lowest row holding any header, so headers
                                     ' spread over two rows still work. Data starts on the row
                                     ' after it.
                                     If lRow > iMaxRow Then iMaxRow = lRow
                                 End If
                             Case "nombrecuenta", "nomcuenta", "nomcta", "descripcioncuenta", "descta", "desccuenta", "desc", "nombre", "descripcion"
-                                If lCruces(1) = 0 Then
-                                    lCruces(1) = iColumna
+                                If lColumnas(1) = 0 Then
+                                    lColumnas(1) = iColumna
                                     If lRow > iMaxRow Then iMaxRow = lRow
                                 End If
                             Case "inicial", "iniciales"
-                                If lCruces(2) = 0 Then
-                                    lCruces(2) = iColumna
+                                If lColumnas(2) = 0 Then
+                                    lColumnas(2) = iColumna
                                     If lRow > iMaxRow Then iMaxRow = lRow
                                 End If
                             Case "debe", "cargo", "cargos"
-                                If lCruces(3) = 0 Then
-                                    lCruces(3) = iColumna
+                                If lColumnas(3) = 0 Then
+                                    lColumnas(3) = iColumna
                                     If lRow > iMaxRow Then iMaxRow = lRow
                                 End If
                             Case "haber", "abonos", "abono"
-                                If lCruces(4) = 0 Then
-                                    lCruces(4) = iColumna
+                                If lColumnas(4) = 0 Then
+                                    lColumnas(4) = iColumna
                                     If lRow > iMaxRow Then iMaxRow = lRow
                                 End If
                             Case "fin", "final", "actual", "actuales", "finales"
-                                If lCruces(5) = 0 Then
-                                    lCruces(5) = iColumna
+                                If lColumnas(5) = 0 Then
+                                    lColumnas(5) = iColumna
                                     If lRow > iMaxRow Then iMaxRow = lRow
                                 End If
                         End Select
-                        If lCruces(0) > 0 And lCruces(1) > 0 And lCruces(2) > 0 And lCruces(3) > 0 And lCruces(4) > 0 And lCruces(5) > 0 Then Exit For
+                        If lColumnas(0) > 0 And lColumnas(1) > 0 And lColumnas(2) > 0 And lColumnas(3) > 0 And lColumnas(4) > 0 And lColumnas(5) > 0 Then Exit For
                     End If
                 Next iColumna
                 lRow += 1
@@ -162,40 +162,40 @@ Partial Module modXML
             Loop
 
             iItem = 0
-            If lCruces(0) = 0 Or lCruces(1) = 0 Or lCruces(2) = 0 Or lCruces(3) = 0 Or lCruces(4) = 0 Or lCruces(5) = 0 Then
-                sREferencia = "No fue posible encontrar los encabezados del"
-                If lCruces(0) = 0 And lCruces(1) = 0 Then
-                    sREferencia &= " número y nombre de las cuentas"
+            If lColumnas(0) = 0 Or lColumnas(1) = 0 Or lColumnas(2) = 0 Or lColumnas(3) = 0 Or lColumnas(4) = 0 Or lColumnas(5) = 0 Then
+                sMsgError = "No fue posible encontrar los encabezados del"
+                If lColumnas(0) = 0 And lColumnas(1) = 0 Then
+                    sMsgError &= " número y nombre de las cuentas"
                     iItem = 2
-                ElseIf lCruces(0) = 0 Then
-                    sREferencia &= " número de las cuentas"
+                ElseIf lColumnas(0) = 0 Then
+                    sMsgError &= " número de las cuentas"
                     iItem = 1
-                ElseIf lCruces(1) = 0 Then
-                    sREferencia &= " nombre de las cuentas"
+                ElseIf lColumnas(1) = 0 Then
+                    sMsgError &= " nombre de las cuentas"
                     iItem = 1
                 End If
-                If lCruces(2) = 0 Then
-                    If iItem > 0 Then sREferencia &= ","
-                    sREferencia &= " Saldo Inicial"
+                If lColumnas(2) = 0 Then
+                    If iItem > 0 Then sMsgError &= ","
+                    sMsgError &= " Saldo Inicial"
                     iItem += 1
                 End If
-                If lCruces(3) = 0 Then
-                    If iItem > 0 Then sREferencia &= ","
-                    sREferencia &= " Debe"
+                If lColumnas(3) = 0 Then
+                    If iItem > 0 Then sMsgError &= ","
+                    sMsgError &= " Debe"
                     iItem += 1
                 End If
-                If lCruces(4) = 0 Then
-                    If iItem > 0 Then sREferencia &= ","
-                    sREferencia &= " Haber"
+                If lColumnas(4) = 0 Then
+                    If iItem > 0 Then sMsgError &= ","
+                    sMsgError &= " Haber"
                     iItem += 1
                 End If
-                If lCruces(5) = 0 Then
-                    If iItem > 0 Then sREferencia &= ","
-                    sREferencia &= " Saldo Final"
+                If lColumnas(5) = 0 Then
+                    If iItem > 0 Then sMsgError &= ","
+                    sMsgError &= " Saldo Final"
                     iItem += 1
                 End If
 
-                sREferencia &= ", en caso de tener dudas de como deben llamarse los encabezados utilice el ejemplo de como Importar desde Excel."
+                sMsgError &= ", en caso de tener dudas de como deben llamarse los encabezados utilice el ejemplo de como Importar desde Excel."
 
                 GoTo Err_Renamed
             End If
@@ -205,56 +205,56 @@ Partial Module modXML
             lRow = iMaxRow + 1
             ' Preserve keeps the found columns and adds slot 6 (fallback opening column) and slot
             ' 7 (fallback closing column).
-            ReDim Preserve lCruces(7)
+            ReDim Preserve lColumnas(7)
 
             ' The fallback opening column is the one left of the opening column, unless that is
             ' the name column. Otherwise it is the one to the right, unless that is the debit
             ' column. It is dropped if it matches any known column.
-            If lCruces(2) - 1 <> lCruces(1) Then
-                lCruces(6) = lCruces(2) - 1
+            If lColumnas(2) - 1 <> lColumnas(1) Then
+                lColumnas(6) = lColumnas(2) - 1
                 iItem = 0
                 Do
-                    If lCruces(iItem) = lCruces(6) Then
-                        lCruces(6) = 0
+                    If lColumnas(iItem) = lColumnas(6) Then
+                        lColumnas(6) = 0
                         Exit Do
                     End If
                     iItem += 1
                 Loop Until iItem > 5
             Else
-                If lCruces(2) + 1 <> lCruces(3) Then
-                    lCruces(6) = lCruces(2) + 1
+                If lColumnas(2) + 1 <> lColumnas(3) Then
+                    lColumnas(6) = lColumnas(2) + 1
                     iItem = 0
                     Do
-                        If lCruces(iItem) = lCruces(6) Then
-                            lCruces(6) = 0
+                        If lColumnas(iItem) = lColumnas(6) Then
+                            lColumnas(6) = 0
                             Exit Do
                         End If
                         iItem += 1
                     Loop Until iItem > 5
                 Else
-                    lCruces(6) = 0
+                    lColumnas(6) = 0
                 End If
             End If
 
             ' The fallback closing column is the one left of the closing column, unless that is
             ' the credit column. Otherwise it is the one to the right. It is dropped if it matches
             ' any column, including slot 6.
-            If lCruces(5) - 1 <> lCruces(4) Then
-                lCruces(7) = lCruces(5) - 1
+            If lColumnas(5) - 1 <> lColumnas(4) Then
+                lColumnas(7) = lColumnas(5) - 1
                 iItem = 0
                 Do
-                    If lCruces(iItem) = lCruces(7) Then
-                        lCruces(7) = 0
+                    If lColumnas(iItem) = lColumnas(7) Then
+                        lColumnas(7) = 0
                         Exit Do
                     End If
                     iItem += 1
                 Loop Until iItem > 6
             Else
-                lCruces(7) = lCruces(5) + 1
+                lColumnas(7) = lColumnas(5) + 1
                 iItem = 0
                 Do
-                    If lCruces(iItem) = lCruces(7) Then
-                        lCruces(7) = 0
+                    If lColumnas(iItem) = lColumnas(7) Then
+                        lColumnas(7) = 0
                         Exit Do
                     End If
                     iItem += 1
@@ -265,29 +265,29 @@ Partial Module modXML
                 If lCta > 100 Then lCta = 100
                 ' lCta is capped at 100, so progress moves from 0.05 to 0.43. For example, lCta =
                 ' 50 gives 0.24.
-                pfw_Proceso(frmX, 0.05 + (0.38 * (lCta / 100)), "Cargando Cuentas")
+                pfw_Proceso(frmProceso, 0.05 + (0.38 * (lCta / 100)), "Cargando Cuentas")
                 If gsTexto = "Progreso-Cancelar" Then GoTo Err_Renamed
 
                 ' Index 6 is never filled, so each joined line ends with an empty field. For
                 ' example: "1101||Caja||0||10||5||5||".
                 ReDim aEncabezados(6)
-                aEncabezados(0) = .Cells(lRow, lCruces(0)).Value
-                aEncabezados(1) = .Cells(lRow, lCruces(1)).Value
-                aEncabezados(2) = .Cells(lRow, lCruces(2)).Value
+                aEncabezados(0) = .Cells(lRow, lColumnas(0)).Value
+                aEncabezados(1) = .Cells(lRow, lColumnas(1)).Value
+                aEncabezados(2) = .Cells(lRow, lColumnas(2)).Value
                 If aEncabezados(2) Is Nothing Then aEncabezados(2) = ""
                 ' If the opening balance cell is blank, the fallback column is read. If that is
                 ' also blank, the value is "0". The same rule applies to the closing balance.
-                If aEncabezados(2).Trim = "" And lCruces(6) > 0 Then
-                    aEncabezados(2) = .Cells(lRow, lCruces(6)).Value
+                If aEncabezados(2).Trim = "" And lColumnas(6) > 0 Then
+                    aEncabezados(2) = .Cells(lRow, lColumnas(6)).Value
                     If aEncabezados(2) Is Nothing Then aEncabezados(2) = ""
                 End If
                 If aEncabezados(2).Trim = "" Then aEncabezados(2) = "0"
-                aEncabezados(3) = .Cells(lRow, lCruces(3)).Value
-                aEncabezados(4) = .Cells(lRow, lCruces(4)).Value
-                aEncabezados(5) = .Cells(lRow, lCruces(5)).Value
+                aEncabezados(3) = .Cells(lRow, lColumnas(3)).Value
+                aEncabezados(4) = .Cells(lRow, lColumnas(4)).Value
+                aEncabezados(5) = .Cells(lRow, lColumnas(5)).Value
                 If aEncabezados(5) Is Nothing Then aEncabezados(5) = ""
-                If aEncabezados(5).Trim = "" And lCruces(7) > 0 Then
-                    aEncabezados(5) = .Cells(lRow, lCruces(7)).Value
+                If aEncabezados(5).Trim = "" And lColumnas(7) > 0 Then
+                    aEncabezados(5) = .Cells(lRow, lColumnas(7)).Value
                     If aEncabezados(5) Is Nothing Then aEncabezados(5) = ""
                 End If
                 If aEncabezados(5).Trim = "" Then aEncabezados(5) = "0"
@@ -324,7 +324,7 @@ Partial Module modXML
                 End If
             Loop
 
-            pfw_Proceso(frmX, 0.4, "Cerrando Catálogo")
+            pfw_Proceso(frmProceso, 0.4, "Cerrando Catálogo")
 
             ' Alerts are turned off so that closing and quitting Excel do not stop on a save
             ' prompt.
@@ -335,16 +335,16 @@ Partial Module modXML
 
         End With
 
-        bError = False
+        bAbierto = False
 
         ' With no accounts loaded, execution falls into the error block and shows this message,
         ' with no error number attached.
         If lItem = 0 Then
-            sREferencia = "No fue posible cargar cuentas del archivo : " & sArchivo
+            sMsgError = "No fue posible cargar cuentas del archivo : " & sArchivo
         Else
             ReDim Preserve aCuentasBalanza(lItem - 1)
             gsTexto = "Progreso||Descargar"
-            frmX.Close()
+            frmProceso.Close()
             aEncabezados = Nothing
             ' Returning False is the only success exit. Every other path goes through the message
             ' box and returns True.
@@ -354,29 +354,29 @@ Partial Module modXML
 
 Err_Renamed:
 
-        ' If there is no runtime error and no cancel, the last value of sREferencia is shown as it
+        ' If there is no runtime error and no cancel, the last value of sMsgError is shown as it
         ' stands.
         If Err.Number Then
-            sREferencia &= vbNewLine & "Error # " & Err.Number & "; " & Err.Description
+            sMsgError &= vbNewLine & "Error # " & Err.Number & "; " & Err.Description
         ElseIf gsTexto = "Progreso-Cancelar" Then
-            sREferencia = "Cancelación por el Usuario del proceso de importacion"
+            sMsgError = "Cancelación por el Usuario del proceso de importacion"
         End If
 
-        MsgBox(sREferencia, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
+        MsgBox(sMsgError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
 
         bCerrado = False
         GoTo Err_Excel
         Resume
 
 Err_Excel:
-        If bError Then
+        If bAbierto Then
             oExcel.DisplayAlerts = False
             oExcel.Quit()
             oExcel.DisplayAlerts = True
         End If
 
         gsTexto = "Progreso||Cancelar"
-        frmX.Close()
+        frmProceso.Close()
 
     End Function
 
