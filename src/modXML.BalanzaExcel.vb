@@ -10,9 +10,9 @@ Partial Module modXML
 	Public Function pfrIMP_Excel_Balanza(ByVal sArchivo As String, ByRef aCuentasBalanza() As String, ByVal boBuscarCol As Boolean, ByRef fPeriodo As Date) As Boolean
 		On Error GoTo L_ERR
 		Dim sError As String
-		Dim sFact_no_dpr As String
+		Dim sNomArchivo As String
 		Dim oExcel As Object
-		Dim lRows(6) As Long
+		Dim lColumnas(6) As Long
 		Dim boExcel As Boolean  ' Indica si la aplicación de Excel quedó abierta
 
 		pfrIMP_Excel_Balanza = True
@@ -43,10 +43,10 @@ Partial Module modXML
 		sError = "Error al abrir el archivo de Excel"
 		oExcel.Workbooks.Open(FileName:=sArchivo, ReadOnly:=True, IgnoreReadOnlyRecommended:=True)
 
-		sFact_no_dpr = pfwPath_Archivo(sArchivo, True)
+		sNomArchivo = pfwPath_Archivo(sArchivo, True)
 
 		' A different active workbook name means the requested file did not load.
-		If sFact_no_dpr <> oExcel.ActiveWorkbook.Name Then
+		If sNomArchivo <> oExcel.ActiveWorkbook.Name Then
 			sError = "No fue posible cargar el archivo : " & sArchivo
 			GoTo L_Error
 		End If
@@ -82,10 +82,10 @@ Partial Module modXML
 			Dim lFilaUltima As Long
 			Dim lCol As Integer
 			lFilaUltima = lFila
-			ReDim lRows(5)
+			ReDim lColumnas(5)
 			' Scans at most 11 rows and 100 columns for the headers. The loop stops once columns 0
 			' to 4 are found. The closing column is checked afterwards.
-			While (lRows(0) = 0 Or lRows(1) = 0 Or lRows(2) = 0 Or lRows(3) = 0 Or lRows(4) = 0)
+			While (lColumnas(0) = 0 Or lColumnas(1) = 0 Or lColumnas(2) = 0 Or lColumnas(3) = 0 Or lColumnas(4) = 0)
 				For lCol = 1 To 100
 					sCampo = oExcel.Cells(lFila, lCol).Value
 					If sCampo <> "" Then
@@ -107,40 +107,40 @@ Partial Module modXML
 
 						Select Case sCampo
 							Case "numerocuenta", "numcuenta", "cuenta", "clavecuenta", "clave", "numcta", "cta"
-								If lRows(0) = 0 Then
-									lRows(0) = lCol
+								If lColumnas(0) = 0 Then
+									lColumnas(0) = lCol
 									' Data starts below the lowest row where a header was found,
 									' so headers split over two rows still work.
 									If lFila > lFilaUltima Then lFilaUltima = lFila
 								End If
 							Case "nombrecuenta", "nomcuenta", "nomcta", "descripcioncuenta", "descta", "desccuenta", "desc", "nombre", "descripcion"
-								If lRows(1) = 0 Then
-									lRows(1) = lCol
+								If lColumnas(1) = 0 Then
+									lColumnas(1) = lCol
 									If lFila > lFilaUltima Then lFilaUltima = lFila
 								End If
 							Case "inicial", "iniciales"
-								If lRows(2) = 0 Then
-									lRows(2) = lCol
+								If lColumnas(2) = 0 Then
+									lColumnas(2) = lCol
 									If lFila > lFilaUltima Then lFilaUltima = lFila
 								End If
 							Case "debe", "cargo", "cargos"
-								If lRows(3) = 0 Then
-									lRows(3) = lCol
+								If lColumnas(3) = 0 Then
+									lColumnas(3) = lCol
 									If lFila > lFilaUltima Then lFilaUltima = lFila
 								End If
 							Case "haber", "abonos", "abono"
-								If lRows(4) = 0 Then
-									lRows(4) = lCol
+								If lColumnas(4) = 0 Then
+									lColumnas(4) = lCol
 									If lFila > lFilaUltima Then lFilaUltima = lFila
 								End If
 							Case "fin", "final", "actual", "actuales", "finales"
-								If lRows(5) = 0 Then
-									lRows(5) = lCol
+								If lColumnas(5) = 0 Then
+									lColumnas(5) = lCol
 									If lFila > lFilaUltima Then lFilaUltima = lFila
 								End If
 						End Select
 					End If
-					If lRows(0) > 0 And lRows(1) > 0 And lRows(2) > 0 And lRows(3) > 0 And lRows(4) > 0 And lRows(5) > 0 Then
+					If lColumnas(0) > 0 And lColumnas(1) > 0 And lColumnas(2) > 0 And lColumnas(3) > 0 And lColumnas(4) > 0 And lColumnas(5) > 0 Then
 						Exit For
 					End If
 				Next
@@ -151,43 +151,43 @@ Partial Module modXML
 				End If
 			End While
 			X = 0
-			If lRows(0) = 0 Or lRows(1) = 0 Or lRows(2) = 0 Or lRows(3) = 0 Or lRows(4) = 0 Or lRows(5) = 0 Then
+			If lColumnas(0) = 0 Or lColumnas(1) = 0 Or lColumnas(2) = 0 Or lColumnas(3) = 0 Or lColumnas(4) = 0 Or lColumnas(5) = 0 Then
 				sError = "No fue posible encontrar los encabezados del"
-				If lRows(0) = 0 And lRows(1) = 0 Then
+				If lColumnas(0) = 0 And lColumnas(1) = 0 Then
 					sError = sError & " número y nombre de las cuentas"
 					X = 2
 				Else
-					If lRows(0) = 0 Then
+					If lColumnas(0) = 0 Then
 						sError = sError & " número de las cuentas"
 						X = 1
 					End If
-					If lRows(1) = 0 Then
+					If lColumnas(1) = 0 Then
 						sError = sError & " nombre de las cuentas"
 						X = 1
 					End If
 				End If
-				If lRows(2) = 0 Then
+				If lColumnas(2) = 0 Then
 					If X > 0 Then
 						sError = sError & ","
 					End If
 					sError = sError & " Saldo Inicial"
 					X = X + 1
 				End If
-				If lRows(3) = 0 Then
+				If lColumnas(3) = 0 Then
 					If X > 0 Then
 						sError = sError & ","
 					End If
 					sError = sError & " Debe"
 					X = X + 1
 				End If
-				If lRows(4) = 0 Then
+				If lColumnas(4) = 0 Then
 					If X > 0 Then
 						sError = sError & ","
 					End If
 					sError = sError & " Haber"
 					X = X + 1
 				End If
-				If lRows(5) = 0 Then
+				If lColumnas(5) = 0 Then
 					If X > 0 Then
 						sError = sError & ","
 					End If
@@ -203,49 +203,49 @@ Partial Module modXML
 		Else
 			' Without the search, the fixed order is A through F.
 			For X = 0 To 5
-				lRows(X) = X + 1
+				lColumnas(X) = X + 1
 			Next
 		End If
 
-		ReDim Preserve lRows(7)
+		ReDim Preserve lColumnas(7)
 
-		' lRows(6) is a fallback for the opening balance: the adjacent column, left first, if no
+		' lColumnas(6) is a fallback for the opening balance: the adjacent column, left first, if no
 		' other header uses it. Example: name in B and opening in D gives C. 0 means there is no
 		' fallback.
-		If (lRows(2) - 1) <> lRows(1) Then
-			lRows(6) = lRows(2) - 1
+		If (lColumnas(2) - 1) <> lColumnas(1) Then
+			lColumnas(6) = lColumnas(2) - 1
 			For X = 0 To 5
-				If lRows(X) = lRows(6) Then
-					lRows(6) = 0
+				If lColumnas(X) = lColumnas(6) Then
+					lColumnas(6) = 0
 					Exit For
 				End If
 			Next
-		ElseIf (lRows(2) + 1) <> lRows(3) Then
-			lRows(6) = lRows(2) + 1
+		ElseIf (lColumnas(2) + 1) <> lColumnas(3) Then
+			lColumnas(6) = lColumnas(2) + 1
 			For X = 0 To 5
-				If lRows(X) = lRows(6) Then
-					lRows(6) = 0
+				If lColumnas(X) = lColumnas(6) Then
+					lColumnas(6) = 0
 					Exit For
 				End If
 			Next
 		Else
-			lRows(6) = 0
+			lColumnas(6) = 0
 		End If
-		' lRows(7) does the same for the closing balance. Its check also includes lRows(6), so the
+		' lColumnas(7) does the same for the closing balance. Its check also includes lColumnas(6), so the
 		' two fallbacks never share a column.
-		If (lRows(5) - 1) <> lRows(4) Then
-			lRows(7) = lRows(5) - 1
+		If (lColumnas(5) - 1) <> lColumnas(4) Then
+			lColumnas(7) = lColumnas(5) - 1
 			For X = 0 To 6
-				If lRows(X) = lRows(7) Then
-					lRows(7) = 0
+				If lColumnas(X) = lColumnas(7) Then
+					lColumnas(7) = 0
 					Exit For
 				End If
 			Next
 		Else
-			lRows(7) = lRows(5) + 1
+			lColumnas(7) = lColumnas(5) + 1
 			For X = 0 To 6
-				If lRows(X) = lRows(7) Then
-					lRows(7) = 0
+				If lColumnas(X) = lColumnas(7) Then
+					lColumnas(7) = 0
 					Exit For
 				End If
 			Next
@@ -267,16 +267,16 @@ Partial Module modXML
 			End If
 
 			ReDim aCampo(6)
-			aCampo(0) = oExcel.Cells(lFila, lRows(0)).Value
-			aCampo(1) = oExcel.Cells(lFila, lRows(1)).Value
-			aCampo(2) = oExcel.Cells(lFila, lRows(2)).Value
+			aCampo(0) = oExcel.Cells(lFila, lColumnas(0)).Value
+			aCampo(1) = oExcel.Cells(lFila, lColumnas(1)).Value
+			aCampo(2) = oExcel.Cells(lFila, lColumnas(2)).Value
 			' An empty cell returns Nothing, so Trim would fail without this. An empty balance is
 			' stored as "0".
 			If aCampo(2) Is Nothing Then
 				aCampo(2) = ""
 			End If
-			If aCampo(2).Trim = "" And lRows(6) > 0 Then
-				aCampo(2) = oExcel.Cells(lFila, lRows(6)).Value
+			If aCampo(2).Trim = "" And lColumnas(6) > 0 Then
+				aCampo(2) = oExcel.Cells(lFila, lColumnas(6)).Value
 				If aCampo(2) Is Nothing Then
 					aCampo(2) = ""
 				End If
@@ -284,14 +284,14 @@ Partial Module modXML
 			If aCampo(2).Trim = "" Then
 				aCampo(2) = "0"
 			End If
-			aCampo(3) = oExcel.Cells(lFila, lRows(3)).Value
-			aCampo(4) = oExcel.Cells(lFila, lRows(4)).Value
-			aCampo(5) = oExcel.Cells(lFila, lRows(5)).Value
+			aCampo(3) = oExcel.Cells(lFila, lColumnas(3)).Value
+			aCampo(4) = oExcel.Cells(lFila, lColumnas(4)).Value
+			aCampo(5) = oExcel.Cells(lFila, lColumnas(5)).Value
 			If aCampo(5) Is Nothing Then
 				aCampo(5) = ""
 			End If
-			If aCampo(5).Trim = "" And lRows(7) > 0 Then
-				aCampo(5) = oExcel.Cells(lFila, lRows(7)).Value
+			If aCampo(5).Trim = "" And lColumnas(7) > 0 Then
+				aCampo(5) = oExcel.Cells(lFila, lColumnas(7)).Value
 				If aCampo(5) Is Nothing Then
 					aCampo(5) = ""
 				End If
