@@ -17,7 +17,7 @@ Partial Module modXML
         '12345678901234567890123456789012345678901234567890123456789012345678901234567890
         '         1         2         3         4         5         6         7         8
 
-        Dim hError As Boolean
+        Dim boExcel As Boolean
         Dim lsError As String
         Dim sTexto As String
 
@@ -58,9 +58,9 @@ Partial Module modXML
 
         lsError = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 - 2013 para poder realizar la exportación. Favor de Verificar...."
         objExcel = CreateObject("Excel.Application")
-        ' The Boolean hError is separate from the label; it tells the code after final that Excel
+        ' The flag boExcel tells the code after final that Excel
         ' is running and must be quit.
-        hError = True
+        boExcel = True
 
         lsError = "Error al abrir el archivo de Excel"
         objExcel.Workbooks.Open(FileName:=sArchivo, ReadOnly:=True, IgnoreReadOnlyRecommended:=True)
@@ -376,7 +376,7 @@ SiguienteCta:
 
         ' Excel has already quit here, so the flag is cleared to keep the code after final from
         ' quitting it again.
-        hError = False
+        boExcel = False
         If q = 0 Then
             lsError = "No fue posible cargar cuentas del archivo : " & sArchivo
             GoTo hError
@@ -405,7 +405,7 @@ hError:
         pfrIMP_PeachTree_Balanza = False
         If Err.Number <> 0 Then Resume final
 final:
-        If hError = True Then
+        If boExcel = True Then
             objExcel.DisplayAlerts = False
             objExcel.Quit()
             objExcel.DisplayAlerts = True
