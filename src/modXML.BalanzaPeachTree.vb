@@ -24,13 +24,13 @@ Partial Module modXML
         Dim objExcel As New Object
         Dim arEncabezados(6) As Long
         Dim i As Integer
-        Dim Archivo As String
+        Dim sNomArchivo As String
         Dim Contador As Integer
-        Dim vgRenglon As Object
+        Dim oCelda As Object
         Dim vgDatos() As String
         Dim Periodo As Date
-        Dim cAux3 As Long
-        Dim cAux2 As Integer
+        Dim lRenglon As Long
+        Dim iColumna As Integer
         Dim ccol As Integer
 
 
@@ -45,12 +45,12 @@ Partial Module modXML
         ' read as a cancel.
         gsTexto = "PROCESO"
 
-        Dim Forma As New frmUTC_Proceso
-        Forma.Show()
-        Forma.Text = frmAP_Menu.ts1.Text
-        Forma.lbEstado.Text = "Abriendo: " & sArchivo
-        Call pfw_Proceso(Forma, 0, "Abriendo Archivo seleccionado")
-        Forma.Visible = True
+        Dim frmProceso As New frmUTC_Proceso
+        frmProceso.Show()
+        frmProceso.Text = frmAP_Menu.ts1.Text
+        frmProceso.lbEstado.Text = "Abriendo: " & sArchivo
+        Call pfw_Proceso(frmProceso, 0, "Abriendo Archivo seleccionado")
+        frmProceso.Visible = True
 
         If gsTexto = "Progreso-Cancelar" Then
             GoTo hError
@@ -65,49 +65,49 @@ Partial Module modXML
         lsError = "Error al abrir el archivo de Excel"
         objExcel.Workbooks.Open(FileName:=sArchivo, ReadOnly:=True, IgnoreReadOnlyRecommended:=True)
 
-        Archivo = pfwPath_Archivo(sArchivo, True)
-        If Archivo <> objExcel.ActiveWorkbook.Name Then
+        sNomArchivo = pfwPath_Archivo(sArchivo, True)
+        If sNomArchivo <> objExcel.ActiveWorkbook.Name Then
             lsError = "No fue posible cargar el archivo : " & sArchivo
             GoTo hError
         End If
 
         lsError = "Error al verificar el archivo de Excel"
-        Forma.lbEstado.Text = "Cargando: " & sArchivo
-        Call pfw_Proceso(Forma, 0.035, "Verificando Catálogo")
+        frmProceso.lbEstado.Text = "Cargando: " & sArchivo
+        Call pfw_Proceso(frmProceso, 0.035, "Verificando Catálogo")
         ' carga del documento a revisar
-        Dim k1 As Long
-        Dim q As Long
-        Dim r As Long
-        Dim Mov As Integer
-        q = 0
-        r = 0
+        Dim lFilaUltima As Long
+        Dim lCuentas As Long
+        Dim lProgreso As Long
+        Dim iVacios As Integer
+        lCuentas = 0
+        lProgreso = 0
 
         ReDim aCuentasBalanza(100)
-        cAux3 = 1
+        lRenglon = 1
 
-        Mov = 0
+        iVacios = 0
         If boBuscarCol = True Then
             Contador = 0
-            k1 = cAux3
+            lFilaUltima = lRenglon
             ReDim arEncabezados(5)
             ' Scans at most 11 rows (Contador > 10) and stops early once number, name, opening,
             ' debit and credit are found.
             Do While arEncabezados(0) = 0 Or arEncabezados(1) = 0 Or arEncabezados(2) = 0 Or arEncabezados(3) = 0 Or arEncabezados(4) = 0
-                vgRenglon = objExcel.Cells(cAux3, 1)
+                oCelda = objExcel.Cells(lRenglon, 1)
                 ' A cell starting with "AL " carries the period date. The row is then skipped so
                 ' it is not also scanned for headers.
-                If Mid(vgRenglon.Value, 1, 3) = "AL " Then
-                    vgRenglon = objExcel.Cells(cAux3, 1)
-                    sTexto = Mid(vgRenglon.Value, 4)
+                If Mid(oCelda.Value, 1, 3) = "AL " Then
+                    oCelda = objExcel.Cells(lRenglon, 1)
+                    sTexto = Mid(oCelda.Value, 4)
                     Periodo = CVFecha(sTexto)
                     If Periodo >= #1/1/2014# Then
                         fPeriodo = Periodo
                     End If
-                    cAux3 = cAux3 + 1
+                    lRenglon = lRenglon + 1
                 End If
-                For cAux2 = 1 To 100
-                    vgRenglon = objExcel.Cells(cAux3, cAux2)
-                    sTexto = vgRenglon.Value
+                For iColumna = 1 To 100
+                    oCelda = objExcel.Cells(lRenglon, iColumna)
+                    sTexto = oCelda.Value
                     If sTexto <> "" Then
                         ' Normalizes the header text. For example, "Núm. de Cuenta" becomes
                         ' "numcuenta" and "Saldo Inicial" becomes "inicial". " de la " must be
@@ -126,47 +126,47 @@ Partial Module modXML
                         sTexto = Replace(sTexto, " ", "", 1, -1, CompareMethod.Text)
                         Select Case sTexto
                             Case "numerocuenta", "numcuenta", "cuenta", "clavecuenta", "clave", "numcta", "cta"
-                                ' Only the first match for each header is kept. k1 keeps the
+                                ' Only the first match for each header is kept. lFilaUltima keeps the
                                 ' lowest header row found, and data starts on the row after it.
                                 If arEncabezados(0) = 0 Then
-                                    arEncabezados(0) = cAux2
-                                    If cAux3 > k1 Then
-                                        k1 = cAux3
+                                    arEncabezados(0) = iColumna
+                                    If lRenglon > lFilaUltima Then
+                                        lFilaUltima = lRenglon
                                     End If
                                 End If
                             Case "nombrecuenta", "nomcuenta", "nomcta", "descripcioncuenta", "descta", "desccuenta", "desc", "nombre", "descripcion"
                                 If arEncabezados(1) = 0 Then
-                                    arEncabezados(1) = cAux2
-                                    If cAux3 > k1 Then
-                                        k1 = cAux3
+                                    arEncabezados(1) = iColumna
+                                    If lRenglon > lFilaUltima Then
+                                        lFilaUltima = lRenglon
                                     End If
                                 End If
                             Case "inicial", "iniciales" ' saldo inicial
                                 If arEncabezados(2) = 0 Then
-                                    arEncabezados(2) = cAux2
-                                    If cAux3 > k1 Then
-                                        k1 = cAux3
+                                    arEncabezados(2) = iColumna
+                                    If lRenglon > lFilaUltima Then
+                                        lFilaUltima = lRenglon
                                     End If
                                 End If
                             Case "debe", "cargo", "cargos"
                                 If arEncabezados(3) = 0 Then
-                                    arEncabezados(3) = cAux2
-                                    If cAux3 > k1 Then
-                                        k1 = cAux3
+                                    arEncabezados(3) = iColumna
+                                    If lRenglon > lFilaUltima Then
+                                        lFilaUltima = lRenglon
                                     End If
                                 End If
                             Case "haber", "abonos", "abono"
                                 If arEncabezados(4) = 0 Then
-                                    arEncabezados(4) = cAux2
-                                    If cAux3 > k1 Then
-                                        k1 = cAux3
+                                    arEncabezados(4) = iColumna
+                                    If lRenglon > lFilaUltima Then
+                                        lFilaUltima = lRenglon
                                     End If
                                 End If
                             Case "fin", "final", "actual", "actuales", "finales"
                                 If arEncabezados(5) = 0 Then
-                                    arEncabezados(5) = cAux2
-                                    If cAux3 > k1 Then
-                                        k1 = cAux3
+                                    arEncabezados(5) = iColumna
+                                    If lRenglon > lFilaUltima Then
+                                        lFilaUltima = lRenglon
                                     End If
                                 End If
                         End Select
@@ -174,7 +174,7 @@ Partial Module modXML
                     End If
                 Next
                 Contador = Contador + 1
-                cAux3 = cAux3 + 1
+                lRenglon = lRenglon + 1
                 If Contador > 10 Then Exit Do
             Loop
 
@@ -208,9 +208,9 @@ Partial Module modXML
                 lsError = lsError & ", en caso de tener dudas de como deben llamarse los encabezados utilice el ejemplo de como Importar desde Excel."
                 GoTo hError
             Else
-                Mov = 0
+                iVacios = 0
                 ' Data begins on the row after the last header row.
-                cAux3 = k1 + 1
+                lRenglon = lFilaUltima + 1
             End If
         Else
             For ccol = 0 To 5
@@ -267,23 +267,23 @@ Partial Module modXML
 
         ' Ends after 10 rows in a row with an empty account number. Any row with a number resets
         ' the count.
-        Do While Mov < 10
-            ' r is capped at 100, so progress runs from 0.05 to 0.43. For example, r = 50 gives
+        Do While iVacios < 10
+            ' lProgreso is capped at 100, so progress runs from 0.05 to 0.43. For example, lProgreso = 50 gives
             ' 0.05 + 0.19 = 0.24.
-            If r > 100 Then r = 100
-            Call pfw_Proceso(Forma, 0.05 + (0.38 * (r / 100)), "Cargando Cuentas")
+            If lProgreso > 100 Then lProgreso = 100
+            Call pfw_Proceso(frmProceso, 0.05 + (0.38 * (lProgreso / 100)), "Cargando Cuentas")
             If gsTexto = "Progreso-Cancelar" Then GoTo hError
 
             ReDim vgDatos(5)
-            vgRenglon = objExcel.Cells(cAux3, arEncabezados(0))
-            vgDatos(0) = vgRenglon.Value
+            oCelda = objExcel.Cells(lRenglon, arEncabezados(0))
+            vgDatos(0) = oCelda.Value
 
-            vgRenglon = objExcel.Cells(cAux3, arEncabezados(1))
-            vgDatos(1) = vgRenglon.Value
+            oCelda = objExcel.Cells(lRenglon, arEncabezados(1))
+            vgDatos(1) = oCelda.Value
 
             If arEncabezados(2) > 0 Then
-                vgRenglon = objExcel.Cells(cAux3, arEncabezados(2))
-                vgDatos(2) = vgRenglon.Value
+                oCelda = objExcel.Cells(lRenglon, arEncabezados(2))
+                vgDatos(2) = oCelda.Value
             Else
                 vgDatos(2) = "0"
             End If
@@ -292,29 +292,29 @@ Partial Module modXML
             ' tried, and the value defaults to "0".
             If vgDatos(2) Is Nothing Then vgDatos(2) = ""
             If vgDatos(2).Trim = "" And arEncabezados(6) > 0 Then
-                vgRenglon = objExcel.Cells(cAux3, arEncabezados(6))
-                vgDatos(2) = vgRenglon.Value
+                oCelda = objExcel.Cells(lRenglon, arEncabezados(6))
+                vgDatos(2) = oCelda.Value
                 If vgDatos(2) Is Nothing Then vgDatos(2) = ""
             End If
             If vgDatos(2).Trim = "" Then vgDatos(2) = "0"
 
-            vgRenglon = objExcel.Cells(cAux3, arEncabezados(3))
-            vgDatos(3) = vgRenglon.Value
+            oCelda = objExcel.Cells(lRenglon, arEncabezados(3))
+            vgDatos(3) = oCelda.Value
 
-            vgRenglon = objExcel.Cells(cAux3, arEncabezados(4))
-            vgDatos(4) = vgRenglon.Value
+            oCelda = objExcel.Cells(lRenglon, arEncabezados(4))
+            vgDatos(4) = oCelda.Value
 
             If arEncabezados(5) > 0 Then
-                vgRenglon = objExcel.Cells(cAux3, arEncabezados(5))
-                vgDatos(5) = vgRenglon.Value
+                oCelda = objExcel.Cells(lRenglon, arEncabezados(5))
+                vgDatos(5) = oCelda.Value
             Else
                 vgDatos(5) = "0"
             End If
 
             If vgDatos(5) Is Nothing Then vgDatos(5) = ""
             If vgDatos(5).Trim = "" And arEncabezados(7) > 0 Then
-                vgRenglon = objExcel.Cells(cAux3, arEncabezados(7))
-                vgDatos(5) = vgRenglon.Value
+                oCelda = objExcel.Cells(lRenglon, arEncabezados(7))
+                vgDatos(5) = oCelda.Value
                 If vgDatos(5) Is Nothing Then vgDatos(5) = ""
             End If
             If vgDatos(5).Trim = "" Then vgDatos(5) = "0"
@@ -334,39 +334,39 @@ Partial Module modXML
             End If
 
             If vgDatos(0) = "" Then
-                Mov = Mov + 1
+                iVacios = iVacios + 1
                 GoTo SiguienteCta
             Else
                 ' Rows whose number CS_Numero gives as 0 are skipped but do not count toward the
                 ' blank-row limit.
                 If Not (CS_Numero(vgDatos(0)) = 0) Then
                     sTexto = Join(vgDatos, "||")
-                    ' Grows the array 10 slots at a time when full. It is trimmed to q entries
+                    ' Grows the array 10 slots at a time when full. It is trimmed to lCuentas entries
                     ' once reading ends.
-                    If q < UBound(aCuentasBalanza) Then
+                    If lCuentas < UBound(aCuentasBalanza) Then
                     Else
-                        ReDim Preserve aCuentasBalanza(q + 10)
+                        ReDim Preserve aCuentasBalanza(lCuentas + 10)
                     End If
-                    aCuentasBalanza(q) = sTexto
-                    q = q + 1
-                    Mov = 0
-                    If q < 100 Then
-                        r = q
+                    aCuentasBalanza(lCuentas) = sTexto
+                    lCuentas = lCuentas + 1
+                    iVacios = 0
+                    If lCuentas < 100 Then
+                        lProgreso = lCuentas
                     Else
-                        r = 100
+                        lProgreso = 100
                     End If
                 Else
-                    Mov = 0
+                    iVacios = 0
                 End If
             End If
 
 SiguienteCta:
-            cAux3 = cAux3 + 1
-            r = r + 1
-            If cAux3 >= 65536 Then Mov = 10
+            lRenglon = lRenglon + 1
+            lProgreso = lProgreso + 1
+            If lRenglon >= 65536 Then iVacios = 10
         Loop
 
-        Call pfw_Proceso(Forma, 0.4, "Cerrando Catálogo")
+        Call pfw_Proceso(frmProceso, 0.4, "Cerrando Catálogo")
 
         ' Alerts are off so closing the workbook does not prompt the user.
         objExcel.DisplayAlerts = False
@@ -377,16 +377,16 @@ SiguienteCta:
         ' Excel has already quit here, so the flag is cleared to keep the code after final from
         ' quitting it again.
         boExcel = False
-        If q = 0 Then
+        If lCuentas = 0 Then
             lsError = "No fue posible cargar cuentas del archivo : " & sArchivo
             GoTo hError
         Else
-            ReDim Preserve aCuentasBalanza(q - 1)
+            ReDim Preserve aCuentasBalanza(lCuentas - 1)
         End If
 
         gsTexto = "Progreso||Descargar"
 
-        Forma.Close()
+        frmProceso.Close()
         vgDatos = Nothing
 
         pfrIMP_PeachTree_Balanza = False
@@ -412,7 +412,7 @@ final:
         End If
 
         gsTexto = "Progreso||Cancelar"
-        Forma.Close()
+        frmProceso.Close()
         pfrIMP_PeachTree_Balanza = True
 
     End Function
