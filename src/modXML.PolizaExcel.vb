@@ -9,19 +9,19 @@ Partial Module modXML
     ''' returns True after showing a message.
     ''' </summary>
     Public Function pfrIMP_Excel_Poliza(sArchivo As String, ByRef aMovimientos() As String, sFormato As String) As Boolean
-        Dim xlAplicacion As New Object, xlError, sPath As String
-        Dim alArch() As String, hjMovs As Long, lTotReng As Long
+        Dim xlAplicacion As New Object, sMsgError, sPath As String
+        Dim aCampos() As String, lMovs As Long, lTotReng As Long
         Dim iReng As Long, iColumna As Long, iCeldaC As Integer, sTipoMov As String = ""
         Dim dFecPol As Date, lNumPol As Long, sConceptoPol As String = ""
         Dim lColumnas(3) As Long
-        Dim bExcelVersion12 As Boolean = False
+        Dim bAbierto As Boolean = False
         Dim bCargado As Boolean
 
         On Error GoTo OpenErr_Handler
         pfrIMP_Excel_Poliza = True
-        ' xlError is updated before each step so the message names the stage where an error
+        ' sMsgError is updated before each step so the message names the stage where an error
         ' occurred.
-        xlError = "Error al abrir el archivo seleccionado."
+        sMsgError = "Error al abrir el archivo seleccionado."
         frmAP_Menu.ts2.Text = "Abriendo archivo : " & sArchivo
 
         gsTexto = "PROCESO"
@@ -37,24 +37,24 @@ Partial Module modXML
         ' cancel message.
         If gsTexto = "Progreso-Cancelar" Then
         Else
-            xlError = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 - 2013 para poder realizar la exportación. Favor de Verificar...."
+            sMsgError = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 - 2013 para poder realizar la exportación. Favor de Verificar...."
             xlAplicacion = CreateObject("Excel.Application")
 
             ' This flag tells the handler that Excel was started and must be quit.
-            bExcelVersion12 = True
-            xlError = "Error al abrir el archivo de Excel"
+            bAbierto = True
+            sMsgError = "Error al abrir el archivo de Excel"
             xlAplicacion.Workbooks.Open(FileName:=sArchivo, ReadOnly:=True, IgnoreReadOnlyRecommended:=True)
             sPath = pfwPath_Archivo(sArchivo, True)
-            ' A mismatch leaves the load error in xlError and falls through to the handler with no
+            ' A mismatch leaves the load error in sMsgError and falls through to the handler with no
             ' runtime error.
             If sPath <> xlAplicacion.ActiveWorkbook.Name Then
-                xlError = "No fue posible cargar el archivo : " & sArchivo
+                sMsgError = "No fue posible cargar el archivo : " & sArchivo
             Else
-                xlError = "Error al verificar el archivo de Excel"
+                sMsgError = "Error al verificar el archivo de Excel"
                 frmUTCProgreso.lbEstado.Text = "Cargando: " & sArchivo
 
                 pfw_Proceso(frmUTCProgreso, 0.035, "Verificando Pólizas")
-                hjMovs = 0
+                lMovs = 0
                 lTotReng = 0
                 iReng = 1
 
@@ -163,35 +163,35 @@ Partial Module modXML
                                 ' Automation serial, entry concept, account, an empty field, 1 for
                                 ' debit or 2 for credit, amount, reference, movement concept, and
                                 ' index.
-                                ReDim alArch(10)
+                                ReDim aCampos(10)
 
-                                alArch(0) = sTipoMov
-                                alArch(1) = CStr(lNumPol)
-                                alArch(2) = CStr(dFecPol.ToOADate())
-                                alArch(3) = sConceptoPol
+                                aCampos(0) = sTipoMov
+                                aCampos(1) = CStr(lNumPol)
+                                aCampos(2) = CStr(dFecPol.ToOADate())
+                                aCampos(3) = sConceptoPol
 
-                                alArch(4) = xlAplicacion.Cells(iReng, lColumnas(0)).Value
-                                alArch(5) = Nothing
+                                aCampos(4) = xlAplicacion.Cells(iReng, lColumnas(0)).Value
+                                aCampos(5) = Nothing
                                 ' Cargo o Abono
                                 Select Case CStr(xlAplicacion.Cells(iReng, lColumnas(1)).Value)
                                     Case "Cargo", "C", "Debe", "D", "1"
-                                        alArch(6) = "1"
+                                        aCampos(6) = "1"
                                     Case "Abono", "A", "Haber", "H", "2"
-                                        alArch(6) = "2"
+                                        aCampos(6) = "2"
                                     Case Else
                                         ' An unrecognised movement type is recorded as a debit.
-                                        alArch(6) = "1"
+                                        aCampos(6) = "1"
                                 End Select
-                                alArch(7) = xlAplicacion.Cells(iReng, lColumnas(2)).Value
-                                alArch(8) = xlAplicacion.Cells(iReng, lColumnas(3)).Value
-                                alArch(9) = xlAplicacion.Cells(iReng, lColumnas(4)).Value
+                                aCampos(7) = xlAplicacion.Cells(iReng, lColumnas(2)).Value
+                                aCampos(8) = xlAplicacion.Cells(iReng, lColumnas(3)).Value
+                                aCampos(9) = xlAplicacion.Cells(iReng, lColumnas(4)).Value
 
-                                alArch(10) = CStr(hjMovs)
+                                aCampos(10) = CStr(lMovs)
 
-                                If hjMovs >= UBound(aMovimientos) Then ReDim Preserve aMovimientos(hjMovs + 20)
-                                sPath = Join(alArch, "||")
-                                aMovimientos(hjMovs) = sPath
-                                hjMovs = hjMovs + 1
+                                If lMovs >= UBound(aMovimientos) Then ReDim Preserve aMovimientos(lMovs + 20)
+                                sPath = Join(aCampos, "||")
+                                aMovimientos(lMovs) = sPath
+                                lMovs = lMovs + 1
 
                                 lTotReng = lTotReng + 1
                                 ' This is capped so the progress value never goes past 0.43.
@@ -212,17 +212,17 @@ Partial Module modXML
                 xlAplicacion.DisplayAlerts = True
 
                 ' Excel has already quit here, so the handler must not quit it again.
-                bExcelVersion12 = False
-                If hjMovs = 0 Then
-                    xlError = "No fue posible cargar cuentas del archivo : " & sArchivo
+                bAbierto = False
+                If lMovs = 0 Then
+                    sMsgError = "No fue posible cargar cuentas del archivo : " & sArchivo
                 Else
                     ' Trims the unused slots so UBound equals the record count minus one.
-                    ReDim Preserve aMovimientos(-1 + hjMovs)
+                    ReDim Preserve aMovimientos(-1 + lMovs)
 
                     gsTexto = "Progreso||Descargar"
                     frmUTCProgreso.Close()
 
-                    alArch = Nothing
+                    aCampos = Nothing
                     lColumnas = Nothing
                     pfrIMP_Excel_Poliza = False
                     Return pfrIMP_Excel_Poliza
@@ -231,17 +231,17 @@ Partial Module modXML
         End If
 OpenErr_Handler:
         If Err.Number Then
-            xlError = xlError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
+            sMsgError = sMsgError & vbNewLine & "Error # " & CStr(Err.Number) & "; " & Err.Description
         Else
-            If gsTexto = "Progreso-Cancelar" Then xlError = "Cancelación por el Usuario del proceso de importacion"
+            If gsTexto = "Progreso-Cancelar" Then sMsgError = "Cancelación por el Usuario del proceso de importacion"
         End If
 
-        MsgBox(xlError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
+        MsgBox(sMsgError, MsgBoxStyle.Critical, frmAP_Menu.ts1.Text)
 
         bCargado = False
-        If Err.Number Then Resume NoError_handler
-NoError_handler:
-        If bExcelVersion12 = True Then
+        If Err.Number Then Resume Salir
+Salir:
+        If bAbierto = True Then
             xlAplicacion.DisplayAlerts = False
             xlAplicacion.Quit()
             xlAplicacion.DisplayAlerts = True
