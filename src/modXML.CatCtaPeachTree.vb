@@ -9,21 +9,21 @@ Partial Module modXML
     ''' </summary>
     Public Function pfrIMP_PeachTree_CatCta(ByVal sArchivo As String, ByRef aCuentas() As String, ByVal boBuscarCol As Boolean, ByRef sFormato As String) As Boolean
         On Error GoTo MyError
-        Dim boError As Boolean
-        Dim iExcel As New Object
+        Dim boExcel As Boolean
+        Dim oExcel As New Object
         Dim sErrorDesc As String
-        Dim sHoja As String
+        Dim sTexto As String
         ' lCol holds the sheet column for each field: 0 number, 1 name, 2 parent, 3 nature, 4
         ' level, 5 type, 6 tax grouping code. Zero means not found.
         Dim lCol(0 To 6) As Long
         ' Characters passed to CS_AllowChars to decide whether a cell is an account number. Rows
         ' that fail are skipped but do not count as blank.
-        Dim l1 = "-0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ"
+        Dim sCaracteres = "-0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         Dim sCampos() As String
 
         Dim iRowCta As Long, iRowList As Long
         Dim iRowE As Long, iColE As Integer, iLimE As Integer
-        Dim iColBuscar As Long, i As Integer
+        Dim lFilaUltima As Long, i As Integer
 
         pfrIMP_PeachTree_CatCta = True
         sFormato = ""
@@ -44,17 +44,17 @@ Partial Module modXML
              & "para poder realizar la exportación. Favor de Verificar...."
 
         'Inicializamos variables de Excel
-        iExcel = CreateObject("Excel.Application")
+        oExcel = CreateObject("Excel.Application")
         ' From here on MyEnd must quit Excel. This is cleared once Excel is quit normally, so it
         ' is never quit twice.
-        boError = True
+        boExcel = True
 
         sErrorDesc = "Error al abrir el archivo de Excel"
-        iExcel.Workbooks.Open(FileName:=sArchivo, ReadOnly:=True, IgnoreReadOnlyRecommended:=True)
-        sHoja = pfwPath_Archivo(sArchivo, True)
+        oExcel.Workbooks.Open(FileName:=sArchivo, ReadOnly:=True, IgnoreReadOnlyRecommended:=True)
+        sTexto = pfwPath_Archivo(sArchivo, True)
         ' If the active workbook's name differs from what pfwPath_Archivo returns for the path,
         ' the file is treated as not loaded.
-        If sHoja <> iExcel.ActiveWorkbook.Name Then
+        If sTexto <> oExcel.ActiveWorkbook.Name Then
             sErrorDesc = "No fue posible cargar el archivo : " & sArchivo
             GoTo MyError
         End If
@@ -72,7 +72,7 @@ Partial Module modXML
         If boBuscarCol = True Then
             iLimE = 0
             iRowE = 1
-            iColBuscar = 0
+            lFilaUltima = 0
             ' Reset all columns to zero before searching.
             ReDim lCol(6)
             'cargo el nombre la columna
@@ -81,43 +81,43 @@ Partial Module modXML
                 Do
                     ' Scans columns 1 to 50 of each row. Within each field, the first column that
                     ' matches wins.
-                    sHoja = iExcel.Cells(iRowE, iColE).Value
-                    If sHoja <> "" Then
+                    sTexto = oExcel.Cells(iRowE, iColE).Value
+                    If sTexto <> "" Then
                         'Era facil.... quitando acentos..... las minusculas...... y campos obvios de comparar
-                        sHoja = CS_QuitarAcentos(sHoja)
-                        sHoja = sHoja.ToLower
-                        sHoja = Replace(sHoja, ".", "", 1, -1, CompareMethod.Text)
-                        sHoja = Replace(sHoja, ",", "", 1, -1, CompareMethod.Text)
-                        sHoja = Replace(sHoja, "/", "", 1, -1, CompareMethod.Text)
-                        sHoja = Replace(sHoja, " de ", " ", 1, -1, CompareMethod.Text)
-                        sHoja = Replace(sHoja, " del ", " ", 1, -1, CompareMethod.Text)
-                        sHoja = Replace(sHoja, " de ", "", 1, -1, CompareMethod.Text)
-                        sHoja = Replace(sHoja, " la ", "", 1, -1, CompareMethod.Text)
-                        sHoja = Replace(sHoja, " el ", "", 1, -1, CompareMethod.Text)
+                        sTexto = CS_QuitarAcentos(sTexto)
+                        sTexto = sTexto.ToLower
+                        sTexto = Replace(sTexto, ".", "", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, ",", "", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, "/", "", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, " de ", " ", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, " del ", " ", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, " de ", "", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, " la ", "", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, " el ", "", 1, -1, CompareMethod.Text)
                         ' Example: "Nombre de la Cuenta" becomes "nombre de la cuenta", then
                         ' "nombre la cuenta", then "nombrecuenta".
-                        sHoja = Replace(sHoja, "  ", "", 1, -1, CompareMethod.Text)
-                        sHoja = Replace(sHoja, " ", "", 1, -1, CompareMethod.Text)
-                        sHoja = Replace(sHoja, " ", "", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, "  ", "", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, " ", "", 1, -1, CompareMethod.Text)
+                        sTexto = Replace(sTexto, " ", "", 1, -1, CompareMethod.Text)
 
-                        Select Case sHoja
+                        Select Case sTexto
                             Case "numerocuenta", "numcuenta", "cuenta", "clavecuenta", "clave", "numcta", "cta", "codigo"
                                 If lCol(0) = 0 Then
                                     lCol(0) = iColE
-                                    ' iColBuscar keeps the deepest row where any header was found.
+                                    ' lFilaUltima keeps the deepest row where any header was found.
                                     ' Data starts on the row after it.
-                                    If iRowE > iColBuscar Then iColBuscar = iRowE
+                                    If iRowE > lFilaUltima Then lFilaUltima = iRowE
                                 End If
                             Case "nombrecuenta", "nomcuenta", "nomcta", "descripcioncuenta", "descta", "desccuenta", "desc", "nombre", "descripcion", "descrpcioncuenta"
                                 If lCol(1) = 0 Then
                                     lCol(1) = iColE
-                                    If iRowE > iColBuscar Then iColBuscar = iRowE
+                                    If iRowE > lFilaUltima Then lFilaUltima = iRowE
                                 End If
 
                             Case "subcuentade", "subcuenta", "cuentamayor", "ctamayor", "cuentamayorpertenece", "ctasup"
                                 If lCol(2) = 0 Then
                                     lCol(2) = iColE
-                                    If iRowE > iColBuscar Then iColBuscar = iRowE
+                                    If iRowE > lFilaUltima Then lFilaUltima = iRowE
                                 End If
 
                             ' Plain "tipo" means nature (column 3). The account type only matches
@@ -125,25 +125,25 @@ Partial Module modXML
                             Case "naturaleza", "acredoradeudora", "acreedoradeudora", "tipo"
                                 If lCol(3) = 0 Then
                                     lCol(3) = iColE
-                                    If iRowE > iColBuscar Then iColBuscar = iRowE
+                                    If iRowE > lFilaUltima Then lFilaUltima = iRowE
                                 End If
 
                             Case "nivel", "nivelcuenta", "nivelcta"
                                 If lCol(4) = 0 Then
                                     lCol(4) = iColE
-                                    If iRowE > iColBuscar Then iColBuscar = iRowE
+                                    If iRowE > lFilaUltima Then lFilaUltima = iRowE
                                 End If
 
                             Case "tipocuenta", "tipocta", "clasificacioncuenta"
                                 If lCol(5) = 0 Then
                                     lCol(5) = iColE
-                                    If iRowE > iColBuscar Then iColBuscar = iRowE
+                                    If iRowE > lFilaUltima Then lFilaUltima = iRowE
                                 End If
 
                             Case "digitoagrupadorsat", "digitoagrupador", "digitosat", "agrupadorsat", "sat", "codgoagrupadorsat", "codgoagrupador", "codgosat"
                                 If lCol(6) = 0 Then
                                     lCol(6) = iColE
-                                    If iRowE > iColBuscar Then iColBuscar = iRowE
+                                    If iRowE > lFilaUltima Then lFilaUltima = iRowE
                                 End If
 
                         End Select
@@ -154,7 +154,7 @@ Partial Module modXML
                 iRowE += 1
                 ' One extra row past the deepest header is read, so headers split over two rows
                 ' are still found. At most about 11 rows are searched.
-                If lCol(0) > 0 And lCol(1) > 0 And lCol(3) > 0 And lCol(4) > 0 And iRowE > (iColBuscar + 1) Then Exit Do
+                If lCol(0) > 0 And lCol(1) > 0 And lCol(3) > 0 And lCol(4) > 0 And iRowE > (lFilaUltima + 1) Then Exit Do
                 iLimE += 1
                 If iLimE > 10 Then Exit Do
             Loop
@@ -203,7 +203,7 @@ Partial Module modXML
                 GoTo MyError
             End If
             iColE = 0
-            iRowE = iColBuscar + 1
+            iRowE = lFilaUltima + 1
         Else
             ' Fixed layout: fields 0 to 5 are in columns 1 to 6 starting at row 1. lCol(6) stays
             ' 0, so the tax code is always "0".
@@ -223,18 +223,18 @@ Partial Module modXML
             If gsTexto = "Progreso-Cancelar" Then GoTo MyError
 
             ReDim sCampos(6)
-            sCampos(0) = iExcel.Cells(iRowE, lCol(0)).Value
-            sCampos(1) = iExcel.Cells(iRowE, lCol(1)).Value
+            sCampos(0) = oExcel.Cells(iRowE, lCol(0)).Value
+            sCampos(1) = oExcel.Cells(iRowE, lCol(1)).Value
             If lCol(2) > 0 Then
-                sCampos(2) = iExcel.Cells(iRowE, lCol(2)).Value
+                sCampos(2) = oExcel.Cells(iRowE, lCol(2)).Value
             Else
                 sCampos(2) = ""
             End If
-            sCampos(3) = iExcel.Cells(iRowE, lCol(3)).Value
-            sCampos(4) = iExcel.Cells(iRowE, lCol(4)).Value
+            sCampos(3) = oExcel.Cells(iRowE, lCol(3)).Value
+            sCampos(4) = oExcel.Cells(iRowE, lCol(4)).Value
             If lCol(5) > 0 Then
                 ' Exact text match. A value not listed leaves field 5 unset.
-                Select Case CStr(iExcel.Cells(iRowE, lCol(5)).Value)
+                Select Case CStr(oExcel.Cells(iRowE, lCol(5)).Value)
                     Case "Act", "Activo", "EFECTIVO", "CUENTAS POR COBRAR", "ACTIVO CIRCULANTE", "INVENTARIO", "ACTIVOS FIJOS", "CARGOS DIFERIDOS", "DEPRECIACION DE ACTIVOS FIJOS"
                         sCampos(5) = "Activo"
                     Case "Pas", "Pasivo", "PASIVOS EXIGIBLES", "CUENTAS POR PAGAR"
@@ -254,23 +254,23 @@ Partial Module modXML
             ' Defaults to "0" when there is no column or the cell is not numeric.
             sCampos(6) = "0"
             If lCol(6) > 0 Then
-                If IsNumeric(CStr(iExcel.Cells(iRowE, lCol(6)).Value)) Then
-                    sCampos(6) = iExcel.Cells(iRowE, lCol(6)).Value.ToString
+                If IsNumeric(CStr(oExcel.Cells(iRowE, lCol(6)).Value)) Then
+                    sCampos(6) = oExcel.Cells(iRowE, lCol(6)).Value.ToString
                 End If
             End If
 
             If sCampos(0) = "" Then
                 iColE += 1
-            ElseIf CS_AllowChars(sCampos(0), l1) = True Then
+            ElseIf CS_AllowChars(sCampos(0), sCaracteres) = True Then
                 ' sFormato accumulates across all account numbers, starting from "".
                 sFormato = subComparaFormato(sCampos(0), sFormato, False)
                 ' Row format: number||name||parent||nature||level||type||code.
-                sHoja = Join(sCampos, "||")
+                sTexto = Join(sCampos, "||")
                 ' Grows by 10 when full. It is trimmed to the exact count after the loop.
                 If iRowCta >= UBound(aCuentas) Then
                     ReDim Preserve aCuentas(iRowCta + 10)
                 End If
-                aCuentas(iRowCta) = sHoja
+                aCuentas(iRowCta) = sTexto
                 iRowCta += 1
                 iColE = 0
                 If iRowCta >= 100 Then
@@ -289,11 +289,11 @@ Partial Module modXML
         pfw_Proceso(FormProceso, 0.4, "Cerrando Catálogo")
 
         ' Stops Excel prompting while the workbook is closed.
-        iExcel.DisplayAlerts = False
-        iExcel.Workbooks.Close()
-        iExcel.Quit()
-        iExcel.DisplayAlerts = True
-        boError = False
+        oExcel.DisplayAlerts = False
+        oExcel.Workbooks.Close()
+        oExcel.Quit()
+        oExcel.DisplayAlerts = True
+        boExcel = False
 
         If iRowCta = 0 Then
             sErrorDesc = "No fue posible cargar cuentas del archivo : " & sArchivo
@@ -319,10 +319,10 @@ MyError:
         ' Clears the error state before cleanup.
         If Err.Number <> 0 Then Resume MyEnd
 MyEnd:
-        If boError = True Then
-            iExcel.DisplayAlerts = False
-            iExcel.Quit()
-            iExcel.DisplayAlerts = True
+        If boExcel = True Then
+            oExcel.DisplayAlerts = False
+            oExcel.Quit()
+            oExcel.DisplayAlerts = True
         End If
         gsTexto = "Progreso||Cancelar"
 
