@@ -6,13 +6,13 @@ Partial Module modXML
     ''' account number.
     ''' </summary>
     Function pfrIMP_Excel_CatCta(sArchivo As String, ByRef aCuentas As String(), boBuscarCol As Boolean, ByRef sFormato As String) As Boolean
-        ' sMsg_Error is set before each step, so the message shown at L112 names the step that
+        ' sMsg_Error is set before each step, so the message shown at ErrorHandler names the step that
         ' raised the error.
-        On Error GoTo L112
+        On Error GoTo ErrorHandler
         '// Inicia el codigo para importar las cuentas
         Dim sMsg, sPth As String
         Dim lCol(6) As Long
-        Dim CiaObj As Object = New Object
+        Dim oExcel As Object = New Object
         Dim lCta, lReng As Long
         Dim iReng As Integer
         Dim datos() As String
@@ -44,7 +44,7 @@ Partial Module modXML
         ' Excel starts and before each row is read.
         If gsTexto <> "Progreso-Cancelar" Then
             sMsg_Error = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 - 2013 para poder realizar la exportación. Favor de Verificar...."
-            CiaObj = CreateObject("Excel.Application")
+            oExcel = CreateObject("Excel.Application")
 
             '// Proceso general para realizar el registro
             bDeshacer = True
@@ -53,9 +53,9 @@ Partial Module modXML
             sMsg_Error = "Error al abrir el archivo de Excel"
             ' The workbook is opened read-only. The active workbook name is then compared with the
             ' value pfwPath_Archivo returns for the path, to confirm the file actually loaded.
-            CiaObj.Workbooks.Open(FileName:=sArchivo, [ReadOnly]:=True, IgnoreReadOnlyRecommended:=True)
+            oExcel.Workbooks.Open(FileName:=sArchivo, [ReadOnly]:=True, IgnoreReadOnlyRecommended:=True)
             sPth = pfwPath_Archivo(sArchivo, True)
-            If sPth <> CiaObj.ActiveWorkbook.Name Then
+            If sPth <> oExcel.ActiveWorkbook.Name Then
                 sMsg_Error = "No fue posible cargar el archivo : " & sArchivo
                 GoTo L111
             End If
@@ -89,7 +89,7 @@ Partial Module modXML
 
                     iReng = 1
                     Do
-                        sBase_Aux = CiaObj.Cells(lReng, iReng).Value
+                        sBase_Aux = oExcel.Cells(lReng, iReng).Value
                         If sBase_Aux <> "" Then
                             ' Headers are compared after removing accents, case, punctuation, " de
                             ' ", " la " and spaces. For example, "Número de Cuenta" becomes
@@ -238,7 +238,7 @@ Partial Module modXML
                         contador += 1
                     End If
                     sMsg_Error &= ", en caso de tener dudas de como deben llamarse los encabezados utilice el ejemplo de como Importar desde Excel."
-                    GoTo L112
+                    GoTo ErrorHandler
                 End If
 
                 '//-------------------------------------------------------------------------------------
@@ -268,28 +268,28 @@ Partial Module modXML
                 ' gives 0.05 + 0.38 × 0.5 = 0.24.
                 pfw_Proceso(formProgreso, 0.05 + (0.38 * (lError / 100)), "Cargando Cuentas")
 
-                If gsTexto = "Progreso-Cancelar" Then GoTo L112
+                If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
                 ReDim datos(6)
                 '*
                 '* Antes Eran 8 campos,191202 se Cambio a siete.
                 '*
 
-                datos(0) = CiaObj.Cells(lReng, lCol(0)).Value
-                datos(1) = CiaObj.Cells(lReng, lCol(1)).Value
+                datos(0) = oExcel.Cells(lReng, lCol(0)).Value
+                datos(1) = oExcel.Cells(lReng, lCol(1)).Value
                 If lCol(2) > 0 Then
-                    datos(2) = CiaObj.Cells(lReng, lCol(2)).Value
+                    datos(2) = oExcel.Cells(lReng, lCol(2)).Value
                 Else
                     datos(2) = ""
                 End If
                 If lCol(3) > 0 Then
-                    datos(3) = CiaObj.Cells(lReng, lCol(3)).Value
+                    datos(3) = oExcel.Cells(lReng, lCol(3)).Value
                 Else
                     ' When there is no nature column, the default is "A", changed to "D" when the
                     ' type text contains "DEUDORA".
                     datos(3) = "A"
                     If lCol(5) > 0 Then
-                        Dim sValue As String = CiaObj.Cells(lReng, lCol(5)).Value
+                        Dim sValue As String = oExcel.Cells(lReng, lCol(5)).Value
                         If sValue IsNot Nothing Then
                             If InStr(sValue.ToUpper(), "DEUDORA", CompareMethod.Text) > 0 Then
                                 datos(3) = "D"
@@ -298,10 +298,10 @@ Partial Module modXML
                     End If
                 End If
 
-                datos(4) = CiaObj.Cells(lReng, lCol(4)).Value
+                datos(4) = oExcel.Cells(lReng, lCol(4)).Value
                 datos(5) = ""
                 If lCol(5) > 0 Then
-                    Dim sValue As String = CiaObj.Cells(lReng, lCol(5)).Value
+                    Dim sValue As String = oExcel.Cells(lReng, lCol(5)).Value
                     If sValue Is Nothing Then
                         sValue = ""
                     Else
@@ -354,7 +354,7 @@ Partial Module modXML
                 ' The second pass runs only when the uppercase codes gave no type. It accepts
                 ' plain type names or their three-letter abbreviations in any case.
                 If lCol(5) > 0 And datos(5) = "" Then
-                    Dim sValue As String = CiaObj.Cells(lReng, lCol(5)).Value
+                    Dim sValue As String = oExcel.Cells(lReng, lCol(5)).Value
                     If sValue Is Nothing Then
                         sValue = ""
                     End If
@@ -379,9 +379,9 @@ Partial Module modXML
                 ' The SAT code defaults to "0" and keeps the cell value only when it is numeric.
                 datos(6) = "0"
                 If lCol(6) > 0 Then
-                    If CiaObj.Cells(lReng, lCol(6)).Value IsNot Nothing Then
-                        If IsNumeric(CiaObj.Cells(lReng, lCol(6)).Value.ToString) Then
-                            datos(6) = CiaObj.Cells(lReng, lCol(6)).Value.ToString
+                    If oExcel.Cells(lReng, lCol(6)).Value IsNot Nothing Then
+                        If IsNumeric(oExcel.Cells(lReng, lCol(6)).Value.ToString) Then
+                            datos(6) = oExcel.Cells(lReng, lCol(6)).Value.ToString
                         End If
                     End If
                 End If
@@ -464,12 +464,12 @@ Partial Module modXML
             '// Cierra el archivo sin guardar
             pfw_Proceso(formProgreso, 0.4, "Cerrando Catálogo")
             ' Alerts are turned off so closing the workbook without saving shows no prompt.
-            CiaObj.DisplayAlerts = False
-            CiaObj.Workbooks.Close()
-            CiaObj.Quit()
-            CiaObj.DisplayAlerts = True
+            oExcel.DisplayAlerts = False
+            oExcel.Workbooks.Close()
+            oExcel.Quit()
+            oExcel.DisplayAlerts = True
             ' bDeshacer stays True from Excel's start until this point, so every failure path
-            ' before here quits Excel at L114.
+            ' before here quits Excel at Salir.
             bDeshacer = False
 
 
@@ -499,7 +499,7 @@ L111:
 
 ' Reached both by errors and by explicit jumps. With Err.Number 0, the message comes from
 ' sMsg_Error or from cancellation.
-L112:
+ErrorHandler:
         If Err.Number <> 0 Then
             sMsg_Error = sMsg_Error & vbNewLine & "Error # " & Err.Number & "; " & Err.Description
         ElseIf gsTexto = "Progreso-Cancelar" Then
@@ -509,16 +509,16 @@ L112:
         If Err.Number <> 0 Then
             ' Resume clears the error state before cleanup, so the later code runs outside error
             ' handling.
-            Resume L114
+            Resume Salir
         End If
-L114:
+Salir:
 
         '* Concluye el proceso
         If bDeshacer Then
             '* Si hubo altero Deshace todos los registros
-            CiaObj.DisplayAlerts = False
-            CiaObj.Quit()
-            CiaObj.DisplayAlerts = True
+            oExcel.DisplayAlerts = False
+            oExcel.Quit()
+            oExcel.DisplayAlerts = True
         End If
         gsTexto = "Progreso||Cancelar"
 
