@@ -22,31 +22,31 @@ Partial Module modXML
         Dim sConcepto As String = ""
 
         Dim aTemp() As String
-        Dim aTMP() As String
-        Dim lTemp As Long
-        Dim l As Long
+        Dim aCampos() As String
+        Dim lMovs As Long
+        Dim lLeidos As Long
 
         frmAP_Menu.ts2.Text = "Abriendo archivo : " & sArchivo
         gsTexto = "PROCESO"
-        Dim xFrm As New frmUTC_Proceso
-        xFrm.Show()
-        xFrm.Text = frmAP_Menu.ts1.Text
-        xFrm.lbEstado.Text = "Abriendo: " & sArchivo
-        pfw_Proceso(xFrm, 0.0, "Abriendo Archivo seleccionado")
-        xFrm.Visible = True
+        Dim frmProceso As New frmUTC_Proceso
+        frmProceso.Show()
+        frmProceso.Text = frmAP_Menu.ts1.Text
+        frmProceso.lbEstado.Text = "Abriendo: " & sArchivo
+        pfw_Proceso(frmProceso, 0.0, "Abriendo Archivo seleccionado")
+        frmProceso.Visible = True
         ' Cancel is signalled by the progress window setting gsTexto, so it is checked again on
         ' every line read.
         If gsTexto = "Progreso-Cancelar" Then GoTo _Exit
 
         fnArchivoTA = FreeFile()
         FileOpen(fnArchivoTA, sArchivo, OpenMode.Input)
-        xFrm.lbEstado.Text = "Cargando: " & sArchivo
-        pfw_Proceso(xFrm, 0.035, "Verificando Pólizas")
+        frmProceso.lbEstado.Text = "Cargando: " & sArchivo
+        pfw_Proceso(frmProceso, 0.035, "Verificando Pólizas")
 
-        lTemp = 0
-        l = 0
+        lMovs = 0
+        lLeidos = 0
         ReDim aMovimientos(100)
-        pfw_Proceso(xFrm, 0.05, "Cargando Movimientos de Pólizas")
+        pfw_Proceso(frmProceso, 0.05, "Cargando Movimientos de Pólizas")
 
         '   Definir el formato
         '       Polizas();Tipo;Poliza;Fecha-yyyymmdd;Concepto
@@ -54,10 +54,10 @@ Partial Module modXML
         Do While Not EOF(fnArchivoTA)
             frmAP_Menu.ts2.Text = "Cargando movimientos."
             sLinea = LineInput(fnArchivoTA)
-            l = l + sLinea.Length
+            lLeidos = lLeidos + sLinea.Length
             ' Progress runs from 0.05 to 0.45 by characters read over file length. For example,
             ' 500 of 1000 bytes gives 0.05 + 0.4 * 0.5 = 0.25.
-            pfw_Proceso(xFrm, 0.05 + (0.4 * (l / LOF(fnArchivoTA))), "Cargando Movimientos de Pólizas")
+            pfw_Proceso(frmProceso, 0.05 + (0.4 * (lLeidos / LOF(fnArchivoTA))), "Cargando Movimientos de Pólizas")
 
             If gsTexto = "Progreso-Cancelar" Then GoTo _Exit
 
@@ -77,49 +77,49 @@ Partial Module modXML
             ElseIf aTemp(0) = "M" Then
                 ' Record layout: type, number, OLE date, concept, account, unused, side, amount,
                 ' reference, concept, position.
-                ReDim aTMP(10)
-                aTMP(0) = sTipoPoliza
-                aTMP(1) = iPoliza
-                aTMP(2) = dPoliza.ToOADate
-                aTMP(3) = sConcepto
-                aTMP(4) = aTemp(1)
-                aTMP(5) = Nothing
+                ReDim aCampos(10)
+                aCampos(0) = sTipoPoliza
+                aCampos(1) = iPoliza
+                aCampos(2) = dPoliza.ToOADate
+                aCampos(3) = sConcepto
+                aCampos(4) = aTemp(1)
+                aCampos(5) = Nothing
                 Select Case aTemp(2)
                     ' "C" maps to "1" and "A" maps to "2". Any other value is treated as "1".
-                    Case "C" : aTMP(6) = "1"
-                    Case "A" : aTMP(6) = "2"
-                    Case Else : aTMP(6) = "1"
+                    Case "C" : aCampos(6) = "1"
+                    Case "A" : aCampos(6) = "2"
+                    Case Else : aCampos(6) = "1"
                 End Select
-                aTMP(7) = aTemp(3)
-                aTMP(8) = aTemp(4)
-                aTMP(9) = aTemp(5)
-                aTMP(10) = lTemp
+                aCampos(7) = aTemp(3)
+                aCampos(8) = aTemp(4)
+                aCampos(9) = aTemp(5)
+                aCampos(10) = lMovs
 
                 ' The array starts with 101 slots and grows by 20 when it is full. It is trimmed
                 ' to the exact count after the loop.
-                If lTemp >= UBound(aMovimientos) Then
-                    ReDim Preserve aMovimientos(lTemp + 20)
+                If lMovs >= UBound(aMovimientos) Then
+                    ReDim Preserve aMovimientos(lMovs + 20)
                 End If
-                sLinea = Join(aTMP, "||")
-                aMovimientos(lTemp) = sLinea
-                lTemp += 1
+                sLinea = Join(aCampos, "||")
+                aMovimientos(lMovs) = sLinea
+                lMovs += 1
             End If
         Loop
-        pfw_Proceso(xFrm, 0.48, "Cerrando Pólizas")
+        pfw_Proceso(frmProceso, 0.48, "Cerrando Pólizas")
 
         FileClose(CInt(fnArchivoTA))
         fnArchivoTA = 0
 
         ' A file without movement lines counts as a failure, so the caller never gets an empty
         ' array.
-        If lTemp = 0 Then
+        If lMovs = 0 Then
             sError = "No fue posible cargar movimientos del archivo : " & sArchivo
             GoTo _Exit
         End If
-        ReDim Preserve aMovimientos(lTemp - 1)
+        ReDim Preserve aMovimientos(lMovs - 1)
         gsTexto = "Progreso||Descargar"
-        xFrm.Close()
-        aTMP = Nothing
+        frmProceso.Close()
+        aCampos = Nothing
         pfrIMP_TXT_Poliza = False
         Exit Function
 _Exit:
@@ -137,7 +137,7 @@ _Exit:
 Salir:
         If fnArchivoTA > 0 Then FileClose(CInt(fnArchivoTA))
         gsTexto = "Progreso||Cancelar"
-        xFrm.Close()
+        frmProceso.Close()
     End Function
     Public Function pfrIMP_OPr_ContaFacil_Poliza(sArchivo As String, ByRef aMovimientos() As String) As Boolean 'Al 0
         '   Importar Polizas de OPr-ContaFacil desde Disco
@@ -152,25 +152,25 @@ Salir:
         Dim sConcepto As String
 
         Dim aTemp() As String
-        Dim lTemp As Long
+        Dim lLeidos As Long
         Dim j As Long
         Dim k As Integer
         Dim l As Long
 
         frmAP_Menu.ts2.Text = "Abriendo archivo : " & sArchivo
         gsTexto = "PROCESO"
-        Dim xFrm As New frmUTC_Proceso
-        xFrm.Show()
-        xFrm.Text = frmAP_Menu.ts1.Text
-        xFrm.lbEstado.Text = "Abriendo: " & sArchivo
-        pfw_Proceso(xFrm, 0.0, "Abriendo Archivo seleccionado")
-        xFrm.Visible = True
+        Dim frmProceso As New frmUTC_Proceso
+        frmProceso.Show()
+        frmProceso.Text = frmAP_Menu.ts1.Text
+        frmProceso.lbEstado.Text = "Abriendo: " & sArchivo
+        pfw_Proceso(frmProceso, 0.0, "Abriendo Archivo seleccionado")
+        frmProceso.Visible = True
         If gsTexto = "Progreso-Cancelar" Then GoTo _Exit
 
         fnArchivoTA = FreeFile()
         FileOpen(fnArchivoTA, sArchivo, OpenMode.Input)
-        xFrm.lbEstado.Text = "Cargando: " & sArchivo
-        pfw_Proceso(xFrm, 0.035, "Verificando Pólizas")
+        frmProceso.lbEstado.Text = "Cargando: " & sArchivo
+        pfw_Proceso(frmProceso, 0.035, "Verificando Pólizas")
 
         sLinea = LineInput(fnArchivoTA)
         ' The first line must be a voucher header. Only columns 1 to 13, trimmed, are compared
@@ -200,14 +200,14 @@ Salir:
         k = 0
         l = 0
 
-        lTemp = 0
+        lLeidos = 0
         ReDim aMovimientos(100)
-        pfw_Proceso(xFrm, 0.05, "Cargando Movimientos de Pólizas")
+        pfw_Proceso(frmProceso, 0.05, "Cargando Movimientos de Pólizas")
         Do While Not EOF(fnArchivoTA)
             sLinea = LineInput(fnArchivoTA)
-            ' Here lTemp only measures progress, and l counts stored records.
-            lTemp = lTemp + sLinea.Length
-            pfw_Proceso(xFrm, 0.05 + (0.4 * (lTemp / LOF(fnArchivoTA))), "Cargando Movimientos de Pólizas")
+            ' Here lLeidos only measures progress, and l counts stored records.
+            lLeidos = lLeidos + sLinea.Length
+            pfw_Proceso(frmProceso, 0.05 + (0.4 * (lLeidos / LOF(fnArchivoTA))), "Cargando Movimientos de Pólizas")
 
             frmAP_Menu.ts2.Text = "Cargando movimientos."
             If gsTexto = "Progreso-Cancelar" Then GoTo _Exit
@@ -285,7 +285,7 @@ Salir:
                 End If
             End If
         Loop
-        pfw_Proceso(xFrm, 0.48, "Cerrando Pólizas")
+        pfw_Proceso(frmProceso, 0.48, "Cerrando Pólizas")
         FileClose(CInt(fnArchivoTA))
         fnArchivoTA = 0
 
@@ -295,7 +295,7 @@ Salir:
         End If
         ReDim Preserve aMovimientos(l - 1)
         gsTexto = "Progreso||Descargar"
-        xFrm.Close()
+        frmProceso.Close()
         aTemp = Nothing
         pfrIMP_OPr_ContaFacil_Poliza = False
         Exit Function
@@ -312,7 +312,7 @@ _Exit:
 Salir:
         If fnArchivoTA > 0 Then FileClose(CInt(fnArchivoTA))
         gsTexto = "Progreso||Cancelar"
-        xFrm.Close()
+        frmProceso.Close()
     End Function
     Public Function pfrIMP_TXT_Poliza_Ej(sArchivo As String, sSeparador As String) As Boolean 'Al 0
         On Error GoTo _Exit
