@@ -39,7 +39,7 @@ Module modExcel
         frmAP_Menu.ts2.Text = "Abriendo Microsoft Excel"
         Cursor.Current = Cursors.WaitCursor
         Dim sError As String = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 a 2015 para poder realizar la exportación. Favor de Verificar...."
-        Dim sCostumer As String = frmAP_Menu.txEmpresa.Text
+        Dim sEmpresa As String = frmAP_Menu.txEmpresa.Text
         Dim boManejoErrores As Boolean = False
         ' Late-bound Excel instance. If Excel cannot be started, the error handler runs before
         ' boManejoErrores is set, so the cleanup skips oApp.
@@ -84,7 +84,7 @@ Module modExcel
 
         ' ENTITULA EL REPORTE
         frmAP_Menu.ts2.Text = "Exportando títulos"
-        oApp.Cells(1, 1).Value = sCostumer
+        oApp.Cells(1, 1).Value = sEmpresa
         sRngInicio = pfcEX_NombreCelda(1, 1)
         pfcEX_FormateaRangoExcel(oApp, sRngInicio, sRngInicio, 12, 0, 0, True, False, 1, False, 2, False)
         ' Format renders the version with two decimals, using the current culture's separator,
