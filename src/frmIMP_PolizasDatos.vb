@@ -317,14 +317,14 @@ Public Class frmIMP_PolizasDatos
 
     Private Function subCargarDatos() As Boolean
 
-        ' Any bad field in any line jumps to L28, so a single malformed line aborts the whole load
+        ' Any bad field in any line jumps to ErrorHandler, so a single malformed line aborts the whole load
         ' and the form closes.
-        On Error GoTo L28
+        On Error GoTo ErrorHandler
 
         Dim rs As New DataSet
         Dim aPolizas() As String = {}
-        Dim aAdr() As String
-        Dim iFechaPol As DateTime
+        Dim aCampos() As String
+        Dim dtFechaPol As DateTime
 
         ' Keeps CellValueChanged and the other grid handlers idle while the grid is filled and
         ' bound.
@@ -358,14 +358,14 @@ Public Class frmIMP_PolizasDatos
             ' Each line holds at least 14 fields separated by "||". Field 2 is an OLE Automation
             ' date number. The amount in field 7 goes to Debe when field 6 is "1" and to Haber
             ' otherwise, and the other side gets 0. Field 13 equal to 1 preselects the line.
-            aAdr = Split(aPolizas(n), "||", -1, CompareMethod.Text)
-            iFechaPol = DateTime.FromOADate(aAdr(2))
-            aIMP_Movs(n) = New modDef.IMP_Poliza(CInt(aAdr(10)), (aAdr(13) = 1), aAdr(0), CType(aAdr(1), Int64), iFechaPol,
-                                                    CInt(aAdr(11)), aAdr(3), CType(aAdr(12), Int64), aAdr(4), aAdr(5),
-                                                    If(aAdr(6) = "1", aAdr(7), 0), If(aAdr(6) <> "1", aAdr(7), 0), aAdr(8))
+            aCampos = Split(aPolizas(n), "||", -1, CompareMethod.Text)
+            dtFechaPol = DateTime.FromOADate(aCampos(2))
+            aIMP_Movs(n) = New modDef.IMP_Poliza(CInt(aCampos(10)), (aCampos(13) = 1), aCampos(0), CType(aCampos(1), Int64), dtFechaPol,
+                                                    CInt(aCampos(11)), aCampos(3), CType(aCampos(12), Int64), aCampos(4), aCampos(5),
+                                                    If(aCampos(6) = "1", aCampos(7), 0), If(aCampos(6) <> "1", aCampos(7), 0), aCampos(8))
 
             iCantMovs += 1
-            If aAdr(13) = 1 Then
+            If aCampos(13) = 1 Then
                 lMovsImp += 1
             End If
 
@@ -468,7 +468,7 @@ Public Class frmIMP_PolizasDatos
         Return False
 
 ' Returning True makes Load close the form.
-L28:
+ErrorHandler:
         MsgBox("Error al cargar los datos de las empresas" & vbNewLine & "Error # " & Err.Number &
                "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
         Return True
