@@ -3,7 +3,7 @@ Option Explicit On
 
 ''' <summary>
 ''' Importaciones › Pólizas: choose program and format, read the file with its parser
-''' (pfrIMP_*_Poliza, modXML.17-21), check every movement against the open company and show
+''' (pfrIMP_*_Poliza, modXML.Poliza{COI,Contpaqi,ContpaqW,Excel,Texto}), check every movement against the open company and show
 ''' them in frmIMP_PolizasDatos, which saves the chosen ones.
 ''' </summary>
 Public Class frmIMP_Polizas

@@ -4,7 +4,6 @@ Imports System.Web.Services
 Imports Newtonsoft.Json
 
 Partial Module modXML
-    'Partial -> PARTE 17
 #Region "importar balanza de comprobación - Excel"
 
     ''' <summary>
