@@ -790,7 +790,7 @@ Public Class frmBal_XML
             grdXML.Columns(i).ReadOnly = grdXML.Columns(i).Name <> "Exportar"
         Next
         grdXML.Select()
-        txTotCtas.Text = CInt(iCantCtas)
+        txTotCtas.Text = iCantCtas
         Call subVerificarEstado()
         boEnProceso = False
         Return False

@@ -169,7 +169,7 @@ vbError:
     Private Sub dtPeriodo_KeyDown(sender As Object, e As KeyEventArgs) Handles dtPeriodo.KeyDown
         If e.KeyCode <> Keys.Enter Then Exit Sub
         ' Shift + Enter is pressed, go to previous   
-        Dim boAtras As Boolean = CBool(((e.KeyCode And Keys.KeyCode) = Keys.Enter) AndAlso (e.Modifiers = Keys.Shift))
+        Dim boAtras As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Enter) AndAlso (e.Modifiers = Keys.Shift)
         ' Enter moves focus forward and Shift+Enter moves it back. SuppressKeyPress keeps the key
         ' from reaching the control.
         Me.SelectNextControl(CType(Me.ActiveControl, DateTimePicker), Not boAtras, True, True, True)
