@@ -7,7 +7,7 @@ Partial Module modXML
 
     Private Function pfCFD_CreaSello(sArchivo_Certificado As String, sArchivo_Key As String, sClave As String, ByRef sNoCertificado As String, sCadena As String) As String
 
-        On Error GoTo pfCFD_CreaSello
+        On Error GoTo ErrorHandler
 
         '//////////////////////////////////////////////////////////////
         '
@@ -33,7 +33,7 @@ Partial Module modXML
         ' A True result from pfwPath_DirVerif is treated as failure.
         If pfwPath_DirVerif(sRutaCSD) Then
             sMsgErr = "No ha sido posible crear la carpeta para la creación del sello digital"
-            GoTo pfCFD_CreaSello
+            GoTo ErrorHandler
         End If
 
         Dim sNumSerie As String = ""
@@ -47,14 +47,14 @@ Partial Module modXML
             pfCFD_OpenSSL(sOpenSSL)
             If sOpenSSL = "" Then
                 sMsgErr = "No ha sido posible ubicar el servicio OpenSSL es posible que sea necesario instalar la librería faltante"
-                GoTo pfCFD_CreaSello
+                GoTo ErrorHandler
             End If
         End If
 
         ' A True result is treated as failure, with sMsgErr filled by the callee. Otherwise
         ' sNoCertificado names the generated files.
         If modCSD.pfCSD_CreaPEM(sArchivo_Certificado, sArchivo_Key, sClave, sNoCertificado, sRutaCSD, sNumSerie, sCadenaOriginal, sOpenSSL, sMsgErr) Then
-            GoTo pfCFD_CreaSello
+            GoTo ErrorHandler
         Else
             sArchivoSello = sNoCertificado
             sMsgErr = "No fue posible crear el sello digital paso # 1b"
@@ -70,7 +70,7 @@ Partial Module modXML
             'En caso de que no haya sido posible crear el OpenSSL  o se seleccionó no usar OpenSSL
         End If 'pfCFD_CreaSello se habrá creado el certificado y listo para usar en OpenSSL
 
-pfCFD_CreaSello:
+ErrorHandler:
         ' A plain GoTo leaves Err.Number at 0, so only sMsgErr is shown. The error number is
         ' appended only when the jump came from On Error.
         If Err.Number Then
