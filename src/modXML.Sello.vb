@@ -286,9 +286,7 @@ pfrXML_CatCtas_Err:
 
     Function pfrXML_Balanza_100(sRFC As String, sArchivo As String, fPeriodo As Date, aDatos() As String) As Boolean
 
-        ' Labels are local to each procedure, so reusing the catalog's label names here does not
-        ' clash.
-        On Error GoTo pfrXML_CatCtas_Err
+        On Error GoTo pfrXML_Balanza_Err
 
         Dim sMsgErr As String = "Error al crear el archivo XML para la Balanza de comprobación"
 
@@ -348,15 +346,15 @@ pfrXML_CatCtas_Err:
 
         pfrXML_Balanza_100 = False  'Fin Exitoso
 
-pfrXML_CatCtas_Exit:
+pfrXML_Balanza_Exit:
         Exit Function
 
-pfrXML_CatCtas_Err:
+pfrXML_Balanza_Err:
         MsgBox(sMsgErr & vbNewLine & _
                "Error # " & CStr(Err.Number) & "; " & Err.Description, vbCritical, "Balanza de comprobación")
         If writer IsNot Nothing Then writer.Close()
         pfrXML_Balanza_100 = True
-        GoTo pfrXML_CatCtas_Exit
+        GoTo pfrXML_Balanza_Exit
     End Function 'pfrXML_Balanza_100
 
     Function pfrIMP_ContpaqW_CatCta(sArchivo As String, ByRef aCuentas() As String, ByRef sFormato As String) As Boolean
