@@ -415,17 +415,17 @@ Termina:
             Return True
         End If
 
-        Dim oVacio(-1) As String
-        Dim sliga() As String
-        frmIMP_CatCuentas.subCuentas(oVacio)
+        Dim aCuentas(-1) As String
+        Dim aCampos() As String
+        frmIMP_CatCuentas.subCuentas(aCuentas)
 
-        ' oVacio starts empty; if it is still empty after subCuentas, loading ends.
-        If oVacio.Length < 1 Then
+        ' aCuentas starts empty; if it is still empty after subCuentas, loading ends.
+        If aCuentas.Length < 1 Then
             MsgBox("No ha sido posible cargar los datos de las cuentas", MsgBoxStyle.Critical, Me.Text)
             Return True
         End If
 
-        ReDim aIMP_Cuentas(oVacio.Length - 1)
+        ReDim aIMP_Cuentas(aCuentas.Length - 1)
         lCtasImp = 0
 
         Dim adoRows() As DataRow
@@ -435,51 +435,51 @@ Termina:
         Dim iGrupoSAT As Integer ' Por si se agrega alguna clasificacion del SAT que se ponga cuando se importe el archivo
         Dim iNivel As Integer
 
-        For nreg = 0 To oVacio.Length - 1
-            sliga = Split(oVacio(nreg), "||")
-            ' Lines with fewer than 7 fields are padded with Nothing, so sliga(6) never goes out
+        For nreg = 0 To aCuentas.Length - 1
+            aCampos = Split(aCuentas(nreg), "||")
+            ' Lines with fewer than 7 fields are padded with Nothing, so aCampos(6) never goes out
             ' of range. VB string comparison treats Nothing as "". Example: "1100||Caja" leaves
             ' fields 2 to 6 empty.
-            Array.Resize(sliga, 7)
+            Array.Resize(aCampos, 7)
             ' A single line with a non-empty field 6 turns on the grouping-code column for every
             ' account.
-            If Not boCodAgrup And sliga(6) <> "" Then boCodAgrup = True
-            sNumCta = sliga(0)
+            If Not boCodAgrup And aCampos(6) <> "" Then boCodAgrup = True
+            sNumCta = aCampos(0)
             ' The account is matched by number against the existing catalog. The first match
             ' supplies IdCta; no match leaves 0 (new account).
-            adoRows = adoDSet.Tables("Catalogo_Cuentas").Select("NumCta='" & sliga(0) & "'")
+            adoRows = adoDSet.Tables("Catalogo_Cuentas").Select("NumCta='" & aCampos(0) & "'")
             iIdCta = 0
             If adoRows.Count > 0 Then iIdCta = adoRows(0)("IdCta")
 
             ' False only for "D" or "Deudura"; any other text, including empty, gives True.
-            boAfectable = (sliga(3) <> "D" And sliga(3) <> "Deudura")
+            boAfectable = (aCampos(3) <> "D" And aCampos(3) <> "Deudura")
             iGrupoSAT = 0
             ' Numeric values are kept in the range 0 to 100. Example: "150" becomes 100 and "-3"
             ' becomes 0.
-            If sliga(4) <> "" And IsNumeric(sliga(4)) Then
-                iGrupoSAT = CLng(sliga(4))
+            If aCampos(4) <> "" And IsNumeric(aCampos(4)) Then
+                iGrupoSAT = CLng(aCampos(4))
                 If iGrupoSAT < 0 Then iGrupoSAT = 0
                 If iGrupoSAT > 100 Then iGrupoSAT = 100
             End If
 
             ' An empty or non-numeric grouping code becomes "0".
-            If Not IsNothing(sliga(6)) AndAlso sliga(6) <> "" Then
-                If Not IsNumeric(sliga(6)) Then sliga(6) = "0"
+            If Not IsNothing(aCampos(6)) AndAlso aCampos(6) <> "" Then
+                If Not IsNumeric(aCampos(6)) Then aCampos(6) = "0"
             Else
-                sliga(6) = "0"
+                aCampos(6) = "0"
             End If
 
             ' The second argument is True for accounts not yet in the database, so new accounts
             ' start marked for import.
             aIMP_Cuentas(nreg) = New modDef.IMP_CatCtas(iIdCta, _
                                                    iIdCta = 0, _
-                                                   sliga(0), _
-                                                   sliga(1), _
-                                                   sliga(2), _
+                                                   aCampos(0), _
+                                                   aCampos(1), _
+                                                   aCampos(2), _
                                                    boAfectable, _
                                                    iGrupoSAT, _
-                                                   sliga(5), _
-                                                   sliga(6))
+                                                   aCampos(5), _
+                                                   aCampos(6))
             iCantCtas += 1
             If iIdCta = 0 Then lCtasImp += 1
         Next
