@@ -378,7 +378,7 @@ Public Class frmIMP_CatCuentas
     End Sub
 
     Private Function subCtrIni() As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
         boEnProceso = True
 
         cbTipoImp1.Items.Clear()
@@ -420,7 +420,7 @@ Public Class frmIMP_CatCuentas
 
         Return subCtrIni
 
-Err_Renamed:
+ErrorHandler:
         MsgBox("Error al configurar la pantalla : " & Me.Text & vbNewLine &
                "Error # " & Err.Number & "; " & Err.Description,
                MsgBoxStyle.Critical, Me.Text)
@@ -430,7 +430,7 @@ Err_Renamed:
     End Function
 
     Private Sub subCargarFormatos(iTipo2 As Integer)
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         cbTipoImp2.Items.Clear()
         Select Case cbTipoImp1.SelectedIndex
@@ -471,7 +471,7 @@ Err_Renamed:
         Call subVerificarCampos()
         Exit Sub
 
-Err_Renamed:
+ErrorHandler:
         MsgBox("Error la cargar los formatos de importación." & vbNewLine &
                "Error # " & Err.Number & "; " & Err.Description,
                 MsgBoxStyle.Critical, Me.Text)

@@ -5,7 +5,7 @@ Imports ACEcalCore
 Partial Module modXML
 
     Public Function pfrIMP_ContpaqW_Balanza(ByVal sArchivo As String, ByRef aCuentasBalanza() As String, ByRef fPeriodo As Date) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
         ' The result is inverted: True means failure or cancellation, and it becomes False only
         ' after at least one account line is loaded.
         pfrIMP_ContpaqW_Balanza = True
@@ -32,7 +32,7 @@ Partial Module modXML
         Dim iCtas As Long
 
         '-- Si se cancela detiene el ciclo
-        If gsTexto = "Progreso-Cancelar" Then GoTo Err_Renamed
+        If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
         '-- Abrir el archivo seleccionado, obtiene # libre para cargarlo
         nArchivoImportar = FreeFile()
@@ -139,7 +139,7 @@ Partial Module modXML
 
         If iCtas = 0 Then
             sError = "No fue posible cargar cuentas del archivo : " & sArchivo
-            GoTo Err_Renamed
+            GoTo ErrorHandler
         Else
             ' This trims the spare slots so the caller gets exactly iCtas entries.
             ReDim Preserve aCuentasBalanza(iCtas - 1)
@@ -152,7 +152,7 @@ Partial Module modXML
         pfrIMP_ContpaqW_Balanza = False
         Exit Function
 
-Err_Renamed:
+ErrorHandler:
         '-- Si hubo error en alguna linea de balances
         If Err.Number <> 0 Then
             sError &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description

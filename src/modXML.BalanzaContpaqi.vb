@@ -2,7 +2,7 @@ Partial Module modXML
 
 #Region "Importación desde Archivos Externos de Excel"
     Public Function pfrIMP_Contpaqi_Excel_Balanza(ByVal sArchivo As String, ByRef aCuentasBalanza As String(), ByRef fPeriodo As Date) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         ' The result is inverted: True means the import failed or was cancelled, and False means
         ' the accounts were loaded.
@@ -33,7 +33,7 @@ Partial Module modXML
 
         ' A cancel at this point happens before Excel is created, so bAbierto is still False and
         ' there is nothing to quit.
-        If gsTexto = "Progreso-Cancelar" Then GoTo Err_Renamed
+        If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
         sMsgError = "No se puede abrir la Aplicación Microsoft Excel, es necesario contar con la versión 97 - 2013 para poder realizar la exportación. Favor de Verificar...."
         oExcel = CreateObject("Excel.Application")
@@ -53,7 +53,7 @@ Partial Module modXML
         ' pfwPath_Archivo returns for the path.
         If sCadena <> oExcel.ActiveWorkbook.Name Then
             sMsgError = "No fue posible cargar el archivo : " & sArchivo
-            GoTo Err_Renamed
+            GoTo ErrorHandler
         End If
 
         sMsgError = "Error al verificar el archivo de Excel"
@@ -197,7 +197,7 @@ Partial Module modXML
 
                 sMsgError &= ", en caso de tener dudas de como deben llamarse los encabezados utilice el ejemplo de como Importar desde Excel."
 
-                GoTo Err_Renamed
+                GoTo ErrorHandler
             End If
 
             iErrores = 0
@@ -266,7 +266,7 @@ Partial Module modXML
                 ' lCta is capped at 100, so progress moves from 0.05 to 0.43. For example, lCta =
                 ' 50 gives 0.24.
                 pfw_Proceso(frmProceso, 0.05 + (0.38 * (lCta / 100)), "Cargando Cuentas")
-                If gsTexto = "Progreso-Cancelar" Then GoTo Err_Renamed
+                If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
                 ' Index 6 is never filled, so each joined line ends with an empty field. For
                 ' example: "1101||Caja||0||10||5||5||".
@@ -352,7 +352,7 @@ Partial Module modXML
             Exit Function
         End If
 
-Err_Renamed:
+ErrorHandler:
 
         ' If there is no runtime error and no cancel, the last value of sMsgError is shown as it
         ' stands.
