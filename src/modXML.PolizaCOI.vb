@@ -7,7 +7,7 @@ Partial Module modXML
     ''' </summary>
     Public Function pfrIMP_COI_ASCII_Poliza(sArchivo As String, ByRef aMovimientos() As String, sFormato As String) As Boolean
         Dim lArchivo As Long
-        On Error GoTo 1
+        On Error GoTo ErrorHandler
         Dim sError As String, sLinea As String, sTipoPoliza As String, lRecords As Long
         Dim dtFecha As Date, lFolio As Long, sConcepto As String = ""
         Dim lSumas As Long
@@ -29,7 +29,7 @@ Partial Module modXML
         pfw_Proceso(fProceso, 0, "Abriendo Archivo seleccionado")
         fProceso.Visible = True
 
-        If gsTexto = "Progreso-Cancelar" Then GoTo 1
+        If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
 
         lArchivo = FreeFile()
@@ -59,7 +59,7 @@ Partial Module modXML
                 pfw_Proceso(fProceso, 0.05 + 0.4 * ((lSumas + 1) / lRecords), "Cargando Movimientos de Pólizas")
                 ' Cancellation is detected only through gsTexto reading "Progreso-Cancelar", so it
                 ' is polled on every movement line.
-                If gsTexto = "Progreso-Cancelar" Then GoTo 1
+                If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
                 ' Flag "1" marks a header line whose folio, concept and date carry over; flag "3"
                 ' marks a movement that reuses the last header's concept.
@@ -123,7 +123,7 @@ Partial Module modXML
         ' Reaching the handler with no Err set keeps this message instead of a runtime error text.
         If lSumas = 0 Then
             sError = "No fue posible cargar movimientos del archivo : " & sArchivo
-            GoTo 1
+            GoTo ErrorHandler
         End If
 
         If lSumas <> lRecords Then
@@ -140,7 +140,7 @@ Partial Module modXML
         Return False
 
 
-1:
+ErrorHandler:
         ' A runtime error appends its number to the stage message; otherwise a cancel replaces the
         ' message.
         If Err.Number Then
@@ -163,7 +163,7 @@ Partial Module modXML
 
     Public Function pfrIMP_COI_ASCII_Delim_Poliza(sArchivo As String, ByRef aMovimientos() As String, sFormato As String) As Boolean
         Dim lArchivo As Long
-        On Error GoTo 1
+        On Error GoTo ErrorHandler
         Dim sError As String, sLinea As String, sTipoPoliza As String, lRecords As Long
         Dim dtFecha As Date, lFolio As Long, sConcepto As String = ""
         Dim lSumas As Long
@@ -185,7 +185,7 @@ Partial Module modXML
         pfw_Proceso(fProceso, 0, "Abriendo Archivo seleccionado")
         fProceso.Visible = True
 
-        If gsTexto = "Progreso-Cancelar" Then GoTo 1
+        If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
 
         lArchivo = FreeFile()
@@ -213,7 +213,7 @@ Partial Module modXML
             sTipoPoliza = Mid(sLinea, 2, 2)
             If sTipoPoliza = "Dr" Or sTipoPoliza = "Eg" Or sTipoPoliza = "Ig" Then
                 pfw_Proceso(fProceso, 0.05 + 0.4 * ((lSumas + 1) / lRecords), "Cargando Movimientos de Pólizas")
-                If gsTexto = "Progreso-Cancelar" Then GoTo 1
+                If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
                 ' Fields are split on every comma outside quotes, then one leading and one trailing
                 ' quote are stripped from each.
@@ -282,7 +282,7 @@ Partial Module modXML
 
         If lSumas = 0 Then
             sError = "No fue posible cargar movimientos del archivo : " & sArchivo
-            GoTo 1
+            GoTo ErrorHandler
         End If
 
         If lSumas <> lRecords Then
@@ -298,7 +298,7 @@ Partial Module modXML
         Exit Function
 
 
-1:
+ErrorHandler:
         If Err.Number Then
             sError &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         Else
@@ -325,7 +325,7 @@ EndFunction:
     Public Function pfrIMP_COI_5_Poliza(sArchivo As String, ByRef aMovimientos() As String, sFormato As String) As Boolean
         Dim lArchivo As Long
         Dim dtFecha As Date, lFolio As Long
-        On Error GoTo 1
+        On Error GoTo ErrorHandler
         Dim sError As String, sLinea As String, sTipoPoliza As String, lRecords As Long
         Dim sTipo As String = ""
         Dim sConcepto As String = ""
@@ -348,7 +348,7 @@ EndFunction:
         pfw_Proceso(fProceso, 0, "Abriendo Archivo seleccionado")
         fProceso.Visible = True
 
-        If gsTexto = "Progreso-Cancelar" Then GoTo 1
+        If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
 
         lArchivo = FreeFile()
@@ -373,7 +373,7 @@ EndFunction:
             ' Progress and cancellation are checked on every line here, not only on movement
             ' lines.
             pfw_Proceso(fProceso, 0.05 + 0.4 * ((lSumas + 1) / lRecords), "Cargando Movimientos de Pólizas")
-            If gsTexto = "Progreso-Cancelar" Then GoTo 1
+            If gsTexto = "Progreso-Cancelar" Then GoTo ErrorHandler
 
             sTipoPoliza = Trim(Mid(sLinea, 1, 3))
             ' A "Dr", "Eg" or "Ig" line opens a voucher; its type, folio, date and concept apply
@@ -447,7 +447,7 @@ EndFunction:
 
         If lSumas = 0 Then
             sError = "No fue posible cargar movimientos del archivo : " & sArchivo
-            GoTo 1
+            GoTo ErrorHandler
         End If
 
         If lSumas <> lRecords Then
@@ -463,7 +463,7 @@ EndFunction:
         Exit Function
 
 
-1:
+ErrorHandler:
         If Err.Number Then
             sError &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         Else
