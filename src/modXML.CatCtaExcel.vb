@@ -57,7 +57,7 @@ Partial Module modXML
             sPth = pfwPath_Archivo(sArchivo, True)
             If sPth <> oExcel.ActiveWorkbook.Name Then
                 sMsg_Error = "No fue posible cargar el archivo : " & sArchivo
-                GoTo L111
+                GoTo NoCargado
             End If
 
             '*
@@ -476,7 +476,7 @@ Partial Module modXML
             '// Se Pasaron las Cuentas al Arreglo
             If lCta = 0 Then
                 sMsg_Error = "No fue posible cargar cuentas del archivo : " & sArchivo
-                GoTo L111
+                GoTo NoCargado
             End If
 
             ' lCta is at least 1 here, so the trim leaves exactly lCta entries.
@@ -493,7 +493,7 @@ Partial Module modXML
             '* Concluye el proceso
             Exit Function
 
-L111:
+NoCargado:
 
         End If
 
