@@ -877,10 +877,10 @@ Err_Carga:
 
             Dim sPol As Object = grdXML.Rows(iRow).Cells("NumUnIdenPol").Value
             ' Only positive ids load movements; 0 means there is no current entry.
-            If IdPolizaAct > 0 Then subCragarDatos(sPol)
+            If IdPolizaAct > 0 Then subCargarMovimientos(sPol)
         End If
     End Sub
-    Private Function subCragarDatos(ByVal sPoliza As String) As Boolean
+    Private Function subCargarMovimientos(ByVal sPoliza As String) As Boolean
         Dim sCondic As String = "IdPoliza = " & IdPolizaAct
 
         Dim oDa As New OleDb.OleDbDataAdapter
