@@ -309,26 +309,26 @@ Partial Module modACE_Comun
     End Function
 
     ''' <summary>
-    ''' Returns the volume serial number. It returns 0 when GetVolumeInformation fails, since nvse
+    ''' Returns the volume serial number. It returns 0 when GetVolumeInformation fails, since iNumSerie
     ''' starts at 0.
     ''' </summary>
     Public Function pfw_HDD_Num(ByVal sUnidad As String) As Long
         Dim bVersionWXP As Boolean
         Dim iBufferSize As Integer
         Dim sBuffer As System.Text.StringBuilder
-        Dim nvse, mcl, Sfs As Integer
-        Dim nvsns As Integer
-        Dim nvs As System.Text.StringBuilder
+        Dim iNumSerie, iLongMaxNombre, iBanderasSistema As Integer
+        Dim iTamSistemaArchivos As Integer
+        Dim sSistemaArchivos As System.Text.StringBuilder
 
         bVersionWXP = pfw_VersionWXP()
         iBufferSize = IIf(bVersionWXP, 255, 1024)
 
         sBuffer = New System.Text.StringBuilder(iBufferSize)
-        nvsns = iBufferSize
-        nvs = New System.Text.StringBuilder(nvsns)
-        Dim i As Long = GetVolumeInformation(sUnidad, sBuffer, iBufferSize, nvse, mcl, Sfs, nvs, nvsns)
+        iTamSistemaArchivos = iBufferSize
+        sSistemaArchivos = New System.Text.StringBuilder(iTamSistemaArchivos)
+        Dim i As Long = GetVolumeInformation(sUnidad, sBuffer, iBufferSize, iNumSerie, iLongMaxNombre, iBanderasSistema, sSistemaArchivos, iTamSistemaArchivos)
 
-        Return nvse
+        Return iNumSerie
     End Function
 
     ''' <summary>
