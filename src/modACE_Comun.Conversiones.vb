@@ -54,7 +54,7 @@ Function CVFecha(ByVal sFecha As String) As Date
     If Trim(sFecha) = "" Then Return Fix(Now)
     ' A lone "-" is read as the far date 31/12/2099.
     If Trim(sFecha) = "-" Then Return DateSerial(2099, 12, 31)
-    Dim frutaT As String
+    Dim sFechaTxt As String
     Dim tx As String
     Dim n As Long
     Dim nCar As Long
@@ -64,106 +64,106 @@ Function CVFecha(ByVal sFecha As String) As Date
     Dim c As String
     ' Weekday names are removed before the month names are replaced, so that "MARTES" does not
     ' lose "MAR" to the March rule and become "03TES".
-    frutaT = Replace(UCase(sFecha), "LUNES", "")
-    frutaT = Replace(frutaT, "MARTES", "")
-    frutaT = Replace(frutaT, "Miércoles", "")
-    frutaT = Replace(frutaT, "MIÉRCOLES", "")
-    frutaT = Replace(frutaT, "JUEVES", "")
-    frutaT = Replace(frutaT, "VIERNES", "")
-    frutaT = Replace(frutaT, "SÁBADO", "")
-    frutaT = Replace(frutaT, "SABADO", "")
-    frutaT = Replace(frutaT, "DOMINGO", "")
+    sFechaTxt = Replace(UCase(sFecha), "LUNES", "")
+    sFechaTxt = Replace(sFechaTxt, "MARTES", "")
+    sFechaTxt = Replace(sFechaTxt, "Miércoles", "")
+    sFechaTxt = Replace(sFechaTxt, "MIÉRCOLES", "")
+    sFechaTxt = Replace(sFechaTxt, "JUEVES", "")
+    sFechaTxt = Replace(sFechaTxt, "VIERNES", "")
+    sFechaTxt = Replace(sFechaTxt, "SÁBADO", "")
+    sFechaTxt = Replace(sFechaTxt, "SABADO", "")
+    sFechaTxt = Replace(sFechaTxt, "DOMINGO", "")
 
-    frutaT = Replace(frutaT, "MONDAY", "")
-    frutaT = Replace(frutaT, "TUESDAY", "")
-    frutaT = Replace(frutaT, "WEDNESDAY", "")
-    frutaT = Replace(frutaT, "THURSDAY", "")
-    frutaT = Replace(frutaT, "FRIDAY", "")
-    frutaT = Replace(frutaT, "SATURDAY", "")
-    frutaT = Replace(frutaT, "SUNDAY", "")
+    sFechaTxt = Replace(sFechaTxt, "MONDAY", "")
+    sFechaTxt = Replace(sFechaTxt, "TUESDAY", "")
+    sFechaTxt = Replace(sFechaTxt, "WEDNESDAY", "")
+    sFechaTxt = Replace(sFechaTxt, "THURSDAY", "")
+    sFechaTxt = Replace(sFechaTxt, "FRIDAY", "")
+    sFechaTxt = Replace(sFechaTxt, "SATURDAY", "")
+    sFechaTxt = Replace(sFechaTxt, "SUNDAY", "")
 
-    frutaT = Replace(frutaT, ",", "") ' comas la final del dia de la semana
-    frutaT = Replace(frutaT, " DEL ", " ") ' par la fecha larga
-    frutaT = Replace(frutaT, " DE ", " ")
+    sFechaTxt = Replace(sFechaTxt, ",", "") ' comas la final del dia de la semana
+    sFechaTxt = Replace(sFechaTxt, " DEL ", " ") ' par la fecha larga
+    sFechaTxt = Replace(sFechaTxt, " DE ", " ")
 
 
     ' Full month names come before their abbreviations. If "ENE" were replaced first, "ENERO"
     ' would become "01RO". For example, "15 de marzo de 2024" ends up as "15-03-2024".
-    frutaT = Replace(frutaT, "ENERO", "01")
-    frutaT = Replace(frutaT, "JANUARY", "01")
-    frutaT = Replace(frutaT, "ENE", "01")
-    frutaT = Replace(frutaT, "JAN", "01")
-    frutaT = Replace(frutaT, "FEBRERO", "02")
-    frutaT = Replace(frutaT, "FEBRUARY", "02")
-    frutaT = Replace(frutaT, "FEB", "02")
-    frutaT = Replace(frutaT, "MARZO", "03")
-    frutaT = Replace(frutaT, "MARCH", "03")
-    frutaT = Replace(frutaT, "MAR", "03")
-    frutaT = Replace(frutaT, "MZO", "03")
-    frutaT = Replace(frutaT, "ABRIL", "04")
-    frutaT = Replace(frutaT, "APRIL", "04")
-    frutaT = Replace(frutaT, "ABR", "04")
-    frutaT = Replace(frutaT, "APR", "04")
-    frutaT = Replace(frutaT, "MAYO", "05")
-    frutaT = Replace(frutaT, "MAY", "05")
-    frutaT = Replace(frutaT, "JUNIO", "06")
-    frutaT = Replace(frutaT, "JUNE", "06")
-    frutaT = Replace(frutaT, "JUN", "06")
-    frutaT = Replace(frutaT, "JULIO", "07")
-    frutaT = Replace(frutaT, "JULY", "07")
-    frutaT = Replace(frutaT, "JUL", "07")
-    frutaT = Replace(frutaT, "AGOSTO", "08")
-    frutaT = Replace(frutaT, "AUGUST", "08")
-    frutaT = Replace(frutaT, "AGO", "08")
-    frutaT = Replace(frutaT, "AUG", "08")
-    frutaT = Replace(frutaT, "SEPTIEMBRE", "09")
-    frutaT = Replace(frutaT, "SEPTEMBER", "09")
-    frutaT = Replace(frutaT, "SEP", "09")
-    frutaT = Replace(frutaT, "OCTUBRE", "10")
-    frutaT = Replace(frutaT, "OCTOBER", "10")
-    frutaT = Replace(frutaT, "OCT", "10")
-    frutaT = Replace(frutaT, "NOVIEMBRE", "11")
-    frutaT = Replace(frutaT, "NOVEMBER", "11")
-    frutaT = Replace(frutaT, "NOV", "11")
-    frutaT = Replace(frutaT, "DICIEMBRE", "12")
-    frutaT = Replace(frutaT, "DECEMBER", "12")
-    frutaT = Replace(frutaT, "DIC", "12")
-    frutaT = Replace(frutaT, "DEC", "12")
-    frutaT = Replace(Trim(frutaT), "  ", " ")
-    frutaT = Replace(frutaT, "  ", " ")
-    frutaT = Replace(frutaT, " ", "-")
-    frutaT = Replace(frutaT, "/", "-")
-    frutaT = Replace(frutaT, "\", "-")
-    frutaT = Replace(frutaT, "--", "-")
+    sFechaTxt = Replace(sFechaTxt, "ENERO", "01")
+    sFechaTxt = Replace(sFechaTxt, "JANUARY", "01")
+    sFechaTxt = Replace(sFechaTxt, "ENE", "01")
+    sFechaTxt = Replace(sFechaTxt, "JAN", "01")
+    sFechaTxt = Replace(sFechaTxt, "FEBRERO", "02")
+    sFechaTxt = Replace(sFechaTxt, "FEBRUARY", "02")
+    sFechaTxt = Replace(sFechaTxt, "FEB", "02")
+    sFechaTxt = Replace(sFechaTxt, "MARZO", "03")
+    sFechaTxt = Replace(sFechaTxt, "MARCH", "03")
+    sFechaTxt = Replace(sFechaTxt, "MAR", "03")
+    sFechaTxt = Replace(sFechaTxt, "MZO", "03")
+    sFechaTxt = Replace(sFechaTxt, "ABRIL", "04")
+    sFechaTxt = Replace(sFechaTxt, "APRIL", "04")
+    sFechaTxt = Replace(sFechaTxt, "ABR", "04")
+    sFechaTxt = Replace(sFechaTxt, "APR", "04")
+    sFechaTxt = Replace(sFechaTxt, "MAYO", "05")
+    sFechaTxt = Replace(sFechaTxt, "MAY", "05")
+    sFechaTxt = Replace(sFechaTxt, "JUNIO", "06")
+    sFechaTxt = Replace(sFechaTxt, "JUNE", "06")
+    sFechaTxt = Replace(sFechaTxt, "JUN", "06")
+    sFechaTxt = Replace(sFechaTxt, "JULIO", "07")
+    sFechaTxt = Replace(sFechaTxt, "JULY", "07")
+    sFechaTxt = Replace(sFechaTxt, "JUL", "07")
+    sFechaTxt = Replace(sFechaTxt, "AGOSTO", "08")
+    sFechaTxt = Replace(sFechaTxt, "AUGUST", "08")
+    sFechaTxt = Replace(sFechaTxt, "AGO", "08")
+    sFechaTxt = Replace(sFechaTxt, "AUG", "08")
+    sFechaTxt = Replace(sFechaTxt, "SEPTIEMBRE", "09")
+    sFechaTxt = Replace(sFechaTxt, "SEPTEMBER", "09")
+    sFechaTxt = Replace(sFechaTxt, "SEP", "09")
+    sFechaTxt = Replace(sFechaTxt, "OCTUBRE", "10")
+    sFechaTxt = Replace(sFechaTxt, "OCTOBER", "10")
+    sFechaTxt = Replace(sFechaTxt, "OCT", "10")
+    sFechaTxt = Replace(sFechaTxt, "NOVIEMBRE", "11")
+    sFechaTxt = Replace(sFechaTxt, "NOVEMBER", "11")
+    sFechaTxt = Replace(sFechaTxt, "NOV", "11")
+    sFechaTxt = Replace(sFechaTxt, "DICIEMBRE", "12")
+    sFechaTxt = Replace(sFechaTxt, "DECEMBER", "12")
+    sFechaTxt = Replace(sFechaTxt, "DIC", "12")
+    sFechaTxt = Replace(sFechaTxt, "DEC", "12")
+    sFechaTxt = Replace(Trim(sFechaTxt), "  ", " ")
+    sFechaTxt = Replace(sFechaTxt, "  ", " ")
+    sFechaTxt = Replace(sFechaTxt, " ", "-")
+    sFechaTxt = Replace(sFechaTxt, "/", "-")
+    sFechaTxt = Replace(sFechaTxt, "\", "-")
+    sFechaTxt = Replace(sFechaTxt, "--", "-")
     nDia = Now.Day
     nMes = Now.Month
     nAno = Now.Year
     ' The order is always day, then month, then year. With a single separator the year stays the
     ' current one.
-    nCar = InStr(1, frutaT, "-", CompareMethod.Text)
+    nCar = InStr(1, sFechaTxt, "-", CompareMethod.Text)
     If nCar > 0 Then
-        nDia = CLng(Mid(frutaT, 1, nCar - 1))
-        frutaT = Mid(frutaT, nCar + 1)
-        nCar = InStr(1, frutaT, "-", CompareMethod.Text)
+        nDia = CLng(Mid(sFechaTxt, 1, nCar - 1))
+        sFechaTxt = Mid(sFechaTxt, nCar + 1)
+        nCar = InStr(1, sFechaTxt, "-", CompareMethod.Text)
         If nCar > 0 Then
-            nMes = CLng(Mid(frutaT, 1, nCar - 1))
-            frutaT = Mid(frutaT, nCar + 1)
-            If Len(frutaT) > 0 Then nAno = CLng(frutaT)
+            nMes = CLng(Mid(sFechaTxt, 1, nCar - 1))
+            sFechaTxt = Mid(sFechaTxt, nCar + 1)
+            If Len(sFechaTxt) > 0 Then nAno = CLng(sFechaTxt)
         Else
-            nMes = CLng(frutaT)
+            nMes = CLng(sFechaTxt)
         End If
     Else
-        If Len(frutaT) < 3 Then Return Fix(Now)
-        nCar = Len(frutaT)
+        If Len(sFechaTxt) < 3 Then Return Fix(Now)
+        nCar = Len(sFechaTxt)
         Select Case nCar
             ' With no separator, an odd length means a one-digit day. "150324" gives 15/03/2024,
             ' and "5032024" gives 05/03/2024.
             Case 7, 5, 3, 1 : nCar = 1
             Case Else : nCar = 2
         End Select
-        nDia = CLng(Mid(frutaT, 1, nCar))
-        nMes = CLng(Mid(frutaT, nCar + 1, 2))
-        c = Mid(frutaT, nCar + 3)
+        nDia = CLng(Mid(sFechaTxt, 1, nCar))
+        nMes = CLng(Mid(sFechaTxt, nCar + 1, 2))
+        c = Mid(sFechaTxt, nCar + 3)
         ' A year of 1 to 3 digits is counted from 2000.
         If Len(c) > 0 And Len(c) < 4 Then
             nAno = CLng(2000 + CLng(c))
