@@ -448,7 +448,7 @@ ErrVb:
         Dim Subcant As String
         Dim Nombre As String
         Dim Parte As Byte
-        Dim Partitura As String
+        Dim FormatoParte As String
         Dim Moneda As String
         Dim Centavos As String
 
@@ -467,11 +467,11 @@ ErrVb:
             Parte = 1
             Do
                 'copia parte entera
-                Partitura = StrDup(Parte * 3, "0")
+                FormatoParte = StrDup(Parte * 3, "0")
                 ' Each pass takes the Parte-th three-digit group from the right. The amount is
                 ' zero-padded to Parte*3 digits, cut to its rightmost Parte*3, and then cut to the
                 ' first three of those. For 1234567, Parte 2 gives "234" and Parte 3 gives "001".
-                Subcant = Format(CantEnt, Partitura)
+                Subcant = Format(CantEnt, FormatoParte)
                 'extrae los tres dígitos de la derecha
                 Subcant = Right(Subcant, Parte * 3)
                 'extrae los tres digitos de la izquierda
@@ -494,8 +494,8 @@ ErrVb:
                             If InStr(1, CantTxt, "Millones", CompareMethod.Text) = 0 Then CantTxt = Nombre & " Mil Millones " & CantTxt Else CantTxt = Nombre & " Mil " & CantTxt
                         End If
                 End Select
-                Partitura = StrDup(Parte * 3, "0")
-                Subcant = Format(CantEnt, Partitura)
+                FormatoParte = StrDup(Parte * 3, "0")
+                Subcant = Format(CantEnt, FormatoParte)
                 'extrae los tres dígitos de la derecha
                 Subcant = Right(Subcant, Parte * 3)
                 ' Stops once the rightmost Parte*3 digits already equal the whole amount, meaning
