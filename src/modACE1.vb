@@ -5,7 +5,7 @@ Module modACE1
     ''' return False.
     ''' </summary>
     Public Function pfdDB_Compactar(ByVal sArchivoOrigen As String, ByVal sContraseña As String, ByVal sTitulo As String) As Boolean
-        Dim fThis As Object, nCont As Integer, sArchIn As String
+        Dim oFunciones As Object, nCont As Integer, sArchIn As String
         sArchIn = AP_Ubicacion & "ACE1.dll"
         If Not My.Computer.FileSystem.FileExists(sArchIn) Then
             MsgBox("No se puede localizar la librería para compactar la base de datos, será necesario que descargue una nueva actualización del programa", MsgBoxStyle.Critical, "ZenroRel")
@@ -33,7 +33,7 @@ Module modACE1
                 Return True
             Else
                 Try
-                    fThis = New ACE1.Funciones
+                    oFunciones = New ACE1.Funciones
                 Catch E1
                     ' The check matches the Spanish or English message text or the CLASSNOTREG
                     ' name, so it works on either system language.
@@ -44,7 +44,7 @@ Module modACE1
                         ' before the retry.
                         Threading.Thread.Sleep(2000)
                         Try
-                            fThis = New ACE1.Funciones
+                            oFunciones = New ACE1.Funciones
                         Catch E2
                             MsgBox("Error al compactar la base de datos" & vbCrLf & E2.Message, MsgBoxStyle.Critical, "ZenroRel")
                             Return True
@@ -54,8 +54,8 @@ Module modACE1
                         Return True
                     End If
                 End Try
-                ' fThis is Object, so this call is late-bound.
-                If fThis.pfdDB_Compactar(sArchivoOrigen, sArchOut, sContraseña, sTitulo) Then
+                ' oFunciones is Object, so this call is late-bound.
+                If oFunciones.pfdDB_Compactar(sArchivoOrigen, sArchOut, sContraseña, sTitulo) Then
                     Return True
                 Else
                     Return False
