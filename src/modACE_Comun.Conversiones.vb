@@ -166,7 +166,7 @@ Function CVFecha(ByVal sFecha As String) As Date
         c = Mid(sFechaTxt, nCar + 3)
         ' A year of 1 to 3 digits is counted from 2000.
         If Len(c) > 0 And Len(c) < 4 Then
-            nAno = CLng(2000 + CLng(c))
+            nAno = 2000 + CLng(c)
         ElseIf Len(c) >= 4 Then
             nAno = CLng(Mid(c, 1, 4))
         End If
