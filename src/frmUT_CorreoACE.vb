@@ -26,8 +26,6 @@ Public Class frmUT_CorreoACE
 
     Private Sub chkEM_Adjuntar_Click(sender As Object, e As EventArgs) Handles chkEM_Adjuntar.Click
 
-        Dim stNUE = AP_DBu_EMA
-
         chkEM_Adjuntar.Enabled = AP_DBg_EMA <> ""
 
         If AP_DBg_EMA = "" Then
@@ -260,7 +258,7 @@ Public Class frmUT_CorreoACE
         Exit Sub
 ErrPant:
         MsgBox("Error al dar formato a la pantalla." + vbCrLf +
-               "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text) : Dim res = False : End
+               "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text) : End
     End Sub
 
     Private Sub frm_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
