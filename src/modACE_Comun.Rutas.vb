@@ -42,7 +42,7 @@ Partial Module modACE_Comun
 
 
         Catch ex As Exception
-            MsgBox("Error al cargar los datos del combo" & vbCrLf & ex.Message, 16, "LLenado de datos")
+            MsgBox("Error al cargar los datos del combo" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "LLenado de datos")
             Return True         'Verdadero, hay error
         End Try
 
@@ -370,7 +370,7 @@ Partial Module modACE_Comun
 
         Catch ex As Exception
             Dim sError = "Error al enviar el correo electrónico" & vbCrLf & ex.Message.ToString
-            MsgBox(sError, 16, "Envío de correo electrónico")
+            MsgBox(sError, MsgBoxStyle.Critical, "Envío de correo electrónico")
         End Try
 
     End Sub
@@ -485,7 +485,7 @@ Partial Module modACE_Comun
             vArchivos = dlgOpen.FileNames
 
             If Not My.Computer.FileSystem.FileExists(vArchivos(0)) Then
-                MsgBox("El archivo XML no existe" & vbCrLf & "Archivo: " & vArchivos(0), 16, "Formato archivo XML")
+                MsgBox("El archivo XML no existe" & vbCrLf & "Archivo: " & vArchivos(0), MsgBoxStyle.Critical, "Formato archivo XML")
                 Return True
             End If
 
@@ -540,7 +540,7 @@ L1:
             sMensaje = sMensaje & vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         End If
 
-        MsgBox(sMensaje, 16, "Formato archivo XML")
+        MsgBox(sMensaje, MsgBoxStyle.Critical, "Formato archivo XML")
         Return True
 
     End Function
