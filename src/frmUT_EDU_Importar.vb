@@ -79,7 +79,7 @@ Public Class frmUT_EDU_Importar
     End Sub
 
     Private Sub txVerificacion_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txVerificacion.KeyPress
-        If (e.KeyChar = Convert.ToChar(13) Or e.KeyChar = Convert.ToChar(9)) Then
+        If (e.KeyChar = Convert.ToChar(Keys.Enter) Or e.KeyChar = Convert.ToChar(Keys.Tab)) Then
             txVerificacion.PasswordChar = "•"c
         End If
     End Sub

@@ -564,8 +564,8 @@ Partial Module modACE_Comun
 
         Dim sOut As String
         sOut = Replace(sTxt, " ", "")
-        sOut = Replace(sOut, Chr(13), "")
-        sOut = Replace(sOut, Chr(10), "")
+        sOut = Replace(sOut, vbCr, "")
+        sOut = Replace(sOut, vbLf, "")
         Return sOut
     End Function
 

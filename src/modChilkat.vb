@@ -78,7 +78,7 @@ Module modChilkat
                 sCSD_CP_RFC = "Existe correspondencia entre el Certificado y la Clave Privada"
             Else
                 sCSD_CP_RFC = "NO existe correspondencia entre el Certificado y la Clave Privada"
-                sError = "La llave publica no parece pertenecer al CSD actual" & Chr(13) & Chr(10) & _
+                sError = "La llave publica no parece pertenecer al CSD actual" & vbCrLf & _
                          "NO existe correspondencia entre el Certificado y la Clave Privada"
             End If
 
