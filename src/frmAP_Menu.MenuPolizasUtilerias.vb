@@ -308,7 +308,6 @@ Partial Public Class frmAP_Menu
 L1:     If Err.Number <> 0 Then wsMsg = wsMsg & vbNewLine & "Error # " & Err.Number & "; " & Err.Description
         Me.Enabled = True
         MsgBox(wsMsg, MsgBoxStyle.Information, "ZenroRel")
-        Dim wbResult As Boolean = False
         Exit Sub
         Resume
     End Sub

@@ -55,8 +55,6 @@ Function CVFecha(ByVal sFecha As String) As Date
     ' A lone "-" is read as the far date 31/12/2099.
     If Trim(sFecha) = "-" Then Return DateSerial(2099, 12, 31)
     Dim sFechaTxt As String
-    Dim tx As String
-    Dim n As Long
     Dim nCar As Long
     Dim nDia As Long
     Dim nMes As Long
