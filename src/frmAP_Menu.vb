@@ -340,9 +340,9 @@ Partial Public Class frmAP_Menu
                 End If
                 ' Unlike the other entries, this listing is opened as a new instance each time
                 ' instead of through the default instance.
-                Dim frmDes As New frmCFDIs_Listado
-                frmDes.MdiParent = Me
-                frmDes.Show()
+                Dim frmListado As New frmCFDIs_Listado
+                frmListado.MdiParent = Me
+                frmListado.Show()
             End If
         End If
     End Sub
