@@ -586,9 +586,9 @@ Partial Public Class frmCFDI_CargarDatos_Poliza
         If e.KeyCode <> 13 Then Exit Sub
         ' Enter moves to the next control and Shift+Enter to the previous one. Suppressing the key
         ' stops the default beep.
-        Dim bAbajo As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Return AndAlso e.Modifiers = Keys.Shift)
+        Dim bShift As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Return AndAlso e.Modifiers = Keys.Shift)
 
-        Me.SelectNextControl(Me.ActiveControl, Not bAbajo, True, True, True)
+        Me.SelectNextControl(Me.ActiveControl, Not bShift, True, True, True)
 
         e.Handled = True
         e.SuppressKeyPress = True

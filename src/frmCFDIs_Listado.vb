@@ -740,7 +740,7 @@ Errores:
         ' Even type ids (0, 2 … 12) are invoices the company issued and give iCFDI_Dh 0. Odd ids
         ' are received invoices and give 1. The column switches below and the double-click handler
         ' use the same split.
-        Dim osHistorial As New ArrayList, iCFDI_Dh As Integer = If(iCB_TipoDocs = 0 Or iCB_TipoDocs = 2 Or iCB_TipoDocs = 3 Or iCB_TipoDocs = 6 Or iCB_TipoDocs = 8 Or iCB_TipoDocs = 10 Or iCB_TipoDocs = 12, 0, 1)
+        Dim aRFCs_CFDI As New ArrayList, iCFDI_Dh As Integer = If(iCB_TipoDocs = 0 Or iCB_TipoDocs = 2 Or iCB_TipoDocs = 3 Or iCB_TipoDocs = 6 Or iCB_TipoDocs = 8 Or iCB_TipoDocs = 10 Or iCB_TipoDocs = 12, 0, 1)
 
         Dim oTipo As TipoCFDI = TipoCFDI.Todos
         If iCB_TipoDocs = 0 Or iCB_TipoDocs = 1 Then oTipo = oTipo Or TipoCFDI.Ingresos Or TipoCFDI.Egresos
@@ -750,7 +750,7 @@ Errores:
         If iCB_TipoDocs = 8 Or iCB_TipoDocs = 9 Then oTipo = oTipo Or TipoCFDI.Nómina
         If iCB_TipoDocs = 10 Or iCB_TipoDocs = 11 Then oTipo = oTipo Or TipoCFDI.Traslados
 
-        If pfrCFDIs_Datos_RFCs(asRFCs, dtFecIni, dtFecFin, -1, iCFDI_Dh, oTipo, 0, sRFC, osHistorial) Then
+        If pfrCFDIs_Datos_RFCs(asRFCs, dtFecIni, dtFecFin, -1, iCFDI_Dh, oTipo, 0, sRFC, aRFCs_CFDI) Then
             subQuitarActualizar(True)
             boEnProceso = False
             Return True
@@ -763,24 +763,24 @@ Errores:
         If Not asRFCs.Contains(sMostrarRFC) Then sMostrarRFC = asRFCs(0)
         cbMostrarRFC.Text = sMostrarRFC
 
-        Dim sEs As New Text.StringBuilder
+        Dim sbFiltro As New Text.StringBuilder
 
         If sUUID <> "" Then
             ' Single quotes are doubled because the value is pasted into an SQL string literal.
             Dim sUUIDBusq As String = Replace(sUUID, "'", "''")
-            sEs.AppendFormat("CFDIs.FechaCertificacion >= {0} AND CFDIs.FechaCertificacion < {1}", pffFecha_Busq(dtFecIni), pffFecha_Busq(dtFecFin.AddDays(1)))
+            sbFiltro.AppendFormat("CFDIs.FechaCertificacion >= {0} AND CFDIs.FechaCertificacion < {1}", pffFecha_Busq(dtFecIni), pffFecha_Busq(dtFecFin.AddDays(1)))
             ' 36 characters is the length of a UUID written with hyphens, which gets an exact
             ' match. Any shorter text is searched as a substring with LIKE.
             If sUUID.Length = 36 Then
-                sEs.AppendFormat(" AND CFDIs.UUID_CFDI = '{0}'", sUUIDBusq)
+                sbFiltro.AppendFormat(" AND CFDIs.UUID_CFDI = '{0}'", sUUIDBusq)
             Else
-                sEs.AppendFormat(" AND CFDIs.UUID_CFDI Like '%{0}%'", sUUIDBusq)
+                sbFiltro.AppendFormat(" AND CFDIs.UUID_CFDI Like '%{0}%'", sUUIDBusq)
             End If
         Else
-            sEs.Append("")
+            sbFiltro.Append("")
         End If
 
-        If pfrCFDIs_Datos(aCFDI, aEstadoCFDI, iCantCargaCFDI, dtFecIni, dtFecFin, -1, iCFDI_Dh, oTipo, 0, sRFC, CS_QuitarGuiones(sMostrarRFC), sEs.ToString, False) Then
+        If pfrCFDIs_Datos(aCFDI, aEstadoCFDI, iCantCargaCFDI, dtFecIni, dtFecFin, -1, iCFDI_Dh, oTipo, 0, sRFC, CS_QuitarGuiones(sMostrarRFC), sbFiltro.ToString, False) Then
             subQuitarActualizar(True)
             boEnProceso = False
             Return True
@@ -1050,18 +1050,18 @@ Errores:
                 If dtCol.Name <> "colConcepto" And dtCol.Name <> "colUUID" Then dtCol.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
                 grd.Columns.Add(dtCol)
             Next
-            Dim imgCelColc As New DataGridViewImageColumn
-            imgCelColc.Name = "colEliminar"
-            imgCelColc.HeaderText = "Eliminar"
-            imgCelColc.ReadOnly = True
-            imgCelColc.Visible = True
-            imgCelColc.Width = 60
-            imgCelColc.Image = My.Resources.Borrar_16
-            imgCelColc.ImageLayout = DataGridViewImageCellLayout.Normal
-            imgCelColc.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-            imgCelColc.DefaultCellStyle.SelectionBackColor = Color.Transparent
+            Dim colImgEliminar As New DataGridViewImageColumn
+            colImgEliminar.Name = "colEliminar"
+            colImgEliminar.HeaderText = "Eliminar"
+            colImgEliminar.ReadOnly = True
+            colImgEliminar.Visible = True
+            colImgEliminar.Width = 60
+            colImgEliminar.Image = My.Resources.Borrar_16
+            colImgEliminar.ImageLayout = DataGridViewImageCellLayout.Normal
+            colImgEliminar.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+            colImgEliminar.DefaultCellStyle.SelectionBackColor = Color.Transparent
 
-            grd.Columns.Add(imgCelColc)
+            grd.Columns.Add(colImgEliminar)
 
             grd.SelectionMode = DataGridViewSelectionMode.CellSelect
             grd.MultiSelect = False

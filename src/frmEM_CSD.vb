@@ -534,13 +534,13 @@ ErrTrap:
         On Error GoTo ErrTrap
 
         ' Definir el estado actual de los textbox
-        Dim TBS As Boolean = False
+        Dim boEditable As Boolean = False
         Dim Ctrl As Control
         For Each Ctrl In Panel1.Controls
             If Ctrl.GetType Is GetType(TextBox) Then
                 With CType(Ctrl, TextBox)
-                    .ReadOnly = Not TBS
-                    .BackColor = IIf(TBS, Color.White, Color.AliceBlue)
+                    .ReadOnly = Not boEditable
+                    .BackColor = IIf(boEditable, Color.White, Color.AliceBlue)
                 End With
             End If
         Next

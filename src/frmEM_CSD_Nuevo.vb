@@ -12,10 +12,10 @@ Public Class frmEM_CSD_Nuevo
             If Ctrl.GetType Is GetType(TextBox) Then
                 Ctrl.Text = ""
 
-                Dim ReadOLy As Boolean = (Ctrl.Name = txCSD_Clave.Name)
+                Dim boEditable As Boolean = (Ctrl.Name = txCSD_Clave.Name)
                 With DirectCast(Ctrl, TextBox)
-                    .ReadOnly = Not ReadOLy
-                    .BackColor = If(ReadOLy, Color.White, Color.AliceBlue)
+                    .ReadOnly = Not boEditable
+                    .BackColor = If(boEditable, Color.White, Color.AliceBlue)
                 End With
             End If
         Next

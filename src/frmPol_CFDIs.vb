@@ -657,17 +657,17 @@ L3:
       Next
 
       'Agrega columna para el botón eliminar
-      Dim columbot As New DataGridViewImageColumn
-      columbot.Name = "colEliminar"
-      columbot.HeaderText = "Eliminar"
-      columbot.ReadOnly = True
-      columbot.Visible = True
-      columbot.Width = 60
-      columbot.Image = My.Resources.Borrar_16
-      columbot.ImageLayout = DataGridViewImageCellLayout.Normal
-      columbot.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-      columbot.DefaultCellStyle.SelectionBackColor = Color.Transparent
-      grd.Columns.Add(columbot)
+      Dim colImgEliminar As New DataGridViewImageColumn
+      colImgEliminar.Name = "colEliminar"
+      colImgEliminar.HeaderText = "Eliminar"
+      colImgEliminar.ReadOnly = True
+      colImgEliminar.Visible = True
+      colImgEliminar.Width = 60
+      colImgEliminar.Image = My.Resources.Borrar_16
+      colImgEliminar.ImageLayout = DataGridViewImageCellLayout.Normal
+      colImgEliminar.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+      colImgEliminar.DefaultCellStyle.SelectionBackColor = Color.Transparent
+      grd.Columns.Add(colImgEliminar)
 
       grd.SelectionMode = DataGridViewSelectionMode.CellSelect
       grd.MultiSelect = False

@@ -96,7 +96,7 @@ Public Class frmPol_SAT_Pago
     Private Sub cmdGuardar_Click(sender As Object, e As EventArgs) Handles cmdGuardar.Click
         If iEstado = 0 Then Exit Sub
 
-        Const cFTJ As String = "FT"
+        Const cFormatoISO As String = "FT"
         ' Seventeen slots, 0 to 16. The order must match what the load code reads back into aPago
         ' at indexes 0 to 16.
         Dim aDatos(16) As String
@@ -115,7 +115,7 @@ Public Class frmPol_SAT_Pago
         aDatos(4) = txCH_Num.Text
         aDatos(5) = txCH_RFC.Text
         aDatos(6) = txCH_Benef.Text
-        aDatos(7) = modACE_Comun.pffFecha(modACE_Comun.CVFecha(txCH_Fecha.Text), cFTJ, True)
+        aDatos(7) = modACE_Comun.pffFecha(modACE_Comun.CVFecha(txCH_Fecha.Text), cFormatoISO, True)
         aDatos(9) = cbCH_Moneda.SelectedValue
         ' A foreign currency sends the typed amount and exchange rate. MXN sends the entry's
         ' importe with a rate of "1", and ignores txCH_Monto and txCH_TipoCambio, which are hidden

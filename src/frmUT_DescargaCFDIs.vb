@@ -907,11 +907,11 @@ HayError:
                     Application.DoEvents()
                     If wbSAT Is Nothing Then Exit Sub
 
-                    Dim elmStrikeWab As HtmlElement = wbSAT.Document.GetElementById("datepicker")
-                    If elmStrikeWab IsNot Nothing Then
+                    Dim elmDatepicker As HtmlElement = wbSAT.Document.GetElementById("datepicker")
+                    If elmDatepicker IsNot Nothing Then
                         ' Waits until "datepicker" becomes visible, or for 200,000 passes. The
                         ' date button and search are then clicked a second time.
-                        boAwait = CBool(IIf(elmStrikeWab.Style.Contains("visibility: visible"), False, iCont <= 200000))
+                        boAwait = CBool(IIf(elmDatepicker.Style.Contains("visibility: visible"), False, iCont <= 200000))
                     End If
                     iCont += 1
 

@@ -103,9 +103,9 @@ Partial Module modCFDIs
         pfrSEM_Ejercicios_Archivos(l_Per, fechaCorte_Per, sArchivos_Per)
 
         'Jalar todos los archivos de regimenes anteriores para importar los CFDIs
-        Dim EjemplosPer As Long = AP_Ejercicio
+        Dim lEjercicio As Long = AP_Ejercicio
         Dim sFecha_Per As String = ""
-        pfrSEM_Ejercicio_Archivos(EjemplosPer, fechaCorte_Per(0), sFecha_Per)
+        pfrSEM_Ejercicio_Archivos(lEjercicio, fechaCorte_Per(0), sFecha_Per)
 
         'Depués de consultar, abrir la conexión de cualquier modo
         If cnnCFDIs Is Nothing OrElse cnnCFDIs.State = ConnectionState.Closed Then pfrCFDI_Abrir(sFecha_Per, False)
@@ -412,10 +412,10 @@ Partial Module modCFDIs
                 sRetencionesA = "-"
             End If
             If sRetencionesA <> "" And sRetencionesA <> "-" Then
-                Dim aDetencionesAux() As String = Split(sRetencionesA, "||", -1, CompareMethod.Text)
+                Dim aRetencionesAux() As String = Split(sRetencionesA, "||", -1, CompareMethod.Text)
                 sRetencionesA = ""
-                For I6 As Integer = 0 To UBound(aDetencionesAux)
-                    Dim auxIter As String() = Split(aDetencionesAux(I6), "|", -1, CompareMethod.Text)
+                For I6 As Integer = 0 To UBound(aRetencionesAux)
+                    Dim auxIter As String() = Split(aRetencionesAux(I6), "|", -1, CompareMethod.Text)
                     Dim llaveTR As String = auxIter(0)
                     Dim acumRe As Double = Math.Round(CVDoble(auxIter(1)) * dTipoCambioA, 2)
                     sRetencionesA &= If(I6 = 0, "", "||") & auxIter(0) & "|" & acumRe.ToString("0.00")
@@ -445,10 +445,10 @@ Partial Module modCFDIs
             ' occurrence updates the nth existing CFDIs_Pagos row for that UUID. Running the same
             ' payment again therefore rewrites its rows instead of adding new ones. A row is
             ' appended only when fewer rows exist.
-            Dim SCPNum As Integer = 0
+            Dim iNumPago As Integer = 0
             If dictNumPagos.ContainsKey(sLlave) Then
-                SCPNum = dictNumPagos(sLlave) + 1
-                dictNumPagos(sLlave) = SCPNum
+                iNumPago = dictNumPagos(sLlave) + 1
+                dictNumPagos(sLlave) = iNumPago
             Else
                 dictNumPagos.Add(sLlave, 0)
             End If
@@ -457,35 +457,35 @@ Partial Module modCFDIs
             drXs = dsXMLs.Tables("CFDIs_Pagos").Select("UUID_Pago = '" & sLlave & "'")
             cb = New OleDb.OleDbCommandBuilder(adXMLs)
 
-            If drXs Is Nothing OrElse Not drXs.Count > SCPNum Then
-                ReDim Preserve drXs(SCPNum)
-                drXs(SCPNum) = dsXMLs.Tables("CFDIs_Pagos").NewRow
+            If drXs Is Nothing OrElse Not drXs.Count > iNumPago Then
+                ReDim Preserve drXs(iNumPago)
+                drXs(iNumPago) = dsXMLs.Tables("CFDIs_Pagos").NewRow
 
-                drXs(SCPNum).BeginEdit()
-                drXs(SCPNum).Item("IdXML_Pago") = IdXML
-                drXs(SCPNum).Item("IdXML_Origen") = aCFDIsPagados(I3)
-                drXs(SCPNum).Item("UUID_Pago") = sLlave
-                drXs(SCPNum).Item("MontoPago") = aCFDIsPagados(I3 + 2)
-                drXs(SCPNum).Item("Moneda") = aCFDIsPagados(I3 + 3)
-                drXs(SCPNum).Item("TipCamb") = aCFDIsPagados(I3 + 4)
-                drXs(SCPNum).Item("Trasladados") = sTrasladadosA
-                drXs(SCPNum).Item("Retenciones") = sRetencionesA
-                drXs(SCPNum).EndEdit()
-                dsXMLs.Tables("CFDIs_Pagos").Rows.Add(drXs(SCPNum))
+                drXs(iNumPago).BeginEdit()
+                drXs(iNumPago).Item("IdXML_Pago") = IdXML
+                drXs(iNumPago).Item("IdXML_Origen") = aCFDIsPagados(I3)
+                drXs(iNumPago).Item("UUID_Pago") = sLlave
+                drXs(iNumPago).Item("MontoPago") = aCFDIsPagados(I3 + 2)
+                drXs(iNumPago).Item("Moneda") = aCFDIsPagados(I3 + 3)
+                drXs(iNumPago).Item("TipCamb") = aCFDIsPagados(I3 + 4)
+                drXs(iNumPago).Item("Trasladados") = sTrasladadosA
+                drXs(iNumPago).Item("Retenciones") = sRetencionesA
+                drXs(iNumPago).EndEdit()
+                dsXMLs.Tables("CFDIs_Pagos").Rows.Add(drXs(iNumPago))
 
                 adXMLs.Update(dsXMLs, "CFDIs_Pagos")
                 dsXMLs.AcceptChanges()
             Else
-                drXs(SCPNum).BeginEdit()
-                drXs(SCPNum).Item("IdXML_Pago") = IdXML
-                drXs(SCPNum).Item("IdXML_Origen") = aCFDIsPagados(I3)
-                drXs(SCPNum).Item("UUID_Pago") = sLlave
-                drXs(SCPNum).Item("MontoPago") = aCFDIsPagados(I3 + 2)
-                drXs(SCPNum).Item("Moneda") = aCFDIsPagados(I3 + 3)
-                drXs(SCPNum).Item("TipCamb") = aCFDIsPagados(I3 + 4)
-                drXs(SCPNum).Item("Trasladados") = sTrasladadosA
-                drXs(SCPNum).Item("Retenciones") = sRetencionesA
-                drXs(SCPNum).EndEdit()
+                drXs(iNumPago).BeginEdit()
+                drXs(iNumPago).Item("IdXML_Pago") = IdXML
+                drXs(iNumPago).Item("IdXML_Origen") = aCFDIsPagados(I3)
+                drXs(iNumPago).Item("UUID_Pago") = sLlave
+                drXs(iNumPago).Item("MontoPago") = aCFDIsPagados(I3 + 2)
+                drXs(iNumPago).Item("Moneda") = aCFDIsPagados(I3 + 3)
+                drXs(iNumPago).Item("TipCamb") = aCFDIsPagados(I3 + 4)
+                drXs(iNumPago).Item("Trasladados") = sTrasladadosA
+                drXs(iNumPago).Item("Retenciones") = sRetencionesA
+                drXs(iNumPago).EndEdit()
 
                 adXMLs.Update(dsXMLs, "CFDIs_Pagos")
                 dsXMLs.AcceptChanges()
