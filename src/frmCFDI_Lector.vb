@@ -64,7 +64,7 @@ ErrorAbrirXML:
         Dim dbPagAnch As Double = 0
 
         pfPDF_PaginaAnchos(dbPagAnch, dbPanAnch)
-        Dim boEsPerm As Boolean = CBool(True)
+        Dim boEsPerm As Boolean = True
         ' If the panels are wider than dbPagAnch, boEsPerm goes as False. If they are wider than
         ' dbPanAnch too, the form is first narrowed to that width and the layout redone before
         ' capture.

@@ -319,7 +319,7 @@ Public Class frmEM_CSD
         If e.KeyCode = Keys.Enter Then
             ' Shift+Enter moves focus back and plain Enter moves it forward. Any other modifier
             ' counts as forward.
-            Dim Back As Boolean = CBool((e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift)
+            Dim Back As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
             Me.SelectNextControl(DirectCast(Me.ActiveControl, TextBox), Not Back, True, True, True)
             e.Handled = True
             ' Suppressing the key stops the Enter from reaching the text box.

@@ -718,7 +718,7 @@ L3:
       cmdNuevo.BackgroundImageLayout = ImageLayout.Center
       cmdNuevo.BackgroundImage = imgNuevo
       cmdNuevo.ImageAlign = ContentAlignment.MiddleCenter
-      cmdNuevo.TextImageRelation = DirectCast(System.Windows.Forms.TextImageRelation.ImageAboveText, System.Windows.Forms.TextImageRelation)
+      cmdNuevo.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageAboveText
       cmdNuevo.Width = 38
       cmdNuevo.Height = 38
       cmdNuevo.Left = grd.Left - 10 - cmdNuevo.Width

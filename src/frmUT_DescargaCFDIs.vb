@@ -693,7 +693,7 @@ HayError:
                             ' Day mode widens the range by 3 days on each side. For example, a
                             ' 30-day month gives Days = 29 and iDias = 32, so the loop runs from
                             ' -3 to 32: 36 daily queries.
-                            Dim iDias As Integer = CInt((fFin - fInicio).Days) + 3
+                            Dim iDias As Integer = (fFin - fInicio).Days + 3
                             For iDia As Integer = -3 To iDias
                                 Dim dFecha As DateTime = fInicio.AddDays(iDia)
                                 If boCancelar Then
@@ -707,7 +707,7 @@ HayError:
                             Next
                         End If
                     Else
-                        Dim iDias As Integer = CInt((fFin - fInicio).Days)
+                        Dim iDias As Integer = (fFin - fInicio).Days
                         For iDia = 0 To iDias
                             Dim dFecha As DateTime = fInicio.AddDays(iDia)
                             sPaso = "Validando datos recibidos del día " & pffFecha(dFecha, "FSL", True)
