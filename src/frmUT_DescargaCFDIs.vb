@@ -511,7 +511,6 @@ Public Class frmUT_DescargaCFDIs
         Exit Function
 HayError:
         MsgBox("Error al cargar los datos" & vbNewLine & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
-        Dim boJunk As Boolean = False
         ' A failing statement shows the message and ends the load with True.
         boEnProceso = False
 
@@ -1266,9 +1265,7 @@ HayError:
         arPathCFDI(iPos) = dtTemp.Month.ToString("00")
 
         ReDim Preserve arPathCFDI(iPos)
-        Dim sPath As String = Path.Combine(arPathCFDI)
-
-        Return sPath
+        Return Path.Combine(arPathCFDI)
     End Function
 
     Private Sub subDescargarArchivo(ByVal sDireccion As String, ByVal sArchivo As String, ByVal sUUID As String)

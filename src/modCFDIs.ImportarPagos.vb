@@ -343,10 +343,9 @@ Partial Module modCFDIs
         adXMLs.MissingSchemaAction = MissingSchemaAction.AddWithKey
         dsXMLs = New DataSet
         adXMLs.Fill(dsXMLs, "CFDIs_Pagos")
-        Dim loop3 As Integer = UBound(aCFDIsPagados)
         ' aCFDIsPagados holds groups of five: IdXML of the paid invoice (filled below), UUID,
         ' amount paid, currency, exchange rate. A group with no UUID is skipped.
-        For I3 As Integer = 0 To loop3 Step 5
+        For I3 As Integer = 0 To UBound(aCFDIsPagados) Step 5
             If aCFDIsPagados(I3 + 1) Is Nothing Then Continue For
             sCnn = "SELECT CFDIs.* FROM CFDIs WHERE (CFDIs.UUID_CFDI = ?)"
             adXML = New OleDb.OleDbDataAdapter(sCnn, cnnCFDIs)
@@ -386,10 +385,9 @@ Partial Module modCFDIs
                     ' totals.
                     Dim acumTr As Double = Math.Round(CVDoble(auxIter(2)) * dTipoCambioA, 2)
                     sTrasladadosA &= If(I6 = 0, "", "||") & auxIter(0) & "|" & auxIter(1) & "|" & acumTr.ToString("0.00")
-                    Dim loop30 As Integer = iTras
                     ' On a match the amount is added and the key is blanked so no new entry is
                     ' created.
-                    For I30 As Integer = 0 To loop30
+                    For I30 As Integer = 0 To iTras
                         If llaveTR = aTras(0, I30) Then
                             acumTr = acumTr + CVDoble(aTras(3, I30))
                             aTras(3, I30) = acumTr.ToString("0.00")
@@ -419,8 +417,7 @@ Partial Module modCFDIs
                     Dim llaveTR As String = auxIter(0)
                     Dim acumRe As Double = Math.Round(CVDoble(auxIter(1)) * dTipoCambioA, 2)
                     sRetencionesA &= If(I6 = 0, "", "||") & auxIter(0) & "|" & acumRe.ToString("0.00")
-                    Dim loop30 As Integer = iRet
-                    For I30 As Integer = 0 To loop30
+                    For I30 As Integer = 0 To iRet
                         If llaveTR = aRet(0, I30) Then
                             acumRe = acumRe + CVDoble(aRet(1, I30))
                             aRet(1, I30) = acumRe.ToString("0.00")

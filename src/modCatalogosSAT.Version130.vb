@@ -2308,7 +2308,6 @@ pfError:
             vMsg &= vbCrLf & "Error # " & Str$(Err.Number) & "; " & Err.Description
         End If
         MsgBox(vMsg, MsgBoxStyle.Exclamation, "Datos del Catalogo de Cuentas SAT")
-        Dim pfRegresa As Boolean = False
         ' True tells the caller the update failed and the user has already been told.
         Return True
         Resume
