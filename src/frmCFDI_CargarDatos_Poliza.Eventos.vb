@@ -583,7 +583,7 @@ Partial Public Class frmCFDI_CargarDatos_Poliza
     End Sub
 
     Private Sub tx_KeyDown(sender As Object, e As KeyEventArgs) Handles txFechaInicio.KeyDown, txFechaTermino.KeyDown, txTipoPoliza.KeyDown, txTipoDocs.KeyDown
-        If e.KeyCode <> 13 Then Exit Sub
+        If e.KeyCode <> Keys.Enter Then Exit Sub
         ' Enter moves to the next control and Shift+Enter to the previous one. Suppressing the key
         ' stops the default beep.
         Dim bShift As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Return AndAlso e.Modifiers = Keys.Shift)

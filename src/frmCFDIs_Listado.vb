@@ -115,7 +115,7 @@ Public Class frmCFDIs_Listado
         pfcTx_Foco(oLB, "Az2", False)
     End Sub
     Private Sub cb_KeyDown(sender As Object, e As KeyEventArgs) Handles cbTipoDocs.KeyDown, cbPeriodo.KeyDown, cbMostrarRFC.KeyDown
-        If e.KeyCode <> 13 Then Exit Sub
+        If e.KeyCode <> Keys.Enter Then Exit Sub
         ' Enter moves to the next control and Shift+Enter to the previous one. The key is
         ' suppressed so the combo does not act on it.
         Dim bShift As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Return AndAlso e.Modifiers = Keys.Shift
@@ -529,7 +529,7 @@ Errores:
         pfcTx_Foco(oLB, "Az2", True, oTX)
     End Sub
     Private Sub tx_KeyDown(sender As Object, e As KeyEventArgs) Handles txUUID.KeyDown
-        If e.KeyCode <> 13 Then Exit Sub
+        If e.KeyCode <> Keys.Enter Then Exit Sub
         Dim bShift As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Return AndAlso e.Modifiers = Keys.Shift
 
         Me.SelectNextControl(Me.ActiveControl, Not bShift, True, True, True)
