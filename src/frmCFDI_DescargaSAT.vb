@@ -367,22 +367,22 @@ Public Class frmCFDI_DescargaSAT
         pfaCB_Periodo(cbPeriodo, iEjercicio, 4)
 
         pfc_CB_Numeros(cbTiempoEspera, 1, 10)
-        Dim [sET] As String
-        [sET] = pfrEM_Config("DescXML_TE")
+        Dim sCadena As String
+        sCadena = pfrEM_Config("DescXML_TE")
         ' The wait time defaults to 5 and is clamped to 1..10, matching the list filled above. For
         ' example, "25" gives 10 and "0" gives 1.
         i = 5
-        If Not IsDBNull([sET]) AndAlso [sET] <> "" AndAlso IsNumeric([sET]) Then
-            i = CInt(CLng([sET]))
+        If Not IsDBNull(sCadena) AndAlso sCadena <> "" AndAlso IsNumeric(sCadena) Then
+            i = CInt(CLng(sCadena))
             If i <= 0 Then i = 1
             If i > 10 Then i = 10
         End If
         cbTiempoEspera.SelectedValue = i
 
-        [sET] = pfrEM_Config("DescXML_Bi")
+        sCadena = pfrEM_Config("DescXML_Bi")
         ' The log checkbox is checked and shown only when the stored setting is "Bit".
-        chkBitacora.Checked = [sET] = "Bit"
-        chkBitacora.Visible = [sET] = "Bit"
+        chkBitacora.Checked = sCadena = "Bit"
+        chkBitacora.Visible = sCadena = "Bit"
 
         Dim sRFC As String
         sRFC = pfrEM_Campo("RFC")
@@ -392,7 +392,7 @@ Public Class frmCFDI_DescargaSAT
         pfrCFDI_CSD_Carga()                         'Cargar todos los certificados en tblCertificados
         pfrEM_CSD_Carga()                           'Cargar los certificados de la empresa
         pfrEM_CSD(cbCer, i)
-        i = cbCer.FindStringExact([sET])
+        i = cbCer.FindStringExact(sCadena)
         If i >= 0 Then
             cbCer.SelectedIndex = i
         Else
