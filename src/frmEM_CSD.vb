@@ -319,7 +319,7 @@ Public Class frmEM_CSD
         If e.KeyCode = Keys.Enter Then
             ' Shift+Enter moves focus back and plain Enter moves it forward. Any other modifier
             ' counts as forward.
-            Dim Back As Boolean = CBool((e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift)
+            Dim Back As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
             Me.SelectNextControl(DirectCast(Me.ActiveControl, TextBox), Not Back, True, True, True)
             e.Handled = True
             ' Suppressing the key stops the Enter from reaching the text box.
@@ -534,13 +534,13 @@ ErrTrap:
         On Error GoTo ErrTrap
 
         ' Definir el estado actual de los textbox
-        Dim TBS As Boolean = False
+        Dim boEditable As Boolean = False
         Dim Ctrl As Control
         For Each Ctrl In Panel1.Controls
             If Ctrl.GetType Is GetType(TextBox) Then
                 With CType(Ctrl, TextBox)
-                    .ReadOnly = Not TBS
-                    .BackColor = IIf(TBS, Color.White, Color.AliceBlue)
+                    .ReadOnly = Not boEditable
+                    .BackColor = IIf(boEditable, Color.White, Color.AliceBlue)
                 End With
             End If
         Next

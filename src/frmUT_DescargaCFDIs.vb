@@ -511,7 +511,6 @@ Public Class frmUT_DescargaCFDIs
         Exit Function
 HayError:
         MsgBox("Error al cargar los datos" & vbNewLine & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
-        Dim boJunk As Boolean = False
         ' A failing statement shows the message and ends the load with True.
         boEnProceso = False
 
@@ -693,7 +692,7 @@ HayError:
                             ' Day mode widens the range by 3 days on each side. For example, a
                             ' 30-day month gives Days = 29 and iDias = 32, so the loop runs from
                             ' -3 to 32: 36 daily queries.
-                            Dim iDias As Integer = CInt((fFin - fInicio).Days) + 3
+                            Dim iDias As Integer = (fFin - fInicio).Days + 3
                             For iDia As Integer = -3 To iDias
                                 Dim dFecha As DateTime = fInicio.AddDays(iDia)
                                 If boCancelar Then
@@ -707,7 +706,7 @@ HayError:
                             Next
                         End If
                     Else
-                        Dim iDias As Integer = CInt((fFin - fInicio).Days)
+                        Dim iDias As Integer = (fFin - fInicio).Days
                         For iDia = 0 To iDias
                             Dim dFecha As DateTime = fInicio.AddDays(iDia)
                             sPaso = "Validando datos recibidos del día " & pffFecha(dFecha, "FSL", True)
@@ -907,11 +906,11 @@ HayError:
                     Application.DoEvents()
                     If wbSAT Is Nothing Then Exit Sub
 
-                    Dim elmStrikeWab As HtmlElement = wbSAT.Document.GetElementById("datepicker")
-                    If elmStrikeWab IsNot Nothing Then
+                    Dim elmDatepicker As HtmlElement = wbSAT.Document.GetElementById("datepicker")
+                    If elmDatepicker IsNot Nothing Then
                         ' Waits until "datepicker" becomes visible, or for 200,000 passes. The
                         ' date button and search are then clicked a second time.
-                        boAwait = CBool(IIf(elmStrikeWab.Style.Contains("visibility: visible"), False, iCont <= 200000))
+                        boAwait = CBool(IIf(elmDatepicker.Style.Contains("visibility: visible"), False, iCont <= 200000))
                     End If
                     iCont += 1
 
@@ -1266,9 +1265,7 @@ HayError:
         arPathCFDI(iPos) = dtTemp.Month.ToString("00")
 
         ReDim Preserve arPathCFDI(iPos)
-        Dim sPath As String = Path.Combine(arPathCFDI)
-
-        Return sPath
+        Return Path.Combine(arPathCFDI)
     End Function
 
     Private Sub subDescargarArchivo(ByVal sDireccion As String, ByVal sArchivo As String, ByVal sUUID As String)
