@@ -72,7 +72,7 @@ Partial Public Class frmPol_Alta
         subGuardarPoliza(True)
     End Sub
     Private Sub cmdGuardar2_Click(sender As System.Object, e As System.EventArgs) Handles cmdGuardar2.Click
-        On Error GoTo fin
+        On Error GoTo ErrorHandler
         Dim dtFec As Date
         Dim stConceptoPolIngreso As String
         Dim aCFDI_ant As String(,)
@@ -164,7 +164,7 @@ Partial Public Class frmPol_Alta
         boEnProceso = False
 
         Exit Sub
-fin:
+ErrorHandler:
         aCFDI_ant = Nothing
         MsgBox("Error al guardar los datos de Póliza y generar la Póliza de Egresos" + vbNewLine + "Error # " + Err.Number.ToString + "; " + Err.Description,
                vbCritical, Text)

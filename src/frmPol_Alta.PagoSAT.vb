@@ -383,7 +383,7 @@ Encontre:
     End Sub
 
     Private Sub frmPol_Alta_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        On Error GoTo fin
+        On Error GoTo ErrorHandler
         ' boGuardado stays True when subCtrIni returns True, so closing then asks nothing. The
         ' other path and the error handler set it to False.
         boGuardado = True
@@ -411,7 +411,7 @@ Encontre:
 
         Exit Sub
 
-fin:
+ErrorHandler:
         ' Error 94 is Visual Basic's "Invalid use of Null". It is skipped with Resume Next and
         ' loading continues, while any other error stops loading with a message.
         If Err.Number = 94 Then

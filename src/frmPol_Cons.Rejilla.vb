@@ -201,7 +201,7 @@ Partial Public Class frmPol_Cons
 
     Private Sub frmPol_Cons_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         ' boGuardado is True while subCtrIni runs and is set to False only on the normal path
         ' below.
@@ -232,7 +232,7 @@ Partial Public Class frmPol_Cons
 
 
         Exit Sub
-Err_Renamed:
+ErrorHandler:
         ' Error 94 is invalid use of Null. Execution continues at the next statement; other errors
         ' show a message and run subCtrIni(False).
         If Err.Number = 94 Then  'err Cuando se usa la funci?n inv?lida Null
