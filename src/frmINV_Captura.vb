@@ -362,17 +362,17 @@ Partial Public Class frmINV_Captura
     End Sub
     Private Sub tx_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txValorCompra.KeyPress, txDeduccionInmediata.KeyPress, txDepreciacionAnual.KeyPress
         Dim tx As TextBox = CType(sender, TextBox)
-        Dim Kc As String
+        Dim sValCar As String
 
         '----------------------------------------------------------------------------------------- Preparar Caracteres
-        Kc = "0123456789"
+        sValCar = "0123456789"
         ' Digits, separators, signs and the percent sign are accepted because these fields hold
         ' formatted values such as "0.00" and "10 %".
-        Kc = Kc & ".,+-%"
+        sValCar = sValCar & ".,+-%"
         ' Backspace, Enter, and the Ctrl+C, Ctrl+V and Ctrl+X control characters pass without a
         ' check.
         If AscW(e.KeyChar) = 8 Or e.KeyChar = Convert.ToChar(13) Or e.KeyChar = Convert.ToChar(3) Or e.KeyChar = Convert.ToChar(22) Or e.KeyChar = Convert.ToChar(24) Then Exit Sub
-        If Kc.IndexOf(e.KeyChar) = -1 Then
+        If sValCar.IndexOf(e.KeyChar) = -1 Then
             Beep()
             MsgBox("El caracter: " & e.KeyChar & " no es válido para el campo actual", MsgBoxStyle.Information, Me.Text)
             e.Handled = True

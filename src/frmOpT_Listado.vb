@@ -27,11 +27,11 @@ Public Class frmOpT_Listado
         Dim cbActivo As ComboBox = sender
         ' The label name is built from the combo name, so cbPeriodo maps to lbPeriodo. A trailing
         ' 1 or 2 is dropped so that paired combos share one label.
-        Dim sBtx As String = "lb" & Mid(cbActivo.Name, 3)
-        If Mid(sBtx, sBtx.Length) = "1" Or Mid(sBtx, sBtx.Length) = "2" Then
-            sBtx = Mid(sBtx, 1, sBtx.Length - 1)
+        Dim sNomLb As String = "lb" & Mid(cbActivo.Name, 3)
+        If Mid(sNomLb, sNomLb.Length) = "1" Or Mid(sNomLb, sNomLb.Length) = "2" Then
+            sNomLb = Mid(sNomLb, 1, sNomLb.Length - 1)
         End If
-        Dim lbFoco As Label = cbActivo.Parent.Controls.Item(sBtx)
+        Dim lbFoco As Label = cbActivo.Parent.Controls.Item(sNomLb)
         pfcTx_Foco(lbFoco, "Az2", False, Nothing, False, Nothing, 0, 0)
     End Sub
 
@@ -50,11 +50,11 @@ Public Class frmOpT_Listado
 
     Private Sub cb_LostFocus(sender As Object, e As EventArgs) Handles cbPeriodo.LostFocus 'Todos los cb
         Dim cbActivo As ComboBox = sender
-        Dim sBtx As String = "lb" & Mid(cbActivo.Name, 3)
-        If Mid(sBtx, sBtx.Length) = "1" Or Mid(sBtx, sBtx.Length) = "2" Then
-            sBtx = Mid(sBtx, 1, sBtx.Length - 1)
+        Dim sNomLb As String = "lb" & Mid(cbActivo.Name, 3)
+        If Mid(sNomLb, sNomLb.Length) = "1" Or Mid(sNomLb, sNomLb.Length) = "2" Then
+            sNomLb = Mid(sNomLb, 1, sNomLb.Length - 1)
         End If
-        Dim lbFoco As Label = cbActivo.Parent.Controls.Item(sBtx)
+        Dim lbFoco As Label = cbActivo.Parent.Controls.Item(sNomLb)
         pfcTx_Foco(lbFoco, "Neg", False, Nothing, False, Nothing, 0, 0)
     End Sub
 
@@ -100,7 +100,7 @@ Public Class frmOpT_Listado
     Private Sub cmdEliminar_Click(sender As Object, e As EventArgs) Handles cmdEliminar.Click
         If grdOpT.Rows.Count < 1 Then Exit Sub
         If iMov < 0 Then Exit Sub
-        Dim NombreCta As String
+        Dim sTexto As String
         ' In edit mode, Eliminar only clears the OpTerceros flag and marks the row for saving. In
         ' view mode it deletes the record immediately, and Deshacer cannot bring it back.
         If byEstado <> 0 Then
@@ -111,14 +111,14 @@ Public Class frmOpT_Listado
             End If
         Else
             Dim iFila As Long = grdOpT.CurrentCell.RowIndex
-            NombreCta = "¿ Deseas eliminar el movimiento del día " & grdOpT.Rows(iMov).Cells("Fecha").Value & " de la cuenta " & grdOpT.Rows(iMov).Cells("NumCta").Value & " " & grdOpT.Rows(iMov).Cells("NomCta").Value & " ?"
-            If MsgBox(NombreCta, MsgBoxStyle.YesNo + MsgBoxStyle.Critical) = MsgBoxResult.Yes Then
+            sTexto = "¿ Deseas eliminar el movimiento del día " & grdOpT.Rows(iMov).Cells("Fecha").Value & " de la cuenta " & grdOpT.Rows(iMov).Cells("NumCta").Value & " " & grdOpT.Rows(iMov).Cells("NomCta").Value & " ?"
+            If MsgBox(sTexto, MsgBoxStyle.YesNo + MsgBoxStyle.Critical) = MsgBoxResult.Yes Then
                 ' This runs directly on cnnEMA, outside subGuardar, and is followed by a full
                 ' reload.
-                NombreCta = "DELETE * FROM SAT_Operaciones_Terceros WHERE (IdMovOpT = ?)"
-                Dim cmdp30 As New OleDb.OleDbCommand(NombreCta, cnnEMA)
-                cmdp30.Parameters.AddWithValue("@IdMovOpT", grdOpT.Rows(iFila).Cells("IdMovOpT").Value)
-                cmdp30.ExecuteNonQuery()
+                sTexto = "DELETE * FROM SAT_Operaciones_Terceros WHERE (IdMovOpT = ?)"
+                Dim cmEliminar As New OleDb.OleDbCommand(sTexto, cnnEMA)
+                cmEliminar.Parameters.AddWithValue("@IdMovOpT", grdOpT.Rows(iFila).Cells("IdMovOpT").Value)
+                cmEliminar.ExecuteNonQuery()
                 grdOpT.DataSource = Nothing
                 grdOpT.Rows.Clear()
                 subCargarDatos(False)
@@ -243,8 +243,8 @@ Public Class frmOpT_Listado
     Private Sub dtPeriodo_GotFocus(sender As Object, e As EventArgs) Handles dtPeriodo.GotFocus
         If boPendiente = True Then subCargarDatos(False)
         Dim dtActivo As DateTimePicker = sender
-        Dim sBtx As String = "lb" & Mid(dtActivo.Name, 3)
-        Dim lbFoco As Label = dtActivo.Parent.Controls.Item(sBtx)
+        Dim sNomLb As String = "lb" & Mid(dtActivo.Name, 3)
+        Dim lbFoco As Label = dtActivo.Parent.Controls.Item(sNomLb)
         pfcTx_Foco(lbFoco, "Az2", False, Nothing, False, Nothing, 0, 0)
     End Sub
 
@@ -260,8 +260,8 @@ Public Class frmOpT_Listado
 
     Private Sub dtPeriodo_LostFocus(sender As Object, e As EventArgs) Handles dtPeriodo.LostFocus
         Dim dtActivo As DateTimePicker = sender
-        Dim sBtx As String = "lb" & Mid(dtActivo.Name, 3)
-        Dim lbFoco As Label = dtActivo.Parent.Controls.Item(sBtx)
+        Dim sNomLb As String = "lb" & Mid(dtActivo.Name, 3)
+        Dim lbFoco As Label = dtActivo.Parent.Controls.Item(sNomLb)
         pfcTx_Foco(lbFoco, "Neg", False, Nothing, False, Nothing, 0, 0)
     End Sub
 
@@ -975,69 +975,69 @@ SalirError:
             ' Mes is taken from Fecha, and it is flagged as manual and verified.
             If Id = -1 Then
                 daOpT.Fill(dsOpT, "SAT_Operaciones_Terceros")
-                Dim dsRenglon As DataRow = dsOpT.Tables("SAT_Operaciones_Terceros").NewRow
-                dsRenglon.BeginEdit()
-                dsRenglon.Item("IdPoliza") = 0
-                dsRenglon.Item("IdMovPoliza") = 0
-                dsRenglon.Item("IdCta") = grdOpT.Rows(aModficaciones(i)).Cells("IdCta").Value
-                dsRenglon.Item("Fecha") = grdOpT.Rows(aModficaciones(i)).Cells("Fecha").Value
-                dsRenglon.Item("Mes") = Month(grdOpT.Rows(aModficaciones(i)).Cells("Fecha").Value)
-                dsRenglon.Item("ImporteSIVA") = grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value
-                dsRenglon.Item("IVA_16_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value
-                dsRenglon.Item("IVA_8_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value
-                dsRenglon.Item("IVA_0_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value
-                dsRenglon.Item("IVA_Exento_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value
-                dsRenglon.Item("IVA_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value
-                dsRenglon.Item("IVA16_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value
-                dsRenglon.Item("IVA8_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value
-                dsRenglon.Item("IVA_Porc_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value
-                dsRenglon.Item("IVA_Retenido") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value
-                dsRenglon.Item("Importacion") = grdOpT.Rows(aModficaciones(i)).Cells("Importacion").Value
-                dsRenglon.Item("EsCombustible") = grdOpT.Rows(aModficaciones(i)).Cells("EsCombustible").Value
-                dsRenglon.Item("OpTerceros") = grdOpT.Rows(aModficaciones(i)).Cells("OpTerceros").Value
-                dsRenglon.Item("ModManual") = -1
-                dsRenglon.Item("Verificado") = -1
-                dsRenglon.EndEdit()
-                dsOpT.Tables("SAT_Operaciones_Terceros").Rows.Add(dsRenglon)
+                Dim drRenglon As DataRow = dsOpT.Tables("SAT_Operaciones_Terceros").NewRow
+                drRenglon.BeginEdit()
+                drRenglon.Item("IdPoliza") = 0
+                drRenglon.Item("IdMovPoliza") = 0
+                drRenglon.Item("IdCta") = grdOpT.Rows(aModficaciones(i)).Cells("IdCta").Value
+                drRenglon.Item("Fecha") = grdOpT.Rows(aModficaciones(i)).Cells("Fecha").Value
+                drRenglon.Item("Mes") = Month(grdOpT.Rows(aModficaciones(i)).Cells("Fecha").Value)
+                drRenglon.Item("ImporteSIVA") = grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value
+                drRenglon.Item("IVA_16_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value
+                drRenglon.Item("IVA_8_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value
+                drRenglon.Item("IVA_0_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value
+                drRenglon.Item("IVA_Exento_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value
+                drRenglon.Item("IVA_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value
+                drRenglon.Item("IVA16_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value
+                drRenglon.Item("IVA8_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value
+                drRenglon.Item("IVA_Porc_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value
+                drRenglon.Item("IVA_Retenido") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value
+                drRenglon.Item("Importacion") = grdOpT.Rows(aModficaciones(i)).Cells("Importacion").Value
+                drRenglon.Item("EsCombustible") = grdOpT.Rows(aModficaciones(i)).Cells("EsCombustible").Value
+                drRenglon.Item("OpTerceros") = grdOpT.Rows(aModficaciones(i)).Cells("OpTerceros").Value
+                drRenglon.Item("ModManual") = -1
+                drRenglon.Item("Verificado") = -1
+                drRenglon.EndEdit()
+                dsOpT.Tables("SAT_Operaciones_Terceros").Rows.Add(drRenglon)
                 daOpT.Update(dsOpT, "SAT_Operaciones_Terceros")
                 daOpT.Fill(dsOpT, "SAT_Operaciones_Terceros")
             Else
                 ' Rows.Find looks the row up by IdMovOpT, so it relies on the table filled by
                 ' pfrSAT_OpTerceros_DataSet having that column as its primary key.
-                Dim dsRenglon As DataRow = dsOpT.Tables("SAT_Operaciones_Terceros").Rows.Find(Id)
-                If Not dsRenglon Is Nothing Then
-                    dsRenglon.BeginEdit()
+                Dim drRenglon As DataRow = dsOpT.Tables("SAT_Operaciones_Terceros").Rows.Find(Id)
+                If Not drRenglon Is Nothing Then
+                    drRenglon.BeginEdit()
                     'Cambia cualquier dato en las columnas de importes
-                    If (dsRenglon.Item("ImporteSIVA") <> grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value OrElse
-                        dsRenglon.Item("IVA_16_Importe") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value OrElse
-                        dsRenglon.Item("IVA_8_Importe") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value OrElse
-                        dsRenglon.Item("IVA_0_Importe") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value OrElse
-                        dsRenglon.Item("IVA_Exento_Importe") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value OrElse
-                        dsRenglon.Item("IVA_NoDeducible") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value OrElse
-                        dsRenglon.Item("IVA16_NoDeducible") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value OrElse
-                        dsRenglon.Item("IVA8_NoDeducible") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value OrElse
-                        dsRenglon.Item("IVA_Porc_NoDeducible") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value OrElse
-                        dsRenglon.Item("IVA_Retenido") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value OrElse
-                        dsRenglon.Item("Importacion") <> grdOpT.Rows(aModficaciones(i)).Cells("Importacion").Value) OrElse
-                        dsRenglon.Item("EsCombustible") <> grdOpT.Rows(aModficaciones(i)).Cells("EsCombustible").Value Then
-                        dsRenglon.Item("ImporteSIVA") = grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value
-                        dsRenglon.Item("IVA_16_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value
-                        dsRenglon.Item("IVA_8_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value
-                        dsRenglon.Item("IVA_0_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value
-                        dsRenglon.Item("IVA_Exento_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value
-                        dsRenglon.Item("IVA_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value
-                        dsRenglon.Item("IVA16_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value
-                        dsRenglon.Item("IVA8_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value
-                        dsRenglon.Item("IVA_Porc_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value
-                        dsRenglon.Item("IVA_Retenido") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value
-                        dsRenglon.Item("Importacion") = grdOpT.Rows(aModficaciones(i)).Cells("Importacion").Value
-                        dsRenglon.Item("EsCombustible") = grdOpT.Rows(aModficaciones(i)).Cells("EsCombustible").Value
-                        dsRenglon.Item("OpTerceros") = grdOpT.Rows(aModficaciones(i)).Cells("OpTerceros").Value
-                        dsRenglon.Item("ModManual") = -1
+                    If (drRenglon.Item("ImporteSIVA") <> grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value OrElse
+                        drRenglon.Item("IVA_16_Importe") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value OrElse
+                        drRenglon.Item("IVA_8_Importe") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value OrElse
+                        drRenglon.Item("IVA_0_Importe") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value OrElse
+                        drRenglon.Item("IVA_Exento_Importe") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value OrElse
+                        drRenglon.Item("IVA_NoDeducible") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value OrElse
+                        drRenglon.Item("IVA16_NoDeducible") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value OrElse
+                        drRenglon.Item("IVA8_NoDeducible") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value OrElse
+                        drRenglon.Item("IVA_Porc_NoDeducible") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value OrElse
+                        drRenglon.Item("IVA_Retenido") <> grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value OrElse
+                        drRenglon.Item("Importacion") <> grdOpT.Rows(aModficaciones(i)).Cells("Importacion").Value) OrElse
+                        drRenglon.Item("EsCombustible") <> grdOpT.Rows(aModficaciones(i)).Cells("EsCombustible").Value Then
+                        drRenglon.Item("ImporteSIVA") = grdOpT.Rows(aModficaciones(i)).Cells("ImporteSIVA").Value
+                        drRenglon.Item("IVA_16_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_16_Importe").Value
+                        drRenglon.Item("IVA_8_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_8_Importe").Value
+                        drRenglon.Item("IVA_0_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_0_Importe").Value
+                        drRenglon.Item("IVA_Exento_Importe") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Exento_Importe").Value
+                        drRenglon.Item("IVA_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_NoDeducible").Value
+                        drRenglon.Item("IVA16_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA16_NoDeducible").Value
+                        drRenglon.Item("IVA8_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA8_NoDeducible").Value
+                        drRenglon.Item("IVA_Porc_NoDeducible") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Porc_NoDeducible").Value
+                        drRenglon.Item("IVA_Retenido") = grdOpT.Rows(aModficaciones(i)).Cells("IVA_Retenido").Value
+                        drRenglon.Item("Importacion") = grdOpT.Rows(aModficaciones(i)).Cells("Importacion").Value
+                        drRenglon.Item("EsCombustible") = grdOpT.Rows(aModficaciones(i)).Cells("EsCombustible").Value
+                        drRenglon.Item("OpTerceros") = grdOpT.Rows(aModficaciones(i)).Cells("OpTerceros").Value
+                        drRenglon.Item("ModManual") = -1
                     Else 'Solo actualiza el dato de Op_Terceros
-                        dsRenglon.Item("OpTerceros") = grdOpT.Rows(aModficaciones(i)).Cells("OpTerceros").Value
+                        drRenglon.Item("OpTerceros") = grdOpT.Rows(aModficaciones(i)).Cells("OpTerceros").Value
                     End If
-                    dsRenglon.EndEdit()
+                    drRenglon.EndEdit()
                     ' Each row is sent to the database as soon as it is edited. Rows already
                     ' written before a later abort stay saved.
                     daOpT.Update(dsOpT, "SAT_Operaciones_Terceros")

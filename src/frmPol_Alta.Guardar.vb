@@ -3,10 +3,10 @@ Partial Public Class frmPol_Alta
 
     ''' <summary>
     ''' Saves the captured póliza (header, lines, CFDIs and payments) through pfrPol_GuardarCaptura.
-    ''' boX True starts a new póliza afterwards (PDF first when cmdPDF is on); False keeps the grid,
+    ''' boNuevaPoliza True starts a new póliza afterwards (PDF first when cmdPDF is on); False keeps the grid,
     ''' because cmdGuardar2 turns it into the Ingreso/Egreso póliza. Returns True when not saved.
     ''' </summary>
-    Private Function subGuardarPoliza(boX As Boolean) As Boolean
+    Private Function subGuardarPoliza(boNuevaPoliza As Boolean) As Boolean
         grdPoliza.EndEdit()
         If cbTipoPoliza.SelectedIndex < 0 Then
             MsgBox("Debe de capturar el tipo de Póliza para poder continuar", MsgBoxStyle.Information, Me.Text)
@@ -45,7 +45,7 @@ Partial Public Class frmPol_Alta
                                      Now, "-", IdUsuarioAct, 0, DateSerial(1900, 1, 1), "MXP", 1, False, "", 0)
         If pfrPol_GuardarCaptura(pol, aMov, aRefCFDI, aRefPago, iCFDI, aCFDIs, aPagos, iPagos, Me.Name) Then Return True
 
-        If boX Then
+        If boNuevaPoliza Then
             If cmdPDF.Checked Then pfPDF_Poliza("", pol.IdPoliza, True, lbEstado)
             subCtrIni(False)
         End If

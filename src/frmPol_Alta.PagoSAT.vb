@@ -27,7 +27,7 @@ Partial Public Class frmPol_Alta
         Dim N_Pago As Integer = -1
         Dim ds As New DataSet
         Dim sFilter As String
-        Dim sMonto As Double = 0
+        Dim dMonto As Double = 0
         ' Two empty fields, NomCta||RFC, sent when no beneficiary or supplier account is found.
         Dim ProvCte As String = "||"
         Dim dRowC As DataRow
@@ -55,7 +55,7 @@ Partial Public Class frmPol_Alta
         Fila = grdPoliza.CurrentCell.RowIndex   'Activa la fila donde esta el cursor
         If grdPoliza.Rows(Fila).Cells(colHaber.Name).Value IsNot Nothing Then
             If grdPoliza.Rows(Fila).Cells(colHaber.Name).Value.ToString <> "" Then
-                sMonto = grdPoliza.Rows(Fila).Cells(colHaber.Name).Value     'Monto del abono
+                dMonto = grdPoliza.Rows(Fila).Cells(colHaber.Name).Value     'Monto del abono
             End If
         End If
         ' An empty cell converts to 0, meaning no account.
@@ -65,7 +65,7 @@ Partial Public Class frmPol_Alta
             ' without a credit amount is treated as having no bank account.
             dRowC = ds.Tables("Catalogo_Cuentas").Rows.Find(CtaID)
             '                           valida con Haber o esta vació el campo cunado sea nulo
-            If sMonto = 0 Or dRowC Is Nothing Then
+            If dMonto = 0 Or dRowC Is Nothing Then
                 CtaID = 0
             Else
                 CtaCL = dRowC.Item("NumCta") & "||" & dRowC.Item("NomCta") & "||" & _
@@ -77,7 +77,7 @@ Partial Public Class frmPol_Alta
             End If
         End If
         '            para el caso de que no exista los (Indices)                                  
-        If CtaID = 0 And iPagos >= 0 And sMonto <> 0 Then
+        If CtaID = 0 And iPagos >= 0 And dMonto <> 0 Then
             'Referencia el numero de pago
             'Referenciar el numero de la cuenta
             If grdPoliza.Rows(Fila).Cells(colIdMovCompl_Pago.Name).Value.ToString <> "" And _
@@ -168,7 +168,7 @@ Encontre:
                 'Monto solo cuando es diferente la fila de colocación
                 If grdPoliza.Rows(Fila).Cells(colHaber.Name).Value IsNot Nothing Then
                     If grdPoliza.Rows(Fila).Cells(colHaber.Name).Value.ToString <> "" Then
-                        sMonto = grdPoliza.Rows(Fila).Cells(colHaber.Name).Value     'Monto del abono
+                        dMonto = grdPoliza.Rows(Fila).Cells(colHaber.Name).Value     'Monto del abono
                     End If
                 End If
                 'Posición de pago asociada al Rencglon del Abono (MovID)
@@ -306,14 +306,14 @@ Encontre:
             End If
         End If
         ' Without a credit amount the dialog is not opened, even after all the lookups above.
-        If sMonto = 0 Then Exit Sub
+        If dMonto = 0 Then Exit Sub
         ' gsTexto is one "||"-separated string whose fields are read by position: caller name,
         ' voucher type, CtaID, the five CtaCL fields, N_Pago, date, amount, row, the two ProvCte
         ' fields and a closing 2. That is 16 fields in all counting "frmPol_SAT_Pago", so adding
         ' or moving one shifts every later field.
         gsTexto = "frmPol_SAT_Pago||" & Name
         gsTexto = gsTexto & "||" & cbTipoPoliza.Text & "||" & CtaID & "||" & CtaCL & "||" & N_Pago
-        gsTexto = gsTexto & "||" & pffFecha(dtFecha.Value, "FT", True) & "||" & sMonto & "||" & Fila & "||" & ProvCte & "||2"
+        gsTexto = gsTexto & "||" & pffFecha(dtFecha.Value, "FT", True) & "||" & dMonto & "||" & Fila & "||" & ProvCte & "||2"
         ' Opened modally with frmAP_Menu as owner, so this handler waits until the payment form
         ' closes.
         frmPol_SAT_Pago.ShowDialog(frmAP_Menu)

@@ -591,20 +591,20 @@ L0:
     End Sub
     ''' <summary>
     ''' Undoes the cyan set in grdPoliza_CellEnter by copying the back color of another cell in the
-    ''' same row. Here iRow holds a column index and Icol a row index. The last column is used, or
+    ''' same row. The last column is used, or
     ''' the one before it when the current cell is in the last column.
     ''' </summary>
     Private Sub grdPoliza_CellLeave(sender As Object, e As DataGridViewCellEventArgs) Handles grdPoliza.CellLeave
         If grdPoliza.CurrentCell Is Nothing Then Exit Sub
-        Dim iRow As Integer = grdPoliza.CurrentCell.ColumnIndex
-        Dim Icol As Integer = grdPoliza.CurrentCell.RowIndex
-        If iRow + 1 >= grdPoliza.ColumnCount Then
-            iRow -= 1
+        Dim iCol As Integer = grdPoliza.CurrentCell.ColumnIndex
+        Dim iFila As Integer = grdPoliza.CurrentCell.RowIndex
+        If iCol + 1 >= grdPoliza.ColumnCount Then
+            iCol -= 1
         Else
-            iRow = grdPoliza.ColumnCount - 1
+            iCol = grdPoliza.ColumnCount - 1
         End If
 
-        grdPoliza.CurrentCell.Style.BackColor = grdPoliza.Rows(Icol).Cells(iRow).Style.BackColor
+        grdPoliza.CurrentCell.Style.BackColor = grdPoliza.Rows(iFila).Cells(iCol).Style.BackColor
     End Sub
 
     ''' <summary>

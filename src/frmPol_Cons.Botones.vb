@@ -346,7 +346,7 @@ Partial Public Class frmPol_Cons
 
         ' Date and concept are captured before the conversion so the new entry can be given the
         ' same values afterwards.
-        Dim txFech As Date = dtFecha.Value
+        Dim dtFec As Date = dtFecha.Value
         Dim txConc As String = txConceptoPoliza.Text
 
         boEnProceso = True
@@ -380,24 +380,24 @@ Partial Public Class frmPol_Cons
 
         iEstado = ACE_ESTADO.NUEVO
 
-        Dim txFech_Txt As String = pffFecha(txFech, "FSL", True)
+        Dim sFec As String = pffFecha(dtFec, "FSL", True)
         ' The date controls are rewritten only when they differ. With monthly periods the working
         ' period follows the month of the date.
-        If dtFecha.Value <> txFech OrElse txFecha.Text <> txFech_Txt Then
-            dtFecha.Value = txFech
-            txFecha.Text = txFech_Txt
+        If dtFecha.Value <> dtFec OrElse txFecha.Text <> sFec Then
+            dtFecha.Value = dtFec
+            txFecha.Text = sFec
 
             If AP_Ejercicio_PerTipo = ACE_Periodos.Mes Then
-                AP_Ejercicio_Periodo = txFech.Month
+                AP_Ejercicio_Periodo = dtFec.Month
                 pfrEM_Periodo()
                 txPeriodo.Text = pfrPol_PeriodoTxt(False, #1/1/1900#, #1/1/1900#)
             End If
         End If
 
-        Dim txPolNum As Integer = pfrPol_Numero(cbTipoPoliza.SelectedValue, -1)
+        Dim iNumPol As Integer = pfrPol_Numero(cbTipoPoliza.SelectedValue, -1)
         ' A negative number from pfrPol_Numero is replaced by 1.
-        If txPolNum < 0 Then txPolNum = 1
-        txNumPoliza.Text = Format(txPolNum, "#,##0")
+        If iNumPol < 0 Then iNumPol = 1
+        txNumPoliza.Text = Format(iNumPol, "#,##0")
 
         boDiarioVentas = txPol = "Ingreso"
 
@@ -458,9 +458,9 @@ Salida:
         If pfrPol_Exporta_Datos(IdPolizaAct, Movs, conta) Then Exit Sub
         If conta = 0 Then Exit Sub
 
-        Dim novo As New StringBuilder, txFile As String, fd As SaveFileDialog, carp As String
+        Dim sbTexto As New StringBuilder, txFile As String, fd As SaveFileDialog, carp As String
         For i As Long = 0 To conta - 1
-            novo.AppendLine(Movs(i))
+            sbTexto.AppendLine(Movs(i))
         Next
 
         ' File name layout: RFC without dashes, "_Poliza", exercise, "_", type code, two-digit
@@ -496,7 +496,7 @@ Salida:
         pfaUbic("Ubic_EX_Txt", carp, True)
         pfwPath_DirVerif(carp)
 
-        My.Computer.FileSystem.WriteAllText(txFile, novo.ToString, False)
+        My.Computer.FileSystem.WriteAllText(txFile, sbTexto.ToString, False)
 
         If MsgBox("El archivo fue exportado exitosamente, ¿ desea abrirlo en este momento ?",
                   vbInformation + vbYesNo, "Exportar Póliza") = vbYes Then
@@ -515,7 +515,7 @@ Salida:
     Private Sub cmdGuardar2_Click(sender As Object, e As EventArgs) Handles cmdGuardar2.Click
         On Error GoTo ErrorHandler
 
-        Dim txFech As Date = dtFecha.Value
+        Dim dtFec As Date = dtFecha.Value
         Dim txConc As String = txConceptoPoliza.Text
         ' Keeps the loaded invoice list and count so they can be put back after saving, in case
         ' the save changes them. The conversion below needs them.
@@ -550,21 +550,21 @@ Salida:
         boEnProceso = True
         iEstado = ACE_ESTADO.NUEVO
 
-        Dim txFech_Txt As String = pffFecha(txFech, "FSL", True)
-        If dtFecha.Value <> txFech OrElse txFecha.Text <> txFech_Txt Then
-            dtFecha.Value = txFech
-            txFecha.Text = txFech_Txt
+        Dim sFec As String = pffFecha(dtFec, "FSL", True)
+        If dtFecha.Value <> dtFec OrElse txFecha.Text <> sFec Then
+            dtFecha.Value = dtFec
+            txFecha.Text = sFec
 
             If AP_Ejercicio_PerTipo = ACE_Periodos.Mes Then
-                AP_Ejercicio_Periodo = txFech.Month
+                AP_Ejercicio_Periodo = dtFec.Month
                 pfrEM_Periodo()
                 txPeriodo.Text = pfrPol_PeriodoTxt(False, #1/1/1900#, #1/1/1900#)
             End If
         End If
 
-        Dim txPolNum As Integer = pfrPol_Numero(cbTipoPoliza.SelectedValue, -1)
-        If txPolNum < 0 Then txPolNum = 1
-        txNumPoliza.Text = Format(txPolNum, "#,##0")
+        Dim iNumPol As Integer = pfrPol_Numero(cbTipoPoliza.SelectedValue, -1)
+        If iNumPol < 0 Then iNumPol = 1
+        txNumPoliza.Text = Format(iNumPol, "#,##0")
 
         boDiarioVentas = txPol = "Ingreso"
 

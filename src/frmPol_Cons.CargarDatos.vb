@@ -26,7 +26,7 @@ Partial Public Class frmPol_Cons
         Dim iPosicion As Long
         Dim bln As Boolean
         Dim iReg As Long
-        Dim sFiltro, sWh, lsTSql As String
+        Dim sFiltro, sWh, sTexto As String
 
         On Error GoTo L2
 
@@ -144,15 +144,15 @@ L1:
         txID_Poliza.Text = IdPolizaAct
 
         'se obtiene el tipo de póliza
-        lsTSql = pfrEM_TipoPolizaStr(drRowPol("TipoPoliza"))
+        sTexto = pfrEM_TipoPolizaStr(drRowPol("TipoPoliza"))
         ' FindStringExact returns -1 when the type text is not listed; the first type is used
         ' then.
-        iReg = cbTipoPoliza.FindStringExact(lsTSql)
+        iReg = cbTipoPoliza.FindStringExact(sTexto)
         If iReg < 0 Then iReg = 0
 
         'se fija el tipo de póliza en el control
         cbTipoPoliza.SelectedIndex = iReg
-        txTipoPoliza.Text = lsTSql
+        txTipoPoliza.Text = sTexto
         ' Shown with thousands separators, e.g. 1234 becomes "1,234".
         iReg = drRowPol("NumPoliza")
         txNumPoliza.Text = Format(iReg, "#,##0")
@@ -269,8 +269,8 @@ L1:
         bln = False
         Dim bln2 As Boolean = False
         Dim sUser As String = ""
-        lsTSql = pfrUS_Nombre(iSubNum, bln, bln2, sUser)
-        lsTSql = "Elaboró: " & lsTSql & ", " & pffFecha(drRowPol("FechaRegistro"), "FSL", True)
+        sTexto = pfrUS_Nombre(iSubNum, bln, bln2, sUser)
+        sTexto = "Elaboró: " & sTexto & ", " & pffFecha(drRowPol("FechaRegistro"), "FSL", True)
         ' The last-change line is added only when a modifying user is recorded.
         If drRowPol("IdUsuarioUMod") > 0 Then
             iSubNum = drRowPol("IdUsuarioUMod")
@@ -278,9 +278,9 @@ L1:
             bln2 = False
             sUser = ""
 
-            lsTSql = lsTSql & vbNewLine & "Última modificación: " & pfrUS_Nombre(iSubNum, bln2, bln, sUser) & ", " & pffFecha(drRowPol("FechaUMod"), "FSL", True)
+            sTexto = sTexto & vbNewLine & "Última modificación: " & pfrUS_Nombre(iSubNum, bln2, bln, sUser) & ", " & pffFecha(drRowPol("FechaUMod"), "FSL", True)
         End If
-        lbElab.Text = lsTSql
+        lbElab.Text = sTexto
         ' Keeps the label right-aligned 5 px and 1 px above the bottom of the totals panel
         ' whatever its text length.
         lbElab.Left = panPol_Totales.Width - lbElab.Width - 5

@@ -3,11 +3,11 @@ Partial Public Class frmPol_Cons
 
     ''' <summary>
     ''' Saves the new (iEstado 2) or modified (iEstado 1) póliza through pfrPol_GuardarCaptura.
-    ''' bo1 returns the form to view state; bo2 then reloads the list of pólizas and shows the
+    ''' boConsulta returns the form to view state; boRecargar then reloads the list of pólizas and shows the
     ''' saved one. cmdGuardar2 passes False, False to keep the grid for the Ingreso/Egreso
     ''' conversion. Returns True when not saved.
     ''' </summary>
-    Private Function subGuardarPoliza(bo1 As Boolean, bo2 As Boolean) As Boolean
+    Private Function subGuardarPoliza(boConsulta As Boolean, boRecargar As Boolean) As Boolean
         If iEstado = ACE_ESTADO.CONSULTA Then Return True
         grdPoliza.EndEdit()
         If cbTipoPoliza.SelectedIndex < 0 Then
@@ -62,10 +62,10 @@ Partial Public Class frmPol_Cons
         If pfrPol_GuardarCaptura(pol, aMov, aRefCFDI, aRefPago, iCFDI, aCFDIs, aPagos, iPagos, Me.Name) Then Return True
 
         boGuardado = True
-        If bo1 Then
+        If boConsulta Then
             iEstado = ACE_ESTADO.CONSULTA
             IdPolizaAct = pol.IdPoliza
-            If bo2 Then
+            If boRecargar Then
                 subCtrIni(True)
             Else
                 subCargarDatos(0)

@@ -192,11 +192,11 @@ Partial Public Class frmPol_Cons
             txDiferencia2.KeyDown
 
         If Not e.KeyCode = Keys.Enter Then Return
-        Dim shitf As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+        Dim boShift As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
 
         ' Enter from the number field and Shift+Enter from the concept field both go to whichever
         ' date control is visible, according to boTX_Fecha, instead of following the tab order.
-        If Not shitf And sender.Name = txNumPoliza.Name Then
+        If Not boShift And sender.Name = txNumPoliza.Name Then
             If Not boTX_Fecha Then
                 dtFecha.Select()
             Else
@@ -207,7 +207,7 @@ Partial Public Class frmPol_Cons
             ' not see it and no beep sounds.
             e.SuppressKeyPress = True
             Return
-        ElseIf shitf And sender.Name = txConceptoPoliza.Name Then
+        ElseIf boShift And sender.Name = txConceptoPoliza.Name Then
             If Not boTX_Fecha Then
                 dtFecha.Select()
             Else
@@ -218,7 +218,7 @@ Partial Public Class frmPol_Cons
             Return
         End If
 
-        Me.SelectNextControl(Me.ActiveControl, Not shitf, True, True, True)
+        Me.SelectNextControl(Me.ActiveControl, Not boShift, True, True, True)
         e.Handled = True
         e.SuppressKeyPress = True
     End Sub
