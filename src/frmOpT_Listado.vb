@@ -1066,8 +1066,7 @@ SalirError:
         ' Operaciones_Terceros changed, and the grid is reloaded. The reload leaves edit mode.
         pfrEM_Config_Guardar("OpTA_Calc", "-1")
         pfaActualiza("Operaciones_Terceros", Me.Name)
-        Dim boR As Boolean = subCargarDatos(False)
-        Return boR
+        Return subCargarDatos(False)
 SalirError:
         MsgBox("Error al guardar los datos de las Operaciones de Terceros " &
                vbCrLf & "Error # " & Err.Number & "; " & Err.Description,

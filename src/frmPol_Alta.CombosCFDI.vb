@@ -208,9 +208,7 @@ Partial Public Class frmPol_Alta
         cmdGuardar2.Text = "Guardar y crear Póliza de " & IIf(boDiarioVentas, "Ingreso", "Egreso")
 
         subVerificarEstado()
-        Dim dbTot_Debe As Integer = 0
-        Dim dbTot_Haber As Integer = 0
-        subVerificarTotales(dbTot_Debe, dbTot_Haber)
+        subVerificarTotales(0, 0)
 
         ' For "Egreso" entries, the payment step runs right after the lines are loaded.
         If cbTipoPoliza.Text = "Egreso" Then cmdSAT_Pago_Click(sender, e)
@@ -259,9 +257,7 @@ Partial Public Class frmPol_Alta
         cmdGuardar2.Text = "Guardar y crear Póliza de " & IIf(boDiarioVentas, "Ingreso", "Egreso")
 
         subVerificarEstado()
-        Dim dbTot_Debe As Integer = 0
-        Dim dbTot_Haber As Integer = 0
-        subVerificarTotales(dbTot_Debe, dbTot_Haber)
+        subVerificarTotales(0, 0)
 
         If cbTipoPoliza.Text = "Egreso" Then cmdSAT_Pago_Click(sender, e)
 

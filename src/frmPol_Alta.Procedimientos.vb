@@ -180,10 +180,8 @@ Partial Public Class frmPol_Alta
         chkQuitarCFDIsinMovs.Top = txPeriodo.Top + 3
 
         subVerificarEstado()
-        Dim iIndies As Integer
-        Dim iDebe As Integer
 
-        subVerificarTotales(iIndies, iDebe)
+        subVerificarTotales(0, 0)
 
         boEnProceso = False
         ' Like the pfr helpers, False means success and True means the screen could not be

@@ -204,7 +204,6 @@ Partial Public Class frmPol_Alta
         Dim boCta As Boolean
         Dim sDato As String
         Dim rows() As DataRow
-        Dim dcTotAct_D, dcTotAct_H As Integer
         Dim oNum As Decimal
         Dim dcDiferencia As Decimal
 
@@ -276,9 +275,7 @@ Partial Public Class frmPol_Alta
                 End If
             End If
 
-            dcTotAct_D = 0
-            dcTotAct_H = 0
-            subVerificarTotales(dcTotAct_D, dcTotAct_H)
+            subVerificarTotales(0, 0)
         ElseIf iCol = colHaber.Index Then
             If grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then
                 Dim sHaber As String
@@ -305,9 +302,7 @@ Partial Public Class frmPol_Alta
                 End If
             End If
 
-            dcTotAct_H = 0
-            dcTotAct_D = 0
-            subVerificarTotales(dcTotAct_H, dcTotAct_D)
+            subVerificarTotales(0, 0)
         End If
 
         ' Rows without a movement id get a negative id based on their position. Row 0 gets -1 and

@@ -706,9 +706,7 @@ L0:
                     End If
                 End If
             End If
-            Dim iPri1 As Integer = 0
-            Dim iPri2 As Integer = 0
-            subVerificarTotales(iPri1, iPri2)
+            subVerificarTotales(0, 0)
         ElseIf iCol = colHaber.Index Then
             If grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then
                 Dim sVal As String = Replace(grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value, ",", "")
@@ -730,9 +728,7 @@ L0:
                     End If
                 End If
             End If
-            Dim iPri1 As Integer = 0
-            Dim iPri2 As Integer = 0
-            subVerificarTotales(iPri2, iPri1)
+            subVerificarTotales(0, 0)
         End If
         boEnProceso = False
         subVerificarEstado(False)
@@ -1028,9 +1024,7 @@ L0:
 
         subVerificarEstado(True)
 
-        Dim iPri1 As Integer = 0
-        Dim iPri2 As Integer = 0
-        subVerificarTotales(iPri1, iPri2)
+        subVerificarTotales(0, 0)
 
         ' Pins the label to the bottom right of the totals panel, 5 px from the right edge and 1
         ' px from the bottom.

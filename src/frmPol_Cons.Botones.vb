@@ -281,8 +281,7 @@ Partial Public Class frmPol_Cons
 
         subVerificarEstado(False)
 
-        Dim iTotalCargo As Integer = 0, iTotalAbono As Integer = 0
-        subVerificarTotales(iTotalCargo, iTotalAbono)
+        subVerificarTotales(0, 0)
 
         ' Expense entries go straight on to the payment step.
         If Me.cbTipoPoliza.Text = "Egreso" Then

@@ -287,8 +287,7 @@ Err_cmdEliminar_Click:
         subVerificarEstado(True)
 
         '-- Inicializar Totales
-        Dim iDebe As Integer = 0 : Dim iHaber As Integer = 0
-        subVerificarTotales(iDebe, iHaber)
+        subVerificarTotales(0, 0)
 
         ' boEnProceso is cleared only here, after grid, state and totals are set.
         boEnProceso = False

@@ -59,10 +59,8 @@ Partial Public Class frmPol_Cons
         subVerificarEstado(False)
 
         'Realizar totales
-        Dim iTot1 As Integer = 0
-        Dim iTot2 As Integer = 0
 
-        subVerificarTotales(iTot1, iTot2)
+        subVerificarTotales(0, 0)
 
         ' Egreso entries go straight on to the payment step after the totals are recalculated.
         If cbTipoPoliza.Text = "Egreso" Then

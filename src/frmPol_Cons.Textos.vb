@@ -85,8 +85,7 @@ Partial Public Class frmPol_Cons
 
                     End If
                 End If
-                Dim iDebe, iHaber As Integer
-                subVerificarTotales(iDebe, iHaber)
+                subVerificarTotales(0, 0)
 
             Case colHaber.Index
                 If grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then
@@ -117,8 +116,7 @@ Partial Public Class frmPol_Cons
 
                     End If
                 End If
-                Dim iDebe, iHaber As Integer
-                subVerificarTotales(iHaber, iDebe)
+                subVerificarTotales(0, 0)
 
         End Select
 

@@ -226,9 +226,7 @@ Public Class frmPol_SdoIni
 
         ' Totals are recomputed so SUMAN and DIFERENCIA match the remaining rows.
         If grdPoliza.Rows.Count > 0 Then grdPoliza.Rows(0).Selected = True
-        Dim iDebe As Integer = 0
-        Dim iHaber As Integer = 0
-        subVerificarTotales(iDebe, iHaber)
+        subVerificarTotales(0, 0)
         boEnProceso = False
     End Sub
 
@@ -340,9 +338,7 @@ Public Class frmPol_SdoIni
                 If MsgBox("¿ Desea confirmar la eliminación de los Saldos Iniciales del Ejercicio ?", vbYesNo + vbCritical, Me.Text) = vbNo Then Exit Sub
 
                 grdPoliza.Rows.Clear()
-                Dim iDebe As Integer = 0
-                Dim iHaber As Integer = 0
-                subVerificarTotales(iDebe, iHaber)
+                subVerificarTotales(0, 0)
 
                 subGuardarPoliza()
                 If iEstado > 0 Then Exit Sub
@@ -820,9 +816,7 @@ L2:
                     If grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colDebe.Name).Value.ToString <> "" AndAlso
                         grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value = ""
                 End If
-                Dim iDebe As Integer = 0
-                Dim iHaber As Integer = 0
-                subVerificarTotales(iDebe, iHaber)
+                subVerificarTotales(0, 0)
             Case colHaber.Index
                 If grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then
                     Dim sNum As String = Replace(CStr(grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value), ",", "", 1, -1, CompareMethod.Text)
@@ -841,9 +835,7 @@ L2:
                         grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colDebe.Name).Value = ""
 
                 End If
-                Dim iDebe As Integer = 0
-                Dim iHaber As Integer = 0
-                subVerificarTotales(iHaber, iDebe)
+                subVerificarTotales(0, 0)
         End Select
         boEnProceso = False
         subVerificarEstado(False)
@@ -1116,9 +1108,7 @@ L2:
 
         subVerificarEstado(True)
 
-        Dim iDebe As Integer = 0
-        Dim iHaber As Integer = 0
-        subVerificarTotales(iDebe, iHaber)
+        subVerificarTotales(0, 0)
 
         lbElab.Left = panPol_Totales.Width - lbElab.Width - 5
         lbElab.Top = panPol_Totales.Height - lbElab.Height - 1
