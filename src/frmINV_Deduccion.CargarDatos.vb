@@ -13,7 +13,7 @@ Partial Class frmINV_Deduccion
         On Error GoTo Err_Carga
         boPendiente = False
         boEnProceso = True
-        Dim iAño As Integer = CInt(AP_Ejercicio)
+        Dim iAño As Integer = AP_Ejercicio
         If boInicio Then
             dtPeriodo.MinDate = DateSerial(iAño, 1, 1)
             dtPeriodo.MaxDate = DateSerial(iAño, 12, 31)

@@ -14,7 +14,7 @@ Partial Class frmOpT_Exporta
         On Error GoTo Err_Carga
         boPendiente = False
         boEnProceso = True
-        Dim iAño As Integer = CInt(modDef.AP_Ejercicio)
+        Dim iAño As Integer = modDef.AP_Ejercicio
         If boInicio Then
             dtPeriodo.MinDate = DateSerial(iAño, 1, 1)
             dtPeriodo.MaxDate = DateSerial(iAño, 12, 31)

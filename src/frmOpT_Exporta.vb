@@ -111,7 +111,7 @@ Public Class frmOpT_Exporta
         On Error GoTo L0
         Dim iCtasCuantos As Integer = grdOpT.Rows.Count
         If iCtasCuantos = 0 Then
-            MsgBox("No existe nada a exportar", MsgBoxStyle.Critical, CType(Me, System.Windows.Forms.Form).Text)
+            MsgBox("No existe nada a exportar", MsgBoxStyle.Critical, Me.Text)
             Exit Sub
         End If
 
@@ -336,14 +336,14 @@ Public Class frmOpT_Exporta
 
         My.Computer.FileSystem.WriteAllText(sNomArch, sSQL, False, System.Text.Encoding.ASCII)
 
-        If MsgBox("El " & cmdEnvioSAT.Text & " se ha realizado con éxito." & vbCrLf & "¿ Desea abrir el archivo para verificarlo ?", MsgBoxStyle.Information Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.YesNo, CType(Me, System.Windows.Forms.Form).Text) = MsgBoxResult.Yes Then
+        If MsgBox("El " & cmdEnvioSAT.Text & " se ha realizado con éxito." & vbCrLf & "¿ Desea abrir el archivo para verificarlo ?", MsgBoxStyle.Information Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.YesNo, Me.Text) = MsgBoxResult.Yes Then
             pfw_Archivo_Abrir(sNomArch)
         End If
 
         Exit Sub
 
 L0:
-        MsgBox("Error al generar el archivo para envío de la información de la DIOT" & vbCrLf & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, CType(Me, System.Windows.Forms.Form).Text)
+        MsgBox("Error al generar el archivo para envío de la información de la DIOT" & vbCrLf & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
 
         Exit Sub
         Resume
@@ -352,7 +352,7 @@ L0:
 
     Private Sub cmdExpExcel_Click(sender As System.Object, e As System.EventArgs) Handles cmdExpExcel.Click
         Dim sSubTitulo As String = lbPeriodo.Text & " " & IIf(boCB_Periodo, cbPeriodo.Text, dtPeriodo.Text)
-        Dim sSubTitulos() As String = {CType(Me, System.Windows.Forms.Form).Text, sSubTitulo}
+        Dim sSubTitulos() As String = {Me.Text, sSubTitulo}
         pfcEX_Excel(sSubTitulos, grdOpT, New String() {}, 0, "", False, True, False)
     End Sub
 

@@ -58,7 +58,7 @@ Public Class frmPol_Movs
         Else
             Clipboard.Clear()
             Clipboard.SetText(Me.ActiveControl.Text)
-            If CType(Me.ActiveControl, Control).Enabled Then
+            If Me.ActiveControl.Enabled Then
                 Me.ActiveControl.Text = ""
             End If
         End If
@@ -129,7 +129,7 @@ Public Class frmPol_Movs
     End Sub
 
     Private Sub cmdPegar_Click(sender As System.Object, e As System.EventArgs) Handles cmdPegar.Click
-        If CType(Me.ActiveControl, Control).Enabled Then
+        If Me.ActiveControl.Enabled Then
             Me.ActiveControl.Text = Clipboard.GetText
         End If
     End Sub
