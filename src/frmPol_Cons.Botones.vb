@@ -603,7 +603,7 @@ ErrorHandler:
         Dim sCFDIsMov As String = pfrEM_Config("CFDIsmov")
         ' The option to drop invoices without movements appears only when the "CFDIsmov" setting
         ' is "movs" or "smov".
-        chkQuitarCFDIsinMovs.Visible = (sCFDIsMov = "movs" Or sCFDIsMov = "smov") And iEstado > 0
+        chkQuitarCFDIsinMovs.Visible = (sCFDIsMov = "movs" Or sCFDIsMov = "smov") And iEstado > ACE_ESTADO.CONSULTA
 
     End Sub
     Private Sub cmdMov_Anterior_Click(sender As Object, e As EventArgs) Handles cmdMov_Anterior.Click

@@ -38,7 +38,7 @@ Partial Public Class frmPol_Cons
         iPosicion = 0
         ' Loading always returns the form to view mode (iEstado 0) and empties the invoice and
         ' payment arrays; -1 counts mean none attached.
-        iEstado = 0
+        iEstado = ACE_ESTADO.CONSULTA
         ReDim aCFDIs(0 To 14, 0 To 0)
         iCFDI = -1
         ReDim aPagos(0 To 0)
@@ -313,54 +313,54 @@ L4:
         If boVerifTotal = True Then
             'se habilitan los controles de acuerdo al estado
             '20201109
-            cmdGuardar.Enabled = iEstado <> 0 And AP_Cierre_Ejercicio = False
-            cmdGuardar.Visible = iEstado <> 0
+            cmdGuardar.Enabled = iEstado <> ACE_ESTADO.CONSULTA And AP_Cierre_Ejercicio = False
+            cmdGuardar.Visible = iEstado <> ACE_ESTADO.CONSULTA
             'cmdGuardar2 y cmdCreaIE
-            cmdGuardar2.Enabled = iEstado <> 0 And cbTipoPoliza.Text = "Diario" And AP_Cierre_Ejercicio = False
-            cmdGuardar2.Visible = iEstado <> 0 And cbTipoPoliza.Text = "Diario"
+            cmdGuardar2.Enabled = iEstado <> ACE_ESTADO.CONSULTA And cbTipoPoliza.Text = "Diario" And AP_Cierre_Ejercicio = False
+            cmdGuardar2.Visible = iEstado <> ACE_ESTADO.CONSULTA And cbTipoPoliza.Text = "Diario"
             cmdGuardar2.Text = "Guardar y crear Póliza de " & If(boDiarioVentas, "Ingreso", "Egreso")
-            cmdDeshacer.Enabled = iEstado <> 0
-            cmdDeshacer.Visible = iEstado <> 0
-            cmdModificar.Enabled = iEstado = 0 And AP_Cierre_Ejercicio = False
-            cmdModificar.Visible = iEstado = 0
-            cmdCreaIE.Visible = iEstado = 0 And cbTipoPoliza.Text = "Diario" And AP_Cierre_Ejercicio = False
+            cmdDeshacer.Enabled = iEstado <> ACE_ESTADO.CONSULTA
+            cmdDeshacer.Visible = iEstado <> ACE_ESTADO.CONSULTA
+            cmdModificar.Enabled = iEstado = ACE_ESTADO.CONSULTA And AP_Cierre_Ejercicio = False
+            cmdModificar.Visible = iEstado = ACE_ESTADO.CONSULTA
+            cmdCreaIE.Visible = iEstado = ACE_ESTADO.CONSULTA And cbTipoPoliza.Text = "Diario" And AP_Cierre_Ejercicio = False
             cmdCreaIE.Text = "Crear Póliza " & If(boDiarioVentas, "Ingreso", "Egreso")
             Me.cmdCreaIE_Movs.Text = "Crea Póliza con Movimiento de Banco por " & If(boDiarioVentas, "Ingreso", "Egreso")
             '20210113
-            cmdXML.Visible = iEstado <> 0
+            cmdXML.Visible = iEstado <> ACE_ESTADO.CONSULTA
             cmdPol_Primera.Enabled = iPolizaRegAct >= 1
             cmdPol_Anterior.Enabled = iPolizaRegAct >= 1
             cmdPol_Siguiente.Enabled = iPolizaRegAct < iNumEje - 1
             cmdPol_Ultima.Enabled = iPolizaRegAct < iNumEje - 1
             'se desplazan los registros
-            cmdPol_Primera.Visible = iEstado = 0
-            cmdPol_Anterior.Visible = iEstado = 0
-            cmdPol_Siguiente.Visible = iEstado = 0
-            cmdPol_Ultima.Visible = iEstado = 0
+            cmdPol_Primera.Visible = iEstado = ACE_ESTADO.CONSULTA
+            cmdPol_Anterior.Visible = iEstado = ACE_ESTADO.CONSULTA
+            cmdPol_Siguiente.Visible = iEstado = ACE_ESTADO.CONSULTA
+            cmdPol_Ultima.Visible = iEstado = ACE_ESTADO.CONSULTA
             'se realizan acciones
-            cmdPol_Eliminar.Visible = iEstado = 0 And AP_Cierre_Ejercicio = False
-            cmdPol_Nuevo.Visible = iEstado = 0 And AP_Cierre_Ejercicio = False
-            tsssss2.Visible = iEstado = 0
+            cmdPol_Eliminar.Visible = iEstado = ACE_ESTADO.CONSULTA And AP_Cierre_Ejercicio = False
+            cmdPol_Nuevo.Visible = iEstado = ACE_ESTADO.CONSULTA And AP_Cierre_Ejercicio = False
+            tsssss2.Visible = iEstado = ACE_ESTADO.CONSULTA
 
             'se verifica si se agregan filas
-            grdPoliza.AllowUserToAddRows = iEstado <> 0
+            grdPoliza.AllowUserToAddRows = iEstado <> ACE_ESTADO.CONSULTA
 
             'se verifica si se quita el combo
-            cbPoliza.Enabled = iEstado = 0
-            cbPoliza.Visible = iEstado = 0
-            lbPoliza.Visible = iEstado = 0
+            cbPoliza.Enabled = iEstado = ACE_ESTADO.CONSULTA
+            cbPoliza.Visible = iEstado = ACE_ESTADO.CONSULTA
+            lbPoliza.Visible = iEstado = ACE_ESTADO.CONSULTA
             'se verifica si se quita el combo
-            cbMostrarPeriodo.Enabled = iEstado = 0
-            cbMostrarPeriodo.Visible = iEstado = 0
-            lbMostrarPeriodo.Visible = iEstado = 0
+            cbMostrarPeriodo.Enabled = iEstado = ACE_ESTADO.CONSULTA
+            cbMostrarPeriodo.Visible = iEstado = ACE_ESTADO.CONSULTA
+            lbMostrarPeriodo.Visible = iEstado = ACE_ESTADO.CONSULTA
 
             'se habilitan los datos de la póliza
-            cbTipoPoliza.Enabled = iEstado > 1 And iCFDI < 0 And iPagos < 0
-            cbTipoPoliza.Visible = iEstado > 1 And iCFDI < 0 And iPagos < 0
-            lbTipoPoliza.Visible = iEstado > 0
+            cbTipoPoliza.Enabled = iEstado > ACE_ESTADO.MODIFICAR And iCFDI < 0 And iPagos < 0
+            cbTipoPoliza.Visible = iEstado > ACE_ESTADO.MODIFICAR And iCFDI < 0 And iPagos < 0
+            lbTipoPoliza.Visible = iEstado > ACE_ESTADO.CONSULTA
 
             For Each ctr As TextBox In panPol_Datos.Controls.OfType(Of TextBox)()
-                Dim boReadOnly As Boolean = iEstado = 0
+                Dim boReadOnly As Boolean = iEstado = ACE_ESTADO.CONSULTA
                 Select Case ctr.Name
                     Case txID_Poliza.Name
                         ctr.Visible = False
@@ -375,44 +375,44 @@ L4:
                         ' And binds tighter than Or: this reads iEstado = 1 Or ((invoices or
                         ' payments attached) And iEstado > 1), the reverse of the combo's
                         ' condition above.
-                        ctr.Visible = iEstado = 1 Or (iCFDI >= 0 Or iPagos >= 0) And iEstado > 1
+                        ctr.Visible = iEstado = ACE_ESTADO.MODIFICAR Or (iCFDI >= 0 Or iPagos >= 0) And iEstado > ACE_ESTADO.MODIFICAR
                 End Select
                 ctr.ReadOnly = boReadOnly
                 ctr.BackColor = IIf(boReadOnly, Color.AliceBlue, Color.White)
             Next
 
             'se habilita grdPoliza
-            grdPoliza.ReadOnly = iEstado = 0
+            grdPoliza.ReadOnly = iEstado = ACE_ESTADO.CONSULTA
 
             'se habilita la columna Id
-            colNumCuenta.ReadOnly = iEstado = 0
-            colNomCuenta.ReadOnly = iEstado = 0
-            colConcepto.ReadOnly = iEstado = 0
-            colDebe.ReadOnly = iEstado = 0
-            colHaber.ReadOnly = iEstado = 0
+            colNumCuenta.ReadOnly = iEstado = ACE_ESTADO.CONSULTA
+            colNomCuenta.ReadOnly = iEstado = ACE_ESTADO.CONSULTA
+            colConcepto.ReadOnly = iEstado = ACE_ESTADO.CONSULTA
+            colDebe.ReadOnly = iEstado = ACE_ESTADO.CONSULTA
+            colHaber.ReadOnly = iEstado = ACE_ESTADO.CONSULTA
             'se verifica si se quitan los botones
             '20200103
-            cmdMov_Elim.Visible = iEstado <> 0
-            cmdMov_Nuevo.Enabled = iEstado <> 0
+            cmdMov_Elim.Visible = iEstado <> ACE_ESTADO.CONSULTA
+            cmdMov_Nuevo.Enabled = iEstado <> ACE_ESTADO.CONSULTA
 
             '20201109
-            lbElab.Visible = iEstado = 0
+            lbElab.Visible = iEstado = ACE_ESTADO.CONSULTA
 
 
             '20210115
-            cmdCFDI.Visible = iCFDI >= 0 Or iEstado = 0
+            cmdCFDI.Visible = iCFDI >= 0 Or iEstado = ACE_ESTADO.CONSULTA
 
-            cmdPDF.Visible = iEstado = 0
+            cmdPDF.Visible = iEstado = ACE_ESTADO.CONSULTA
             cmdImpPoliza.Visible = False ' se deshabilita 20180417
-            cmdCFDI_Carga.Visible = iEstado <> 0
+            cmdCFDI_Carga.Visible = iEstado <> ACE_ESTADO.CONSULTA
 
-            cmdExportar.Visible = iEstado = 0
+            cmdExportar.Visible = iEstado = ACE_ESTADO.CONSULTA
 
         Else
             'se habilitan los datos de la póliza
-            cbTipoPoliza.Enabled = iEstado > 1 And iCFDI < 0 And iPagos < 0
-            cbTipoPoliza.Visible = iEstado > 1 And iCFDI < 0 And iPagos < 0
-            txTipoPoliza.Visible = iEstado = 1 Or (iCFDI >= 0 Or iPagos >= 0) And iEstado > 1
+            cbTipoPoliza.Enabled = iEstado > ACE_ESTADO.MODIFICAR And iCFDI < 0 And iPagos < 0
+            cbTipoPoliza.Visible = iEstado > ACE_ESTADO.MODIFICAR And iCFDI < 0 And iPagos < 0
+            txTipoPoliza.Visible = iEstado = ACE_ESTADO.MODIFICAR Or (iCFDI >= 0 Or iPagos >= 0) And iEstado > ACE_ESTADO.MODIFICAR
         End If
 
         'se determinan los estados de los botones de movimientos
@@ -427,19 +427,19 @@ L4:
         cmdMov_Siguiente.Enabled = iNumEje < iPosicion - 1
         cmdMov_Ultimo.Enabled = iNumEje < iPosicion - 1
         'se verifica si se habilita el botón de elimnar
-        cmdMov_Elim.Enabled = iNumEje < iPosicion - 1 And iEstado <> 0
-        cmdMov_Nuevo.Enabled = iNumEje < iPosicion - 1 And iEstado <> 0
+        cmdMov_Elim.Enabled = iNumEje < iPosicion - 1 And iEstado <> ACE_ESTADO.CONSULTA
+        cmdMov_Nuevo.Enabled = iNumEje < iPosicion - 1 And iEstado <> ACE_ESTADO.CONSULTA
         lbMovs.Text = "Movimientos :  " & iNumEje + 1 & " de " & iPosicion
 
 
         ' The payment button is only for Egreso vouchers. In view mode it appears only when
         ' payments exist; in edit mode it always appears.
-        cmdSAT_Pago.Visible = cbTipoPoliza.Text = "Egreso" AndAlso If(iEstado = 0, iPagos >= 0, iEstado > 0)
+        cmdSAT_Pago.Visible = cbTipoPoliza.Text = "Egreso" AndAlso If(iEstado = ACE_ESTADO.CONSULTA, iPagos >= 0, iEstado > ACE_ESTADO.CONSULTA)
 
         If (cbTipoPoliza.Text = "Egreso") = False Then
             cmdSAT_Pago.Enabled = False
         Else
-            If iEstado > 0 Then
+            If iEstado > ACE_ESTADO.CONSULTA Then
                 ' In edit mode it is enabled on every real row but not on the placeholder row.
                 If iNumEje + 1 < iPosicion Then
                     cmdSAT_Pago.Enabled = True
@@ -457,7 +457,7 @@ L4:
                 cmdSAT_Pago.Enabled = dbIdPago <> 0
             End If
         End If
-        If iEstado = 0 Then chkQuitarCFDIsinMovs.Visible = False
+        If iEstado = ACE_ESTADO.CONSULTA Then chkQuitarCFDIsinMovs.Visible = False
 
     End Sub
 
@@ -494,7 +494,7 @@ L4:
             colNomCuenta.ValueMember = "IdCta"
 
             'se cargan los datos de registro
-        ElseIf iEstado = 0 Then
+        ElseIf iEstado = ACE_ESTADO.CONSULTA Then
             If boSoloPoliza = True Then
                 subCargarDatos(0)
             Else
@@ -529,7 +529,7 @@ L4:
 
         ' While editing, choosing another voucher is refused; choosing the same one only brings
         ' the form forward.
-        If iEstado <> 0 Then
+        If iEstado <> ACE_ESTADO.CONSULTA Then
             If IdPolizaAct <> IdPolizaNueva Then
                 MsgBox("La Póliza actual se encuentra en una modificación y no puede ser cancelada para seleccionar una póliza diferente", MsgBoxStyle.Critical, Me.Text)
                 Exit Sub

@@ -33,7 +33,7 @@ Partial Public Class frmPol_Cons
             Exit Sub
         End If
 
-        If iEstado <> 0 Then Exit Sub       'Salir si está en proceso de modificación
+        If iEstado <> ACE_ESTADO.CONSULTA Then Exit Sub       'Salir si está en proceso de modificación
 
         ' Fill refreshes dsPol so Rows.Find sees the latest rows; Find needs the table to have a
         ' primary key.
@@ -159,7 +159,7 @@ Err_cmdEliminar_Click:
         End If
 
         '== Verifica que esté en modo Despliegue
-        If iEstado <> 0 Then Exit Sub
+        If iEstado <> ACE_ESTADO.CONSULTA Then Exit Sub
 
         boEnProceso = True
         ' -1 marks an entry not yet saved; the filter "IdPoliza = -1" below then loads an empty
@@ -283,7 +283,7 @@ Err_cmdEliminar_Click:
         iPagos = -1
 
         '-- Estado: Nuevo Registro
-        iEstado = 2
+        iEstado = ACE_ESTADO.NUEVO
         subVerificarEstado(True)
 
         '-- Inicializar Totales
@@ -297,12 +297,12 @@ Err_cmdEliminar_Click:
 
 #Region " Comandos: Navegación "
     Private Sub cmdPol_Siguiente_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPol_Siguiente.Click
-        If iEstado <> 0 Then Exit Sub       'Salir si está en proceso de modificación
+        If iEstado <> ACE_ESTADO.CONSULTA Then Exit Sub       'Salir si está en proceso de modificación
         subCargarDatos(1)
     End Sub
 
     Private Sub cmdPol_Ultima_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPol_Ultima.Click
-        If iEstado <> 0 Then Exit Sub       'Salir si está en proceso de modificación
+        If iEstado <> ACE_ESTADO.CONSULTA Then Exit Sub       'Salir si está en proceso de modificación
         subCargarDatos(dsPol.Tables("Poliza").Rows.Count)
     End Sub
 #End Region
@@ -323,9 +323,9 @@ Err_cmdEliminar_Click:
         '-- Verifica que exista un documento en la Póliza
         If Me.grdPoliza.CurrentCell Is Nothing Then Exit Sub
 
-        If grdPoliza.RowCount < 1 And iEstado > 0 Then Exit Sub
+        If grdPoliza.RowCount < 1 And iEstado > ACE_ESTADO.CONSULTA Then Exit Sub
         ' In consult mode the dialog only opens when payments are loaded.
-        If iEstado = 0 And iPagos < 0 Then Exit Sub
+        If iEstado = ACE_ESTADO.CONSULTA And iPagos < 0 Then Exit Sub
 
         '== Localizar el Primer Documento del registro de Compl Pago ==
         '-- Declaraciones de Variables del Detalle de la Póliza
@@ -365,7 +365,7 @@ Err_cmdEliminar_Click:
         iNumCtaB = grdPoliza.Rows(i).Cells(Me.colNumCuenta.Name).Value
 
         '-- Verificar si está en Edición
-        If iEstado = 0 Then
+        If iEstado = ACE_ESTADO.CONSULTA Then
             '-- VALIDACIÓN: Verificar que el renglón contenga un compl de pago (IdMovCompl_Pago.Value)
             If grdPoliza.Rows(i).Cells(Me.colIdMovCompl_Pago.Name).Value.ToString = "" Then
                 grdPoliza.Rows(i).Cells(Me.colIdMovCompl_Pago.Name).Value = 0
@@ -382,7 +382,7 @@ Err_cmdEliminar_Click:
             Next
 
             If iIdSAT_Pago = -1 Then Exit Sub               'Subrutina No Proceso
-        ElseIf iEstado >= 1 And iPagos >= 0 Then
+        ElseIf iEstado >= ACE_ESTADO.MODIFICAR And iPagos >= 0 Then
             '-- VALIDACIÓN: Verificar que el renglón contenga un compl de pago (IdMovCompl_Pago.Value)
             If grdPoliza.Rows(i).Cells(Me.colIdMovCompl_Pago.Name).Value.ToString = "" Then grdPoliza.Rows(i).Cells(Me.colIdMovCompl_Pago.Name).Value = 0
 

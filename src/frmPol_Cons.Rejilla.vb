@@ -6,7 +6,7 @@ Partial Public Class frmPol_Cons
 #End Region
 
     Private Sub cmdXML_Click(sender As System.Object, e As System.EventArgs) Handles cmdXML.Click
-        If iEstado = 0 Then Exit Sub
+        If iEstado = ACE_ESTADO.CONSULTA Then Exit Sub
 
         If cbTipoPoliza.SelectedIndex = -1 Then
             MsgBox("Debe de capturar el tipo de Póliza para poder continuar", 64, Me.Text)
@@ -49,7 +49,7 @@ Partial Public Class frmPol_Cons
         txTipoPoliza.Text = cbTipoPoliza.Text
         ' Once iCFDI or iPagos is 0 or more, the entry type is locked. The second save button
         ' appears only for Diario entries and names Ingreso for sales, Egreso otherwise.
-        cmdCFDI.Visible = iCFDI >= 0 Or iEstado = 0
+        cmdCFDI.Visible = iCFDI >= 0 Or iEstado = ACE_ESTADO.CONSULTA
         cbTipoPoliza.Enabled = iCFDI < 0 And iPagos < 0
         cmdGuardar2.Visible = iCFDI >= 0 And cbTipoPoliza.Text = "Diario"
         cmdGuardar2.Enabled = iCFDI >= 0
@@ -120,7 +120,7 @@ Partial Public Class frmPol_Cons
     Private Sub dtFecha_Validating(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles dtFecha.Validating
         ' iEstado = 0 is the same state in which closing asks nothing, so date changes are not
         ' processed then.
-        If iEstado = 0 Then Exit Sub
+        If iEstado = ACE_ESTADO.CONSULTA Then Exit Sub
         boEnProceso = True
 
         Dim dtFecha As DateTime = Me.dtFecha.Value()
@@ -154,7 +154,7 @@ Partial Public Class frmPol_Cons
     ''' finds the text equal and skips.
     ''' </summary>
     Private Sub dtFecha_ValueChanged(sender As System.Object, e As System.EventArgs) Handles dtFecha.ValueChanged
-        If iEstado = 0 Then Exit Sub
+        If iEstado = ACE_ESTADO.CONSULTA Then Exit Sub
         boEnProceso = True
         Dim dtFecha As DateTime = Me.dtFecha.Value()
         Dim sFecha As String = pffFecha(dtFecha, "FSL", True)
@@ -185,7 +185,7 @@ Partial Public Class frmPol_Cons
 
     Private Sub frmPol_Cons_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         'se debe de pedir permiso si se realizaron cambios
-        If iEstado <> 0 And boGuardado = False Then
+        If iEstado <> ACE_ESTADO.CONSULTA And boGuardado = False Then
             If MsgBox("No se han guardado las modificaciones realizadas a la pantalla de " & Me.Text & vbCrLf & "¿ Desea salir sin guardar las modificaciones realizadas ?", 48 + 4, Me.Text) <> vbYes Then
                 e.Cancel = True
                 Exit Sub
@@ -247,7 +247,7 @@ ErrorHandler:
 
 #Region "Subs para Actualizar la variable de Estado"
     Private Sub grd_cb_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
-        If boEnProceso Or iEstado = 0 Then Exit Sub
+        If boEnProceso Or iEstado = ACE_ESTADO.CONSULTA Then Exit Sub
         Dim cbX As ComboBox = CType(sender, ComboBox)
         If cbX.Items.Count < 0 Then Exit Sub
         If cbX.SelectedIndex < 0 Then Exit Sub

@@ -4,7 +4,7 @@ Partial Public Class frmPol_Cons
     Inherits System.Windows.Forms.Form
 
     Private Sub grdPoliza_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles grdPoliza.Validating
-        If boEnProceso Or iEstado = 0 Then Return
+        If boEnProceso Or iEstado = ACE_ESTADO.CONSULTA Then Return
         If grdPoliza.CurrentCell Is Nothing Then Return
         If grdPoliza.CurrentCell.Value Is Nothing Then Return
 
@@ -126,7 +126,7 @@ Partial Public Class frmPol_Cons
 
     Private Sub lbPeriodo_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbPeriodo.DoubleClick
         ' Double-clicking the period label shows the checkbox only while adding or modifying.
-        chkQuitarCFDIsinMovs.Visible = (iEstado > 0)
+        chkQuitarCFDIsinMovs.Visible = (iEstado > ACE_ESTADO.CONSULTA)
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
@@ -227,7 +227,7 @@ Partial Public Class frmPol_Cons
 
         Dim txBase As TextBox = CType(sender, TextBox)
 
-        If iEstado = 0 Then Return
+        If iEstado = ACE_ESTADO.CONSULTA Then Return
         ' A text box with no name is taken as the grid's cell editor; in the concept column every
         ' key is allowed.
         If txBase.Name = "" Then
@@ -292,7 +292,7 @@ Partial Public Class frmPol_Cons
     End Sub
 
     Private Sub txFecha_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txFecha.Validating
-        If boEnProceso Or iEstado = 0 Then Return
+        If boEnProceso Or iEstado = ACE_ESTADO.CONSULTA Then Return
 
         Dim boFecha_Err, boRes As Boolean
         boFecha_Err = False
@@ -345,7 +345,7 @@ Partial Public Class frmPol_Cons
     End Sub
 
     Private Sub txNumPoliza_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txNumPoliza.Validating
-        If boEnProceso Or iEstado = 0 Then Return
+        If boEnProceso Or iEstado = ACE_ESTADO.CONSULTA Then Return
 
         Dim sDato As String
         Dim sNumero As String
@@ -502,7 +502,7 @@ Partial Public Class frmPol_Cons
             txFecha.Top = dtFecha.Top
 
             boEnProceso = True
-            iEstado = 0
+            iEstado = ACE_ESTADO.CONSULTA
 
             If pfrEM_TipoPolizas(cbTipoPoliza) Then Return True
             If AP_Ejercicio_PerTipo = 0 Then
