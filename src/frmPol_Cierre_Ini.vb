@@ -140,12 +140,12 @@ Public Class frmPol_Cierre_Ini
     Private Sub cmdGuardar_Click(sender As Object, e As EventArgs) Handles cmdGuardar.Click
         ' Both accounts must be chosen before the closing screen opens.
         If IdCtaUtilidad <= 0 Then
-            MsgBox("Es necesario que capture la cuenta de la utilidad fiscal del ejercicio", 16, Me.Text)
+            MsgBox("Es necesario que capture la cuenta de la utilidad fiscal del ejercicio", MsgBoxStyle.Critical, Me.Text)
             cbCC_Nom_Util.Focus()
             Exit Sub
         End If
         If IdCtaPerdida <= 0 Then
-            MsgBox("Es necesario que capture la cuenta de la perdida fiscal del ejercicio", 16, Me.Text)
+            MsgBox("Es necesario que capture la cuenta de la perdida fiscal del ejercicio", MsgBoxStyle.Critical, Me.Text)
             cbCC_Nom_Perd.Focus()
             Exit Sub
         End If

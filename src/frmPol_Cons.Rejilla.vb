@@ -9,7 +9,7 @@ Partial Public Class frmPol_Cons
         If iEstado = ACE_ESTADO.CONSULTA Then Exit Sub
 
         If cbTipoPoliza.SelectedIndex = -1 Then
-            MsgBox("Debe de capturar el tipo de Póliza para poder continuar", 64, Me.Text)
+            MsgBox("Debe de capturar el tipo de Póliza para poder continuar", MsgBoxStyle.Information, Me.Text)
             cbTipoPoliza.DroppedDown = True
             cbTipoPoliza.Select()
             Exit Sub
@@ -186,7 +186,7 @@ Partial Public Class frmPol_Cons
     Private Sub frmPol_Cons_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         'se debe de pedir permiso si se realizaron cambios
         If iEstado <> ACE_ESTADO.CONSULTA And boGuardado = False Then
-            If MsgBox("No se han guardado las modificaciones realizadas a la pantalla de " & Me.Text & vbCrLf & "¿ Desea salir sin guardar las modificaciones realizadas ?", 48 + 4, Me.Text) <> vbYes Then
+            If MsgBox("No se han guardado las modificaciones realizadas a la pantalla de " & Me.Text & vbCrLf & "¿ Desea salir sin guardar las modificaciones realizadas ?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, Me.Text) <> vbYes Then
                 e.Cancel = True
                 Exit Sub
             End If
