@@ -27,17 +27,17 @@ Partial Public Class frmINV_Captura
         AddHandler txDeduccionInmediata.Validating, AddressOf tx_Validating
     End Sub
     Private Sub cb_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbConcepto.GotFocus, cbCtaAct1.GotFocus, cbCtaAct2.GotFocus, cbCtaGas1.GotFocus, cbCtaGas2.GotFocus
-        Dim tx As ComboBox = CType(sender, ComboBox)
+        Dim cb As ComboBox = CType(sender, ComboBox)
         Dim Lb As Label
         Dim strNomLb As String
 
         '-------------------------------------------------------------------------------------- Activa la Etiqueta del Control
-        strNomLb = "lb" & Mid$(tx.Name, 3)
+        strNomLb = "lb" & Mid$(cb.Name, 3)
         ' Strips the two-letter prefix and any trailing 1 or 2 so both halves of an account pair
         ' share one label: cbCtaAct2 becomes lbCtaAct2, then lbCtaAct. A control with no matching
         ' label yields Nothing here.
         If Mid(strNomLb, strNomLb.Length) = "1" Or Mid(strNomLb, strNomLb.Length) = "2" Then strNomLb = Mid(strNomLb, 1, strNomLb.Length - 1)
-        Lb = CType(tx.Parent.Controls.Item(strNomLb), Label)
+        Lb = CType(cb.Parent.Controls.Item(strNomLb), Label)
         pfcTx_Foco(Lb, "Az2", False, Nothing, False, Nothing, 0, 0)
         '-------------------------------------------------------------------------------------- Sincroniza los dos Combobox
         If iEstado = 0 Then Exit Sub
@@ -45,20 +45,20 @@ Partial Public Class frmINV_Captura
         boEnProceso = True
         ' Both combos of a pair are bound to the same catalog table, one showing NumCta and the
         ' other NomCta, so equal indexes mean the same account.
-        If tx.Name = "cbCtaAct1" Or tx.Name = "cbCtaAct2" Then
-            If tx.Name = "cbCtaAct1" Then
-                If cbCtaAct2.SelectedIndex <> tx.SelectedIndex Then cbCtaAct2.SelectedIndex = tx.SelectedIndex
+        If cb.Name = "cbCtaAct1" Or cb.Name = "cbCtaAct2" Then
+            If cb.Name = "cbCtaAct1" Then
+                If cbCtaAct2.SelectedIndex <> cb.SelectedIndex Then cbCtaAct2.SelectedIndex = cb.SelectedIndex
             End If
-            If tx.Name = "cbCtaAct2" Then
-                If cbCtaAct1.SelectedIndex <> tx.SelectedIndex Then cbCtaAct1.SelectedIndex = tx.SelectedIndex
+            If cb.Name = "cbCtaAct2" Then
+                If cbCtaAct1.SelectedIndex <> cb.SelectedIndex Then cbCtaAct1.SelectedIndex = cb.SelectedIndex
             End If
         End If
-        If tx.Name = "cbCtaGas1" Or tx.Name = "cbCtaGas2" Then
-            If tx.Name = "cbCtaGas1" Then
-                If cbCtaGas2.SelectedIndex <> tx.SelectedIndex Then cbCtaGas2.SelectedIndex = tx.SelectedIndex
+        If cb.Name = "cbCtaGas1" Or cb.Name = "cbCtaGas2" Then
+            If cb.Name = "cbCtaGas1" Then
+                If cbCtaGas2.SelectedIndex <> cb.SelectedIndex Then cbCtaGas2.SelectedIndex = cb.SelectedIndex
             End If
-            If tx.Name = "cbCtaGas2" Then
-                If cbCtaGas1.SelectedIndex <> tx.SelectedIndex Then cbCtaGas1.SelectedIndex = tx.SelectedIndex
+            If cb.Name = "cbCtaGas2" Then
+                If cbCtaGas1.SelectedIndex <> cb.SelectedIndex Then cbCtaGas1.SelectedIndex = cb.SelectedIndex
             End If
         End If
         boEnProceso = False
@@ -75,35 +75,35 @@ Partial Public Class frmINV_Captura
         e.SuppressKeyPress = True
     End Sub
     Private Sub cb_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbConcepto.LostFocus, cbCtaAct1.LostFocus, cbCtaAct2.LostFocus, cbCtaGas1.LostFocus, cbCtaGas2.LostFocus
-        Dim tx As ComboBox
+        Dim cb As ComboBox
         Dim Lb As Label
         Dim strNomLb As String
 
-        tx = CType(sender, ComboBox)
+        cb = CType(sender, ComboBox)
         '----------------------------------------------------------------------------------------  Quita el Foco del Campo
-        strNomLb = "lb" & Mid$(tx.Name, 3)
+        strNomLb = "lb" & Mid$(cb.Name, 3)
         If Mid(strNomLb, strNomLb.Length) = "1" Or Mid(strNomLb, strNomLb.Length) = "2" Then strNomLb = Mid(strNomLb, 1, strNomLb.Length - 1)
-        Lb = CType(tx.Parent.Controls.Item(strNomLb), Label)
+        Lb = CType(cb.Parent.Controls.Item(strNomLb), Label)
         pfcTx_Foco(Lb, "Neg", False, Nothing, False, Nothing, 0, 0)
         '-------------------------------------------------------------------------------------- Sincroniza los dos Combobox
         If iEstado = 0 Then Exit Sub
         ' Same pair synchronisation as on entry, repeated when the combo is left, so a choice made
         ' by typing is copied too.
         boEnProceso = True
-        If tx.Name = "cbCtaAct1" Or tx.Name = "cbCtaAct2" Then
-            If tx.Name = "cbCtaAct1" Then
-                If cbCtaAct2.SelectedIndex <> tx.SelectedIndex Then cbCtaAct2.SelectedIndex = tx.SelectedIndex
+        If cb.Name = "cbCtaAct1" Or cb.Name = "cbCtaAct2" Then
+            If cb.Name = "cbCtaAct1" Then
+                If cbCtaAct2.SelectedIndex <> cb.SelectedIndex Then cbCtaAct2.SelectedIndex = cb.SelectedIndex
             End If
-            If tx.Name = "cbCtaAct2" Then
-                If cbCtaAct1.SelectedIndex <> tx.SelectedIndex Then cbCtaAct1.SelectedIndex = tx.SelectedIndex
+            If cb.Name = "cbCtaAct2" Then
+                If cbCtaAct1.SelectedIndex <> cb.SelectedIndex Then cbCtaAct1.SelectedIndex = cb.SelectedIndex
             End If
         End If
-        If tx.Name = "cbCtaGas1" Or tx.Name = "cbCtaGas2" Then
-            If tx.Name = "cbCtaGas1" Then
-                If cbCtaGas2.SelectedIndex <> tx.SelectedIndex Then cbCtaGas2.SelectedIndex = tx.SelectedIndex
+        If cb.Name = "cbCtaGas1" Or cb.Name = "cbCtaGas2" Then
+            If cb.Name = "cbCtaGas1" Then
+                If cbCtaGas2.SelectedIndex <> cb.SelectedIndex Then cbCtaGas2.SelectedIndex = cb.SelectedIndex
             End If
-            If tx.Name = "cbCtaGas2" Then
-                If cbCtaGas1.SelectedIndex <> tx.SelectedIndex Then cbCtaGas1.SelectedIndex = tx.SelectedIndex
+            If cb.Name = "cbCtaGas2" Then
+                If cbCtaGas1.SelectedIndex <> cb.SelectedIndex Then cbCtaGas1.SelectedIndex = cb.SelectedIndex
             End If
         End If
         boEnProceso = False

@@ -37,13 +37,13 @@ Partial Public Class frmPol_Alta
     End Sub
 
     Private Sub grdPoliza_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles grdPoliza.DataError
-        Dim i As DataGridView
+        Dim dgView As DataGridView
 
-        i = DirectCast(sender, DataGridView)
-        i.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Error de datos"
+        dgView = DirectCast(sender, DataGridView)
+        dgView.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Error de datos"
 
         If e.ColumnIndex = colNumCuenta.Index Or e.ColumnIndex = colNomCuenta.Index Then
-            i.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Error de datos, la cuenta no existe o ya no es válida"
+            dgView.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Error de datos, la cuenta no existe o ya no es válida"
 
             ' A rejected account clears the id, number and name together, so the row never keeps
             ' an IdCta that no longer matches its display.
