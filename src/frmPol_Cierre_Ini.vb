@@ -167,7 +167,7 @@ Public Class frmPol_Cierre_Ini
     ''' <summary>
     ''' This clears the menu check that frm_Load sets.
     ''' </summary>
-    Private Sub frmCC_Consulta_Close(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub frm_Close(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         frmAP_Menu.tsmi_Pol_Cierre.Checked = False
     End Sub
 

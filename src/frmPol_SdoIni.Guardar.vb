@@ -56,7 +56,7 @@ Partial Class frmPol_SdoIni
     ''' <summary>
     ''' Joined to Resize in New (AddHandler), not with Handles.
     ''' </summary>
-    Private Sub frmPol_Alta_Resize(sender As Object, e As EventArgs)
+    Private Sub frmPol_SdoIni_Resize(sender As Object, e As EventArgs)
         pfrPol_Acomodar(Me, panPol_Datos, panPol_Opc, panPol_Grd, grdPoliza, panPol_Totales)
         grdPoliza_ColumnWidthChanged(grdPoliza, New DataGridViewColumnEventArgs(colDebe))
     End Sub

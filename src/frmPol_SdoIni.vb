@@ -47,7 +47,7 @@ Public Class frmPol_SdoIni
 
     Public Sub New()
         InitializeComponent()
-        AddHandler Me.Resize, AddressOf frmPol_Alta_Resize
+        AddHandler Me.Resize, AddressOf frmPol_SdoIni_Resize
     End Sub
 
     ''' <summary>
@@ -440,7 +440,7 @@ L2:     Me.Close()
             Me.Timer1.Enabled = True
         Else
             boGuardado = False
-            Call frmPol_Alta_Resize(sender, e)
+            Call frmPol_SdoIni_Resize(sender, e)
             frmAP_Menu.tsmi_CC_SdoIni.Checked = True
         End If
         Exit Sub
