@@ -651,7 +651,7 @@ Public Class frmOpT_Listado
         aModficaciones(0) = -1
         ReDim aDatosMov(10)
         iMov = -1
-        Dim Campos As String
+        Dim sFiltro As String
         If boInicio Then
             Dim iEjercicio As Integer = AP_Ejercicio
             ' The picker is limited to the working year, so only its month identifies the period
@@ -673,7 +673,7 @@ Public Class frmOpT_Listado
             chkVerIVA.Checked = If(sLP = "ver", True, False)
         End If
         'Filtros
-        Campos = ""
+        sFiltro = ""
         If boCB_Periodo Then
             ' Period codes: 1-12 is a single month, 21-32 is two months starting at code - 20,
             ' 41-52 is three months starting at code - 40, 61-72 is six months starting at code -
@@ -681,31 +681,31 @@ Public Class frmOpT_Listado
             ' 62 selects months 2 to 7.
             Select Case iCB_Periodo
                 Case 1 To 12
-                    Campos = "SAT_Operaciones_Terceros.Mes = " & iCB_Periodo & " AND " &
+                    sFiltro = "SAT_Operaciones_Terceros.Mes = " & iCB_Periodo & " AND " &
                              "SAT_Operaciones_Terceros.Verificado = -1"
                 Case 21 To 32
                     Dim i As Long = iCB_Periodo - 20
-                    Campos = "(SAT_Operaciones_Terceros.Mes = " & i & " OR SAT_Operaciones_Terceros.Mes = " & i + 1 & ") AND " &
+                    sFiltro = "(SAT_Operaciones_Terceros.Mes = " & i & " OR SAT_Operaciones_Terceros.Mes = " & i + 1 & ") AND " &
                              "SAT_Operaciones_Terceros.Verificado = -1"
                 Case 41 To 52
                     Dim i As Long = iCB_Periodo - 40
-                    Campos = "(SAT_Operaciones_Terceros.Mes >= " & i & " AND SAT_Operaciones_Terceros.Mes <= " & i + 2 & ") AND " &
+                    sFiltro = "(SAT_Operaciones_Terceros.Mes >= " & i & " AND SAT_Operaciones_Terceros.Mes <= " & i + 2 & ") AND " &
                              "SAT_Operaciones_Terceros.Verificado = -1"
                 Case 61 To 72
                     Dim i As Long = iCB_Periodo - 60
-                    Campos = "(SAT_Operaciones_Terceros.Mes >= " & i & " AND SAT_Operaciones_Terceros.Mes <= " & i + 5 & ") AND " &
+                    sFiltro = "(SAT_Operaciones_Terceros.Mes >= " & i & " AND SAT_Operaciones_Terceros.Mes <= " & i + 5 & ") AND " &
                              "SAT_Operaciones_Terceros.Verificado = -1"
                 Case Else
-                    Campos = "SAT_Operaciones_Terceros.Verificado = -1"
+                    sFiltro = "SAT_Operaciones_Terceros.Verificado = -1"
             End Select
         Else
-            Campos = "SAT_Operaciones_Terceros.Mes = " & iPeriodo & " AND " &
+            sFiltro = "SAT_Operaciones_Terceros.Mes = " & iPeriodo & " AND " &
                      "SAT_Operaciones_Terceros.Verificado = -1"
         End If
         ' Accounts whose IdTipoProv is 'NA' never appear, whatever the period.
-        Campos = Campos & " AND Catalogo_Cuentas.IdTipoProv <> 'NA'"
+        sFiltro = sFiltro & " AND Catalogo_Cuentas.IdTipoProv <> 'NA'"
         Dim dsOpT As DataSet = New DataSet
-        If pfrSAT_OpTerceros_Listado_DataSet(dsOpT, chkVerIVA.Checked, Campos) Then boEnProceso = False : Return True
+        If pfrSAT_OpTerceros_Listado_DataSet(dsOpT, chkVerIVA.Checked, sFiltro) Then boEnProceso = False : Return True
         grdOpT.DataSource = dsOpT.Tables("SAT_Operaciones_Terceros")
         grdOpT.DefaultCellStyle.NullValue = "-"
         grdOpT.AllowUserToAddRows() = False
@@ -924,34 +924,34 @@ SalirError:
         If aModficaciones(0) = -1 Then Return subCargarDatos(False)
         ' This filter must match the one in subCargarDatos. Otherwise rows in the grid may not be
         ' found by Rows.Find below.
-        Dim Campos As String = ""
+        Dim sFiltro As String = ""
         If boCB_Periodo Then
             Select Case iCB_Periodo
                 Case 1 To 12
-                    Campos = "SAT_Operaciones_Terceros.Mes = " & iCB_Periodo & " AND " &
+                    sFiltro = "SAT_Operaciones_Terceros.Mes = " & iCB_Periodo & " AND " &
                              "SAT_Operaciones_Terceros.Verificado = -1"
                 Case 21 To 32
                     Dim i As Long = iCB_Periodo - 20
-                    Campos = "(SAT_Operaciones_Terceros.Mes = " & i & " OR SAT_Operaciones_Terceros.Mes = " & i + 1 & ") AND " &
+                    sFiltro = "(SAT_Operaciones_Terceros.Mes = " & i & " OR SAT_Operaciones_Terceros.Mes = " & i + 1 & ") AND " &
                              "SAT_Operaciones_Terceros.Verificado = -1"
                 Case 41 To 52
                     Dim i As Long = iCB_Periodo - 40
-                    Campos = "(SAT_Operaciones_Terceros.Mes >= " & i & " AND SAT_Operaciones_Terceros.Mes <= " & i + 2 & ") AND " &
+                    sFiltro = "(SAT_Operaciones_Terceros.Mes >= " & i & " AND SAT_Operaciones_Terceros.Mes <= " & i + 2 & ") AND " &
                              "SAT_Operaciones_Terceros.Verificado = -1"
                 Case 61 To 72
                     Dim i As Long = iCB_Periodo - 60
-                    Campos = "(SAT_Operaciones_Terceros.Mes >= " & i & " AND SAT_Operaciones_Terceros.Mes <= " & i + 5 & ") AND " &
+                    sFiltro = "(SAT_Operaciones_Terceros.Mes >= " & i & " AND SAT_Operaciones_Terceros.Mes <= " & i + 5 & ") AND " &
                              "SAT_Operaciones_Terceros.Verificado = -1"
                 Case Else
-                    Campos = "SAT_Operaciones_Terceros.Verificado = -1"
+                    sFiltro = "SAT_Operaciones_Terceros.Verificado = -1"
             End Select
         Else
-            Campos = "SAT_Operaciones_Terceros.Mes = " & iPeriodo & " AND " &
+            sFiltro = "SAT_Operaciones_Terceros.Mes = " & iPeriodo & " AND " &
                      "SAT_Operaciones_Terceros.Verificado = -1"
         End If
         Dim daOpT As New OleDb.OleDbDataAdapter
         Dim dsOpT As New DataSet
-        If pfrSAT_OpTerceros_DataSet(daOpT, dsOpT, Campos) Then Return True
+        If pfrSAT_OpTerceros_DataSet(daOpT, dsOpT, sFiltro) Then Return True
         ' The grid goes back to the table's order, so the stored row numbers match the grid rows.
         CType(grdOpT.DataSource, DataTable).DefaultView.Sort = ""
         'Guarda las modificaciones
