@@ -294,23 +294,23 @@ Public Class frmOpT_Exporta
         If sNomArch = "" Then sNomArch = "XXXX"
         sNomArch = sNomArch & "_" & modDef.AP_Ejercicio & "_" & Format(iPeriodo, "00") & ".TXT"
 
-        Dim pdfDlg As New SaveFileDialog
-        pdfDlg.Title = "Generación de archivo para " & cmdEnvioSAT.Text
-        pdfDlg.DefaultExt = "txt"
-        pdfDlg.Filter = "Archivos de texto|*.txt"
-        pdfDlg.FileName = sNomArch
-        pdfDlg.CheckFileExists = False
-        pdfDlg.CheckPathExists = False
+        Dim fd As New SaveFileDialog
+        fd.Title = "Generación de archivo para " & cmdEnvioSAT.Text
+        fd.DefaultExt = "txt"
+        fd.Filter = "Archivos de texto|*.txt"
+        fd.FileName = sNomArch
+        fd.CheckFileExists = False
+        fd.CheckPathExists = False
 
         Dim sPath As String = ""
         pfaUbic("Ubic_DIOT", sPath, False)
         pfwPath_DirVerif(sPath)
-        pdfDlg.InitialDirectory = sPath
+        fd.InitialDirectory = sPath
 
-        If Not pdfDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+        If Not fd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             Exit Sub
         End If
-        sNomArch = pdfDlg.FileName
+        sNomArch = fd.FileName
 
         ' **** Eliminar el archivo
         If My.Computer.FileSystem.FileExists(sNomArch) Then
