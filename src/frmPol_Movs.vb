@@ -168,7 +168,7 @@ Public Class frmPol_Movs
 ' other error shows a message and ends the load.
 L0:     If Err.Number = 94 Then Resume Next
         MsgBox("Error al cargar los datos de la pantalla " & Me.Text & vbCrLf & "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
-        Dim boSaliAuto As Boolean = False : Exit Sub
+        Exit Sub
         Resume
     End Sub
 
@@ -286,7 +286,7 @@ L0:     If Err.Number Then
             sMsgError &= vbCrLf & "Error # " & Err.Number & "; " & Err.Description
         End If
         MsgBox(sMsgError, MsgBoxStyle.Critical, Me.Text)
-        Dim boSaliAuto As Boolean = False : Return True
+        Return True
         Resume
     End Function
 

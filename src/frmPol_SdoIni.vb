@@ -396,7 +396,6 @@ L0:
         MsgBox("Error al eliminar los Saldos Iniciales" & vbNewLine &
                 "Error # " & Err.Number & "; " & Err.Description, vbCritical, Me.Text)
         ' Resume L2 clears the error before the form closes.
-        Dim lb As Boolean = False
         Resume L2
 L2:     Me.Close()
     End Sub
@@ -448,7 +447,6 @@ L2:     Me.Close()
 L0:     If Err.Number = 94 Then Resume Next
         MsgBox("Error al cargar los datos de la pantalla " & Me.Text & vbNewLine &
                 "Error # " & Err.Number & "; " & Err.Description, vbCritical, Me.Text)
-        Dim lb As Boolean = False
         Resume L2
 L2:
     End Sub
@@ -1118,7 +1116,6 @@ L2:
 L0:     If Err.Number <> 0 Then sERR = sERR & vbNewLine &
                                         "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sERR, vbCritical, Me.Text)
-        Dim lb As Boolean = False
         Resume L2
 L2:     Return True
     End Function
