@@ -187,7 +187,7 @@ Public Class frmINV_Deduccion
                 ' that header only holds the form title.
                 Dim sConcepto As String = "-"
                 If chkMultiPoliza.Checked Then
-                    oPol = New Poliza(-1, iNumPol, "DIA", "INV", dFechaPago, "Deducción de la Inversión: " & grdINV.Rows(i).Cells("Concepto").Value & sLPer, iPerDatos, AP_Ejercicio, iPerDatos, Today, "-", IdUsuarioAct, 0, #1/1/1990#, "MXP", 1, False, 0, grdINV.Rows(i).Cells("IdINV").Value)
+                    oPol = New Poliza(ACE_NuevoRegistro, iNumPol, "DIA", "INV", dFechaPago, "Deducción de la Inversión: " & grdINV.Rows(i).Cells("Concepto").Value & sLPer, iPerDatos, AP_Ejercicio, iPerDatos, Today, "-", IdUsuarioAct, 0, #1/1/1990#, "MXP", 1, False, 0, grdINV.Rows(i).Cells("IdINV").Value)
                     iMov = 0
                     ' The number is taken before the increment, so per-asset entries get
                     ' consecutive numbers starting at the value typed in txNumPoliza.
@@ -243,7 +243,7 @@ Public Class frmINV_Deduccion
             End If
 
             'Crea la póliza
-            oPol = New Poliza(-1, iNumPol, "DIA", "INV", dFechaPago, Me.Text, iPerDatos, AP_Ejercicio, iPerDatos, Today, "-", IdUsuarioAct, 0, #1/1/1990#, "MXP", 1, False, 0, -1)
+            oPol = New Poliza(ACE_NuevoRegistro, iNumPol, "DIA", "INV", dFechaPago, Me.Text, iPerDatos, AP_Ejercicio, iPerDatos, Today, "-", IdUsuarioAct, 0, #1/1/1990#, "MXP", 1, False, 0, -1)
 
             If pfrPol_Guardar(oPol, oMovPol) Then
                 Enabled = True

@@ -41,7 +41,7 @@ Partial Public Class frmPol_Alta
             Return True
         End If
 
-        Dim pol As New modDef.Poliza(-1, lNum, sTipo, "NOR", dtFecha.Value.Date, txConceptoPoliza.Text, iPer, AP_Ejercicio, dtFecha.Value.Month,
+        Dim pol As New modDef.Poliza(ACE_NuevoRegistro, lNum, sTipo, "NOR", dtFecha.Value.Date, txConceptoPoliza.Text, iPer, AP_Ejercicio, dtFecha.Value.Month,
                                      Now, "-", IdUsuarioAct, 0, DateSerial(1900, 1, 1), "MXP", 1, False, "", 0)
         If pfrPol_GuardarCaptura(pol, aMov, aRefCFDI, aRefPago, iCFDI, aCFDIs, aPagos, iPagos, Me.Name) Then Return True
 

@@ -288,7 +288,7 @@ MsgError:
                         ByRef IdPoliza As Long)
         aCFDI = aCFDIs
         iCantCFDIs = iCFDI
-        IdPoliza = -1
+        IdPoliza = ACE_NuevoRegistro
     End Sub
 
     Private Sub subCambiarFecha()

@@ -164,7 +164,7 @@ Err_cmdEliminar_Click:
         boEnProceso = True
         ' -1 marks an entry not yet saved; the filter "IdPoliza = -1" below then loads an empty
         ' movement set.
-        IdPolizaAct = -1
+        IdPolizaAct = ACE_NuevoRegistro
 
         '-- Configuración del Formulario
         '-- Asignación de DataAdapters y temporales
