@@ -821,8 +821,8 @@ hError:
                 If drC1 IsNot Nothing Then i = cbCtaAct1.FindStringExact(drC1.Item("NumCta"))
             End If
             If i = -1 Then
-                If cbCtaAct1.SelectedIndex <> -1 Then cbCtaAct1.SelectedIndex = -1
-                If cbCtaAct2.SelectedIndex <> -1 Then cbCtaAct2.SelectedIndex = -1
+                If cbCtaAct1.SelectedIndex <> Constantes.cCmbSinNada Then cbCtaAct1.SelectedIndex = Constantes.cCmbSinNada
+                If cbCtaAct2.SelectedIndex <> Constantes.cCmbSinNada Then cbCtaAct2.SelectedIndex = Constantes.cCmbSinNada
                 txCtaAct1.Text = ""
                 txCtaAct2.Text = ""
             Else
@@ -839,8 +839,8 @@ hError:
                 If drC1 IsNot Nothing Then i = cbCtaGas1.FindStringExact(drC1.Item("NumCta"))
             End If
             If i = -1 Then
-                If cbCtaGas1.SelectedIndex <> -1 Then cbCtaGas1.SelectedIndex = -1
-                If cbCtaGas2.SelectedIndex <> -1 Then cbCtaGas2.SelectedIndex = -1
+                If cbCtaGas1.SelectedIndex <> Constantes.cCmbSinNada Then cbCtaGas1.SelectedIndex = Constantes.cCmbSinNada
+                If cbCtaGas2.SelectedIndex <> Constantes.cCmbSinNada Then cbCtaGas2.SelectedIndex = Constantes.cCmbSinNada
                 txCtaGas1.Text = ""
                 txCtaGas2.Text = ""
             Else
@@ -947,10 +947,10 @@ hError:
         chkDeduccionInmediata.Checked = False
         txDeduccionInmediata.Text = "100 %"
         '-------------------------------------------------------------------------------------- Cuentas
-        cbCtaAct1.SelectedIndex = -1
-        cbCtaAct2.SelectedIndex = -1
-        cbCtaGas1.SelectedIndex = -1
-        cbCtaGas2.SelectedIndex = -1
+        cbCtaAct1.SelectedIndex = Constantes.cCmbSinNada
+        cbCtaAct2.SelectedIndex = Constantes.cCmbSinNada
+        cbCtaGas1.SelectedIndex = Constantes.cCmbSinNada
+        cbCtaGas2.SelectedIndex = Constantes.cCmbSinNada
         cbCtaAct1.Text = ""
         cbCtaAct2.Text = ""
         cbCtaGas1.Text = ""

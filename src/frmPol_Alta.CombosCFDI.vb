@@ -153,7 +153,7 @@ Partial Public Class frmPol_Alta
 
     Private Sub cmdCFDI_Carga_Click(sender As Object, e As EventArgs) Handles cmdCFDI_Carga.Click
 
-        If cbTipoPoliza.SelectedIndex = -1 Then
+        If cbTipoPoliza.SelectedIndex = Constantes.cCmbSinNada Then
             MsgBox("Debe de capturar el tipo de Póliza para poder continuar", MsgBoxStyle.Information, Me.Text)
             cbTipoPoliza.Select()
             cbTipoPoliza.DroppedDown = True
@@ -218,7 +218,7 @@ Partial Public Class frmPol_Alta
     End Sub
 
     Private Sub cmdCFDI_Importar_Click(sender As Object, e As EventArgs) Handles cmdCFDI_Importar.Click
-        If cbTipoPoliza.SelectedIndex = -1 Then
+        If cbTipoPoliza.SelectedIndex = Constantes.cCmbSinNada Then
             MsgBox("Debe de capturar el tipo de Póliza para poder continuar", MsgBoxStyle.Information, Me.Text)
             cbTipoPoliza.Select()
             cbTipoPoliza.DroppedDown = True

@@ -425,7 +425,7 @@ ErrorHandler:
     End Sub
 
     Private Sub frmPol_Alta_LostFocus(sender As Object, e As EventArgs) Handles Me.LostFocus
-        If cbTipoPoliza.SelectedIndex = -1 Then Exit Sub
+        If cbTipoPoliza.SelectedIndex = Constantes.cCmbSinNada Then Exit Sub
     End Sub
 
     ''' <summary>

@@ -319,8 +319,8 @@ L0:
 
         cbCC_Num_Util.DataSource = Nothing
         cbCC_Nom_Util.DataSource = Nothing
-        cbCC_Num_Util.SelectedIndex = -1
-        cbCC_Nom_Util.SelectedIndex = -1
+        cbCC_Num_Util.SelectedIndex = Constantes.cCmbSinNada
+        cbCC_Nom_Util.SelectedIndex = Constantes.cCmbSinNada
         cbCC_Num_Util.ResetText()
         cbCC_Nom_Util.ResetText()
 
@@ -362,8 +362,8 @@ L0:
         End If
         ds.Dispose()
 
-        cbCC_Num_Perd.SelectedIndex = -1
-        cbCC_Nom_Perd.SelectedIndex = -1
+        cbCC_Num_Perd.SelectedIndex = Constantes.cCmbSinNada
+        cbCC_Nom_Perd.SelectedIndex = Constantes.cCmbSinNada
         cbCC_Num_Perd.ResetText()
         cbCC_Nom_Perd.ResetText()
 

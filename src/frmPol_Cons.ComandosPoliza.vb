@@ -219,7 +219,7 @@ Err_cmdEliminar_Click:
 
         sTipoPol = pfrEM_TipoPolizaStr(sConfig)
 
-        Me.cbTipoPoliza.SelectedIndex = -1
+        Me.cbTipoPoliza.SelectedIndex = Constantes.cCmbSinNada
         Me.txTipoPoliza.Text = ""
         Me.txNumPoliza.Text = ""
 

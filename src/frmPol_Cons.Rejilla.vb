@@ -8,7 +8,7 @@ Partial Public Class frmPol_Cons
     Private Sub cmdXML_Click(sender As System.Object, e As System.EventArgs) Handles cmdXML.Click
         If iEstado = ACE_ESTADO.CONSULTA Then Exit Sub
 
-        If cbTipoPoliza.SelectedIndex = -1 Then
+        If cbTipoPoliza.SelectedIndex = Constantes.cCmbSinNada Then
             MsgBox("Debe de capturar el tipo de Póliza para poder continuar", MsgBoxStyle.Information, Me.Text)
             cbTipoPoliza.DroppedDown = True
             cbTipoPoliza.Select()
