@@ -364,11 +364,11 @@ Partial Public Class frmPol_Cons
 
         If iEstado = ACE_ESTADO.CONSULTA Then Exit Sub
 
-        Dim iTProveedor As Integer = cbTipoPoliza.FindStringExact(txPol)
+        Dim iIndice As Integer = cbTipoPoliza.FindStringExact(txPol)
         ' If the returned type is not in the list, the index falls back to 0 for sales (Ingreso)
         ' and 1 otherwise.
-        If iTProveedor < 0 Then iTProveedor = IIf(boDiarioVentas, 0, 1)
-        cbTipoPoliza.SelectedIndex = iTProveedor
+        If iIndice < 0 Then iIndice = IIf(boDiarioVentas, 0, 1)
+        cbTipoPoliza.SelectedIndex = iIndice
         txTipoPoliza.Text = txPol
 
         cbTipoPoliza.Visible = False
@@ -536,9 +536,9 @@ Salida:
             Exit Sub
         End If
 
-        Dim iTProveedor As Integer = cbTipoPoliza.FindStringExact(txPol)
-        If iTProveedor < 0 Then iTProveedor = IIf(boDiarioVentas, 0, 1)
-        cbTipoPoliza.SelectedIndex = iTProveedor
+        Dim iIndice As Integer = cbTipoPoliza.FindStringExact(txPol)
+        If iIndice < 0 Then iIndice = IIf(boDiarioVentas, 0, 1)
+        cbTipoPoliza.SelectedIndex = iIndice
         cbTipoPoliza.Enabled = False
         txTipoPoliza.Text = txPol
 
