@@ -140,12 +140,12 @@ Public Class frmPol_Cierre_Ini
     Private Sub cmdGuardar_Click(sender As Object, e As EventArgs) Handles cmdGuardar.Click
         ' Both accounts must be chosen before the closing screen opens.
         If IdCtaUtilidad <= 0 Then
-            MsgBox("Es necesario que capture la cuenta de la utilidad fiscal del ejercicio", 16, Me.Text)
+            MsgBox("Es necesario que capture la cuenta de la utilidad fiscal del ejercicio", MsgBoxStyle.Critical, Me.Text)
             cbCC_Nom_Util.Focus()
             Exit Sub
         End If
         If IdCtaPerdida <= 0 Then
-            MsgBox("Es necesario que capture la cuenta de la perdida fiscal del ejercicio", 16, Me.Text)
+            MsgBox("Es necesario que capture la cuenta de la perdida fiscal del ejercicio", MsgBoxStyle.Critical, Me.Text)
             cbCC_Nom_Perd.Focus()
             Exit Sub
         End If
@@ -167,7 +167,7 @@ Public Class frmPol_Cierre_Ini
     ''' <summary>
     ''' This clears the menu check that frm_Load sets.
     ''' </summary>
-    Private Sub frmCC_Consulta_Close(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub frm_Close(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         frmAP_Menu.tsmi_Pol_Cierre.Checked = False
     End Sub
 
@@ -319,8 +319,8 @@ L0:
 
         cbCC_Num_Util.DataSource = Nothing
         cbCC_Nom_Util.DataSource = Nothing
-        cbCC_Num_Util.SelectedIndex = -1
-        cbCC_Nom_Util.SelectedIndex = -1
+        cbCC_Num_Util.SelectedIndex = Constantes.cCmbSinNada
+        cbCC_Nom_Util.SelectedIndex = Constantes.cCmbSinNada
         cbCC_Num_Util.ResetText()
         cbCC_Nom_Util.ResetText()
 
@@ -362,8 +362,8 @@ L0:
         End If
         ds.Dispose()
 
-        cbCC_Num_Perd.SelectedIndex = -1
-        cbCC_Nom_Perd.SelectedIndex = -1
+        cbCC_Num_Perd.SelectedIndex = Constantes.cCmbSinNada
+        cbCC_Nom_Perd.SelectedIndex = Constantes.cCmbSinNada
         cbCC_Num_Perd.ResetText()
         cbCC_Nom_Perd.ResetText()
 

@@ -47,7 +47,7 @@ Public Class frmPol_SdoIni
 
     Public Sub New()
         InitializeComponent()
-        AddHandler Me.Resize, AddressOf frmPol_Alta_Resize
+        AddHandler Me.Resize, AddressOf frmPol_SdoIni_Resize
     End Sub
 
     ''' <summary>
@@ -226,9 +226,7 @@ Public Class frmPol_SdoIni
 
         ' Totals are recomputed so SUMAN and DIFERENCIA match the remaining rows.
         If grdPoliza.Rows.Count > 0 Then grdPoliza.Rows(0).Selected = True
-        Dim iDebe As Integer = 0
-        Dim iHaber As Integer = 0
-        subVerificarTotales(iDebe, iHaber)
+        subVerificarTotales(0, 0)
         boEnProceso = False
     End Sub
 
@@ -340,9 +338,7 @@ Public Class frmPol_SdoIni
                 If MsgBox("¿ Desea confirmar la eliminación de los Saldos Iniciales del Ejercicio ?", vbYesNo + vbCritical, Me.Text) = vbNo Then Exit Sub
 
                 grdPoliza.Rows.Clear()
-                Dim iDebe As Integer = 0
-                Dim iHaber As Integer = 0
-                subVerificarTotales(iDebe, iHaber)
+                subVerificarTotales(0, 0)
 
                 subGuardarPoliza()
                 If iEstado > 0 Then Exit Sub
@@ -400,7 +396,6 @@ L0:
         MsgBox("Error al eliminar los Saldos Iniciales" & vbNewLine &
                 "Error # " & Err.Number & "; " & Err.Description, vbCritical, Me.Text)
         ' Resume L2 clears the error before the form closes.
-        Dim lb As Boolean = False
         Resume L2
 L2:     Me.Close()
     End Sub
@@ -444,7 +439,7 @@ L2:     Me.Close()
             Me.Timer1.Enabled = True
         Else
             boGuardado = False
-            Call frmPol_Alta_Resize(sender, e)
+            Call frmPol_SdoIni_Resize(sender, e)
             frmAP_Menu.tsmi_CC_SdoIni.Checked = True
         End If
         Exit Sub
@@ -452,7 +447,6 @@ L2:     Me.Close()
 L0:     If Err.Number = 94 Then Resume Next
         MsgBox("Error al cargar los datos de la pantalla " & Me.Text & vbNewLine &
                 "Error # " & Err.Number & "; " & Err.Description, vbCritical, Me.Text)
-        Dim lb As Boolean = False
         Resume L2
 L2:
     End Sub
@@ -820,9 +814,7 @@ L2:
                     If grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colDebe.Name).Value.ToString <> "" AndAlso
                         grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value = ""
                 End If
-                Dim iDebe As Integer = 0
-                Dim iHaber As Integer = 0
-                subVerificarTotales(iDebe, iHaber)
+                subVerificarTotales(0, 0)
             Case colHaber.Index
                 If grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then
                     Dim sNum As String = Replace(CStr(grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value), ",", "", 1, -1, CompareMethod.Text)
@@ -841,9 +833,7 @@ L2:
                         grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colDebe.Name).Value = ""
 
                 End If
-                Dim iDebe As Integer = 0
-                Dim iHaber As Integer = 0
-                subVerificarTotales(iHaber, iDebe)
+                subVerificarTotales(0, 0)
         End Select
         boEnProceso = False
         subVerificarEstado(False)
@@ -1116,9 +1106,7 @@ L2:
 
         subVerificarEstado(True)
 
-        Dim iDebe As Integer = 0
-        Dim iHaber As Integer = 0
-        subVerificarTotales(iDebe, iHaber)
+        subVerificarTotales(0, 0)
 
         lbElab.Left = panPol_Totales.Width - lbElab.Width - 5
         lbElab.Top = panPol_Totales.Height - lbElab.Height - 1
@@ -1128,7 +1116,6 @@ L2:
 L0:     If Err.Number <> 0 Then sERR = sERR & vbNewLine &
                                         "Error # " & Err.Number & "; " & Err.Description
         MsgBox(sERR, vbCritical, Me.Text)
-        Dim lb As Boolean = False
         Resume L2
 L2:     Return True
     End Function

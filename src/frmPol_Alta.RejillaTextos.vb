@@ -37,13 +37,13 @@ Partial Public Class frmPol_Alta
     End Sub
 
     Private Sub grdPoliza_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles grdPoliza.DataError
-        Dim i As DataGridView
+        Dim dgView As DataGridView
 
-        i = DirectCast(sender, DataGridView)
-        i.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Error de datos"
+        dgView = DirectCast(sender, DataGridView)
+        dgView.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Error de datos"
 
         If e.ColumnIndex = colNumCuenta.Index Or e.ColumnIndex = colNomCuenta.Index Then
-            i.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Error de datos, la cuenta no existe o ya no es válida"
+            dgView.Rows(e.RowIndex).Cells(e.ColumnIndex).ErrorText = "Error de datos, la cuenta no existe o ya no es válida"
 
             ' A rejected account clears the id, number and name together, so the row never keeps
             ' an IdCta that no longer matches its display.
@@ -204,7 +204,6 @@ Partial Public Class frmPol_Alta
         Dim boCta As Boolean
         Dim sDato As String
         Dim rows() As DataRow
-        Dim dcTotAct_D, dcTotAct_H As Integer
         Dim oNum As Decimal
         Dim dcDiferencia As Decimal
 
@@ -276,9 +275,7 @@ Partial Public Class frmPol_Alta
                 End If
             End If
 
-            dcTotAct_D = 0
-            dcTotAct_H = 0
-            subVerificarTotales(dcTotAct_D, dcTotAct_H)
+            subVerificarTotales(0, 0)
         ElseIf iCol = colHaber.Index Then
             If grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then
                 Dim sHaber As String
@@ -305,9 +302,7 @@ Partial Public Class frmPol_Alta
                 End If
             End If
 
-            dcTotAct_H = 0
-            dcTotAct_D = 0
-            subVerificarTotales(dcTotAct_H, dcTotAct_D)
+            subVerificarTotales(0, 0)
         End If
 
         ' Rows without a movement id get a negative id based on their position. Row 0 gets -1 and

@@ -153,7 +153,7 @@ Partial Public Class frmPol_Alta
 
     Private Sub cmdCFDI_Carga_Click(sender As Object, e As EventArgs) Handles cmdCFDI_Carga.Click
 
-        If cbTipoPoliza.SelectedIndex = -1 Then
+        If cbTipoPoliza.SelectedIndex = Constantes.cCmbSinNada Then
             MsgBox("Debe de capturar el tipo de Póliza para poder continuar", MsgBoxStyle.Information, Me.Text)
             cbTipoPoliza.Select()
             cbTipoPoliza.DroppedDown = True
@@ -208,9 +208,7 @@ Partial Public Class frmPol_Alta
         cmdGuardar2.Text = "Guardar y crear Póliza de " & IIf(boDiarioVentas, "Ingreso", "Egreso")
 
         subVerificarEstado()
-        Dim dbTot_Debe As Integer = 0
-        Dim dbTot_Haber As Integer = 0
-        subVerificarTotales(dbTot_Debe, dbTot_Haber)
+        subVerificarTotales(0, 0)
 
         ' For "Egreso" entries, the payment step runs right after the lines are loaded.
         If cbTipoPoliza.Text = "Egreso" Then cmdSAT_Pago_Click(sender, e)
@@ -220,7 +218,7 @@ Partial Public Class frmPol_Alta
     End Sub
 
     Private Sub cmdCFDI_Importar_Click(sender As Object, e As EventArgs) Handles cmdCFDI_Importar.Click
-        If cbTipoPoliza.SelectedIndex = -1 Then
+        If cbTipoPoliza.SelectedIndex = Constantes.cCmbSinNada Then
             MsgBox("Debe de capturar el tipo de Póliza para poder continuar", MsgBoxStyle.Information, Me.Text)
             cbTipoPoliza.Select()
             cbTipoPoliza.DroppedDown = True
@@ -259,9 +257,7 @@ Partial Public Class frmPol_Alta
         cmdGuardar2.Text = "Guardar y crear Póliza de " & IIf(boDiarioVentas, "Ingreso", "Egreso")
 
         subVerificarEstado()
-        Dim dbTot_Debe As Integer = 0
-        Dim dbTot_Haber As Integer = 0
-        subVerificarTotales(dbTot_Debe, dbTot_Haber)
+        subVerificarTotales(0, 0)
 
         If cbTipoPoliza.Text = "Egreso" Then cmdSAT_Pago_Click(sender, e)
 

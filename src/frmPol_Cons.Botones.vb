@@ -281,8 +281,7 @@ Partial Public Class frmPol_Cons
 
         subVerificarEstado(False)
 
-        Dim iTotalCargo As Integer = 0, iTotalAbono As Integer = 0
-        subVerificarTotales(iTotalCargo, iTotalAbono)
+        subVerificarTotales(0, 0)
 
         ' Expense entries go straight on to the payment step.
         If Me.cbTipoPoliza.Text = "Egreso" Then
@@ -346,7 +345,7 @@ Partial Public Class frmPol_Cons
 
         ' Date and concept are captured before the conversion so the new entry can be given the
         ' same values afterwards.
-        Dim txFech As Date = dtFecha.Value
+        Dim dtFec As Date = dtFecha.Value
         Dim txConc As String = txConceptoPoliza.Text
 
         boEnProceso = True
@@ -365,11 +364,11 @@ Partial Public Class frmPol_Cons
 
         If iEstado = ACE_ESTADO.CONSULTA Then Exit Sub
 
-        Dim iTProveedor As Integer = cbTipoPoliza.FindStringExact(txPol)
+        Dim iIndice As Integer = cbTipoPoliza.FindStringExact(txPol)
         ' If the returned type is not in the list, the index falls back to 0 for sales (Ingreso)
         ' and 1 otherwise.
-        If iTProveedor < 0 Then iTProveedor = IIf(boDiarioVentas, 0, 1)
-        cbTipoPoliza.SelectedIndex = iTProveedor
+        If iIndice < 0 Then iIndice = IIf(boDiarioVentas, 0, 1)
+        cbTipoPoliza.SelectedIndex = iIndice
         txTipoPoliza.Text = txPol
 
         cbTipoPoliza.Visible = False
@@ -380,24 +379,24 @@ Partial Public Class frmPol_Cons
 
         iEstado = ACE_ESTADO.NUEVO
 
-        Dim txFech_Txt As String = pffFecha(txFech, "FSL", True)
+        Dim sFec As String = pffFecha(dtFec, "FSL", True)
         ' The date controls are rewritten only when they differ. With monthly periods the working
         ' period follows the month of the date.
-        If dtFecha.Value <> txFech OrElse txFecha.Text <> txFech_Txt Then
-            dtFecha.Value = txFech
-            txFecha.Text = txFech_Txt
+        If dtFecha.Value <> dtFec OrElse txFecha.Text <> sFec Then
+            dtFecha.Value = dtFec
+            txFecha.Text = sFec
 
             If AP_Ejercicio_PerTipo = ACE_Periodos.Mes Then
-                AP_Ejercicio_Periodo = txFech.Month
+                AP_Ejercicio_Periodo = dtFec.Month
                 pfrEM_Periodo()
                 txPeriodo.Text = pfrPol_PeriodoTxt(False, #1/1/1900#, #1/1/1900#)
             End If
         End If
 
-        Dim txPolNum As Integer = pfrPol_Numero(cbTipoPoliza.SelectedValue, -1)
+        Dim iNumPol As Integer = pfrPol_Numero(cbTipoPoliza.SelectedValue, -1)
         ' A negative number from pfrPol_Numero is replaced by 1.
-        If txPolNum < 0 Then txPolNum = 1
-        txNumPoliza.Text = Format(txPolNum, "#,##0")
+        If iNumPol < 0 Then iNumPol = 1
+        txNumPoliza.Text = Format(iNumPol, "#,##0")
 
         boDiarioVentas = txPol = "Ingreso"
 
@@ -458,9 +457,9 @@ Salida:
         If pfrPol_Exporta_Datos(IdPolizaAct, Movs, conta) Then Exit Sub
         If conta = 0 Then Exit Sub
 
-        Dim novo As New StringBuilder, txFile As String, fd As SaveFileDialog, carp As String
+        Dim sbTexto As New StringBuilder, txFile As String, fd As SaveFileDialog, carp As String
         For i As Long = 0 To conta - 1
-            novo.AppendLine(Movs(i))
+            sbTexto.AppendLine(Movs(i))
         Next
 
         ' File name layout: RFC without dashes, "_Poliza", exercise, "_", type code, two-digit
@@ -496,7 +495,7 @@ Salida:
         pfaUbic("Ubic_EX_Txt", carp, True)
         pfwPath_DirVerif(carp)
 
-        My.Computer.FileSystem.WriteAllText(txFile, novo.ToString, False)
+        My.Computer.FileSystem.WriteAllText(txFile, sbTexto.ToString, False)
 
         If MsgBox("El archivo fue exportado exitosamente, ¿ desea abrirlo en este momento ?",
                   vbInformation + vbYesNo, "Exportar Póliza") = vbYes Then
@@ -515,7 +514,7 @@ Salida:
     Private Sub cmdGuardar2_Click(sender As Object, e As EventArgs) Handles cmdGuardar2.Click
         On Error GoTo ErrorHandler
 
-        Dim txFech As Date = dtFecha.Value
+        Dim dtFec As Date = dtFecha.Value
         Dim txConc As String = txConceptoPoliza.Text
         ' Keeps the loaded invoice list and count so they can be put back after saving, in case
         ' the save changes them. The conversion below needs them.
@@ -537,9 +536,9 @@ Salida:
             Exit Sub
         End If
 
-        Dim iTProveedor As Integer = cbTipoPoliza.FindStringExact(txPol)
-        If iTProveedor < 0 Then iTProveedor = IIf(boDiarioVentas, 0, 1)
-        cbTipoPoliza.SelectedIndex = iTProveedor
+        Dim iIndice As Integer = cbTipoPoliza.FindStringExact(txPol)
+        If iIndice < 0 Then iIndice = IIf(boDiarioVentas, 0, 1)
+        cbTipoPoliza.SelectedIndex = iIndice
         cbTipoPoliza.Enabled = False
         txTipoPoliza.Text = txPol
 
@@ -550,21 +549,21 @@ Salida:
         boEnProceso = True
         iEstado = ACE_ESTADO.NUEVO
 
-        Dim txFech_Txt As String = pffFecha(txFech, "FSL", True)
-        If dtFecha.Value <> txFech OrElse txFecha.Text <> txFech_Txt Then
-            dtFecha.Value = txFech
-            txFecha.Text = txFech_Txt
+        Dim sFec As String = pffFecha(dtFec, "FSL", True)
+        If dtFecha.Value <> dtFec OrElse txFecha.Text <> sFec Then
+            dtFecha.Value = dtFec
+            txFecha.Text = sFec
 
             If AP_Ejercicio_PerTipo = ACE_Periodos.Mes Then
-                AP_Ejercicio_Periodo = txFech.Month
+                AP_Ejercicio_Periodo = dtFec.Month
                 pfrEM_Periodo()
                 txPeriodo.Text = pfrPol_PeriodoTxt(False, #1/1/1900#, #1/1/1900#)
             End If
         End If
 
-        Dim txPolNum As Integer = pfrPol_Numero(cbTipoPoliza.SelectedValue, -1)
-        If txPolNum < 0 Then txPolNum = 1
-        txNumPoliza.Text = Format(txPolNum, "#,##0")
+        Dim iNumPol As Integer = pfrPol_Numero(cbTipoPoliza.SelectedValue, -1)
+        If iNumPol < 0 Then iNumPol = 1
+        txNumPoliza.Text = Format(iNumPol, "#,##0")
 
         boDiarioVentas = txPol = "Ingreso"
 
@@ -604,7 +603,7 @@ ErrorHandler:
         Dim sCFDIsMov As String = pfrEM_Config("CFDIsmov")
         ' The option to drop invoices without movements appears only when the "CFDIsmov" setting
         ' is "movs" or "smov".
-        chkQuitarCFDIsinMovs.Visible = (sCFDIsMov = "movs" Or sCFDIsMov = "smov") And iEstado > 0
+        chkQuitarCFDIsinMovs.Visible = (sCFDIsMov = "movs" Or sCFDIsMov = "smov") And iEstado > ACE_ESTADO.CONSULTA
 
     End Sub
     Private Sub cmdMov_Anterior_Click(sender As Object, e As EventArgs) Handles cmdMov_Anterior.Click

@@ -4,7 +4,7 @@ Partial Public Class frmPol_Cons
     Inherits System.Windows.Forms.Form
 
     Private Sub grdPoliza_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles grdPoliza.Validating
-        If boEnProceso Or iEstado = 0 Then Return
+        If boEnProceso Or iEstado = ACE_ESTADO.CONSULTA Then Return
         If grdPoliza.CurrentCell Is Nothing Then Return
         If grdPoliza.CurrentCell.Value Is Nothing Then Return
 
@@ -85,8 +85,7 @@ Partial Public Class frmPol_Cons
 
                     End If
                 End If
-                Dim iDebe, iHaber As Integer
-                subVerificarTotales(iDebe, iHaber)
+                subVerificarTotales(0, 0)
 
             Case colHaber.Index
                 If grdPoliza.Rows(grdPoliza.CurrentRow.Index).Cells(colHaber.Name).Value.ToString <> "" Then
@@ -117,8 +116,7 @@ Partial Public Class frmPol_Cons
 
                     End If
                 End If
-                Dim iDebe, iHaber As Integer
-                subVerificarTotales(iHaber, iDebe)
+                subVerificarTotales(0, 0)
 
         End Select
 
@@ -128,7 +126,7 @@ Partial Public Class frmPol_Cons
 
     Private Sub lbPeriodo_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbPeriodo.DoubleClick
         ' Double-clicking the period label shows the checkbox only while adding or modifying.
-        chkQuitarCFDIsinMovs.Visible = (iEstado > 0)
+        chkQuitarCFDIsinMovs.Visible = (iEstado > ACE_ESTADO.CONSULTA)
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
@@ -192,11 +190,11 @@ Partial Public Class frmPol_Cons
             txDiferencia2.KeyDown
 
         If Not e.KeyCode = Keys.Enter Then Return
-        Dim shitf As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+        Dim boShift As Boolean = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
 
         ' Enter from the number field and Shift+Enter from the concept field both go to whichever
         ' date control is visible, according to boTX_Fecha, instead of following the tab order.
-        If Not shitf And sender.Name = txNumPoliza.Name Then
+        If Not boShift And sender.Name = txNumPoliza.Name Then
             If Not boTX_Fecha Then
                 dtFecha.Select()
             Else
@@ -207,7 +205,7 @@ Partial Public Class frmPol_Cons
             ' not see it and no beep sounds.
             e.SuppressKeyPress = True
             Return
-        ElseIf shitf And sender.Name = txConceptoPoliza.Name Then
+        ElseIf boShift And sender.Name = txConceptoPoliza.Name Then
             If Not boTX_Fecha Then
                 dtFecha.Select()
             Else
@@ -218,7 +216,7 @@ Partial Public Class frmPol_Cons
             Return
         End If
 
-        Me.SelectNextControl(Me.ActiveControl, Not shitf, True, True, True)
+        Me.SelectNextControl(Me.ActiveControl, Not boShift, True, True, True)
         e.Handled = True
         e.SuppressKeyPress = True
     End Sub
@@ -229,7 +227,7 @@ Partial Public Class frmPol_Cons
 
         Dim txBase As TextBox = CType(sender, TextBox)
 
-        If iEstado = 0 Then Return
+        If iEstado = ACE_ESTADO.CONSULTA Then Return
         ' A text box with no name is taken as the grid's cell editor; in the concept column every
         ' key is allowed.
         If txBase.Name = "" Then
@@ -294,7 +292,7 @@ Partial Public Class frmPol_Cons
     End Sub
 
     Private Sub txFecha_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txFecha.Validating
-        If boEnProceso Or iEstado = 0 Then Return
+        If boEnProceso Or iEstado = ACE_ESTADO.CONSULTA Then Return
 
         Dim boFecha_Err, boRes As Boolean
         boFecha_Err = False
@@ -347,7 +345,7 @@ Partial Public Class frmPol_Cons
     End Sub
 
     Private Sub txNumPoliza_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txNumPoliza.Validating
-        If boEnProceso Or iEstado = 0 Then Return
+        If boEnProceso Or iEstado = ACE_ESTADO.CONSULTA Then Return
 
         Dim sDato As String
         Dim sNumero As String
@@ -504,7 +502,7 @@ Partial Public Class frmPol_Cons
             txFecha.Top = dtFecha.Top
 
             boEnProceso = True
-            iEstado = 0
+            iEstado = ACE_ESTADO.CONSULTA
 
             If pfrEM_TipoPolizas(cbTipoPoliza) Then Return True
             If AP_Ejercicio_PerTipo = 0 Then
