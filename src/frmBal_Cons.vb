@@ -26,9 +26,9 @@ Public Class frmBal_Cons
     End Sub
     Private Sub cb_KeyDown(sender As Object, e As KeyEventArgs) Handles cbCC_Num.KeyDown, cbCC_Nom.KeyDown, cbPeriodo.KeyDown
         If Not e.KeyCode = Keys.Enter Then Exit Sub
-        Dim boSigSG As Boolean
-        boSigSG = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
-        SelectNextControl(CType(ActiveControl, ComboBox), Not boSigSG, True, True, True)
+        Dim boShift As Boolean
+        boShift = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+        SelectNextControl(CType(ActiveControl, ComboBox), Not boShift, True, True, True)
         e.Handled = True
         e.SuppressKeyPress = True
     End Sub
@@ -209,9 +209,9 @@ Public Class frmBal_Cons
     End Sub
     Private Sub dt_KeyDown(sender As Object, e As KeyEventArgs) Handles dtPeriodo.KeyDown
         If Not e.KeyCode = Keys.Enter Then Exit Sub
-        Dim boSigSG As Boolean
-        boSigSG = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
-        SelectNextControl(CType(ActiveControl, DateTimePicker), Not boSigSG, True, True, True)
+        Dim boShift As Boolean
+        boShift = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+        SelectNextControl(CType(ActiveControl, DateTimePicker), Not boShift, True, True, True)
         e.Handled = True
         e.SuppressKeyPress = True
     End Sub
@@ -314,9 +314,9 @@ L2:
     End Sub
     Private Sub tx_KeyDown(sender As Object, e As KeyEventArgs) Handles txAcredora.KeyDown, txBal_ID.KeyDown, txCC_CASAT1.KeyDown, txCC_CASAT2.KeyDown, txCC_Nom.KeyDown, txCC_Num.KeyDown, txDebe.KeyDown, txHaber.KeyDown, txPeriodo.KeyDown, txSdoFinal.KeyDown, txSdoIni.KeyDown
         If Not e.KeyCode = Keys.Enter Then Exit Sub
-        Dim boSigSG As Boolean
-        boSigSG = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
-        SelectNextControl(CType(ActiveControl, TextBox), Not boSigSG, True, True, True)
+        Dim boShift As Boolean
+        boShift = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+        SelectNextControl(CType(ActiveControl, TextBox), Not boShift, True, True, True)
         e.Handled = True
         e.SuppressKeyPress = True
     End Sub
