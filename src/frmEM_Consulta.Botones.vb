@@ -100,8 +100,8 @@ Partial Public Class frmEM_Consulta
         ' The company rows are already saved with the new format before this drop. If the drop or
         ' the create below fails, Empresa keeps format XXX-XX-XXX over a missing or empty table.
         TXT = "DROP TABLE Catalogo_Cuentas"
-        Dim cmdPels As New OleDbCommand(TXT, cnnEMA)
-        cmdPels.ExecuteNonQuery()
+        Dim cmdEMA As New OleDbCommand(TXT, cnnEMA)
+        cmdEMA.ExecuteNonQuery()
 
         sTXT_Error = "Error al crear el nuevo Catálogo de Cuentas"
         TXT = "CREATE TABLE Catalogo_Cuentas (IdCta COUNTER CONSTRAINT indiceprim PRIMARY KEY, TipoCuenta TEXT(6), " &
@@ -115,8 +115,8 @@ Partial Public Class frmEM_Consulta
            "NivelTipoCuenta INTEGER, NivelSistema INTEGER, " &
            "ISR_Integra INTEGER, IdTemp1 LONG, IdTemp2 LONG, IdTemp3 LONG, " &
            "FactorAplicacion DOUBLE, CoPropiedad LOGICAL, VerCodAgrup INTEGER)"
-        cmdPels = New OleDbCommand(TXT, cnnEMA)
-        cmdPels.ExecuteNonQuery()
+        cmdEMA = New OleDbCommand(TXT, cnnEMA)
+        cmdEMA.ExecuteNonQuery()
 
         sTXT_Error = "Error al guardar los datos del nuevo Catálogo de Cuentas"
         ' The dataset is reloaded from the recreated table, so the adapter's schema and command
@@ -194,8 +194,8 @@ Partial Public Class frmEM_Consulta
             ' Then 213.01 to 213.07 children that point to it move under the 213 account, and its
             ' 212.01 children get the new parent number.
             TXT = "UPDATE Catalogo_Cuentas SET NumCta = '212-00-000' WHERE (NumCta = '213-00-000' AND CodAgrup = '212')"
-            cmdPels = New OleDbCommand(TXT, cnnEMA)
-            cmdPels.ExecuteNonQuery()
+            cmdEMA = New OleDbCommand(TXT, cnnEMA)
+            cmdEMA.ExecuteNonQuery()
             icta = 0
             pcta = 0
             For Each sCta In ds.Tables("Catalogo_Cuentas").Rows
@@ -210,13 +210,13 @@ Partial Public Class frmEM_Consulta
             Next
             If pcta > 0 Then
                 TXT = "UPDATE Catalogo_Cuentas SET IdSubCtaDe = " & pcta & " WHERE (CodAgrup In('213.01', '213.02', '213.03', '213.04', '213.05', '213.06', '213.07') AND IdSubCtaDe = " & icta & ")"
-                cmdPels = New OleDbCommand(TXT, cnnEMA)
-                cmdPels.ExecuteNonQuery()
+                cmdEMA = New OleDbCommand(TXT, cnnEMA)
+                cmdEMA.ExecuteNonQuery()
             End If
             If icta > 0 Then
                 TXT = "UPDATE Catalogo_Cuentas SET IdSubCtaDe = " & icta & ", SubCtaDe = '212-00-000' WHERE (CodAgrup = '212.01' AND IdSubCtaDe In(" & icta & ", " & icta & "))"
-                cmdPels = New OleDbCommand(TXT, cnnEMA)
-                cmdPels.ExecuteNonQuery()
+                cmdEMA = New OleDbCommand(TXT, cnnEMA)
+                cmdEMA.ExecuteNonQuery()
             End If
         End If
         Adapter.Dispose()
