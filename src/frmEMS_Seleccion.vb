@@ -31,8 +31,8 @@ Public Class frmEMS_Seleccion
         ' The label's name is built from the combo's name: Mid from position 3 drops "cb", so
         ' cbMateria pairs with lbMateria. Both must sit in the same parent container.
         Dim sCampo_Nm As String = "lb" & Mid(CType(sender, Windows.Forms.ComboBox).Name, 3)
-        Dim oTxb As Windows.Forms.Label = CType(DirectCast(sender, Windows.Forms.ComboBox).Parent.Controls.Item(sCampo_Nm), Windows.Forms.Label)
-        pfcTx_Foco(oTxb, "Az2", False, Nothing, False, Nothing, 0, 0)
+        Dim oLb As Windows.Forms.Label = CType(DirectCast(sender, Windows.Forms.ComboBox).Parent.Controls.Item(sCampo_Nm), Windows.Forms.Label)
+        pfcTx_Foco(oLb, "Az2", False, Nothing, False, Nothing, 0, 0)
     End Sub
 
     Private Sub cbEdu_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cbMateria.KeyDown, cbAlumno.KeyDown
@@ -40,10 +40,10 @@ Public Class frmEMS_Seleccion
         ' handled stops the beep.
         If e.KeyCode <> Keys.Enter Then Return
         ' presionó Enter + Shift
-        Dim down As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Enter) AndAlso e.Modifiers = Keys.Shift
+        Dim boShift As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Enter) AndAlso e.Modifiers = Keys.Shift
 
         ' el control que provocó el evento se mueve
-        Me.SelectNextControl(CType(Me.ActiveControl, Windows.Forms.ComboBox), Not down, True, True, True)
+        Me.SelectNextControl(CType(Me.ActiveControl, Windows.Forms.ComboBox), Not boShift, True, True, True)
 
         ' se supprime el sonido
         e.Handled = True
@@ -52,8 +52,8 @@ Public Class frmEMS_Seleccion
 
     Private Sub cbEdu_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbMateria.LostFocus, cbAlumno.LostFocus
         Dim sCampo_Nm As String = "lb" & Mid(CType(sender, Windows.Forms.ComboBox).Name, 3)
-        Dim oTxb As Windows.Forms.Label = CType(DirectCast(sender, Windows.Forms.ComboBox).Parent.Controls.Item(sCampo_Nm), Windows.Forms.Label)
-        pfcTx_Foco(oTxb, "Neg", False, Nothing, False, Nothing, 0, 0)
+        Dim oLb As Windows.Forms.Label = CType(DirectCast(sender, Windows.Forms.ComboBox).Parent.Controls.Item(sCampo_Nm), Windows.Forms.Label)
+        pfcTx_Foco(oLb, "Neg", False, Nothing, False, Nothing, 0, 0)
     End Sub
 
     ''' <summary>
@@ -94,10 +94,10 @@ Public Class frmEMS_Seleccion
     Private Sub cbEMS_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cbEMS.KeyDown
         If e.KeyCode <> Keys.Enter Then Return
         ' presionó Enter + Shift
-        Dim down As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Enter) AndAlso e.Modifiers = Keys.Shift
+        Dim boShift As Boolean = ((e.KeyCode And Keys.KeyCode) = Keys.Enter) AndAlso e.Modifiers = Keys.Shift
 
         ' el control que provocó el evento se mueve
-        Me.SelectNextControl(CType(Me.ActiveControl, Windows.Forms.ComboBox), Not down, True, True, True)
+        Me.SelectNextControl(CType(Me.ActiveControl, Windows.Forms.ComboBox), Not boShift, True, True, True)
 
         ' se supprime el sonido
         e.Handled = True
@@ -584,7 +584,7 @@ L_ErrCargar:
         Dim sEMS_Archivo As String = System.IO.Path.Combine(sWorkDir, CStr(grdEMS.Rows(iRowNum).Cells("ArchEmp").Value))
         Dim sEmpresaNom As String = CStr(grdEMS.Rows(iRowNum).Cells("NomEmpresa").Value)
         Dim sEmpresaRFC As String = CStr(grdEMS.Rows(iRowNum).Cells("RFC").Value)
-        Dim sEmpresaPery As Int64 = CType(grdEMS.Rows(iRowNum).Cells("PeriodoAct").Value, Int64)
+        Dim lEmpresaPeriodo As Int64 = CType(grdEMS.Rows(iRowNum).Cells("PeriodoAct").Value, Int64)
         '
         If Not My.Computer.FileSystem.FileExists(sEMS_Archivo) Then
             MsgBox("No se puede localizar el archivo de la empresa", MsgBoxStyle.Critical, Me.Text)
@@ -596,7 +596,7 @@ L_ErrCargar:
         Dim AryArchivos(0) As String
         AryArchivos(0) = CStr(grdEMS.Rows(iRowNum).Cells("ArchEmp").Value)
         Dim sMsg As String = ""
-        If pfrSEM_Archivos(AryArchivos, True, sEmpresaPery, sMsg) Then
+        If pfrSEM_Archivos(AryArchivos, True, lEmpresaPeriodo, sMsg) Then
             Exit Sub
         End If
         pfrSEM_Cerrar()
