@@ -180,7 +180,7 @@ Partial Public Class frmEM_Consulta
     Private Sub txCC_Bloq_Validating(sender As Object, e As CancelEventArgs) Handles txCC_Bloq.Validating
         ' Any runtime error shows a message, clears the guard and cancels, so focus stays on the
         ' field.
-        On Error GoTo ErrorErrorValidate
+        On Error GoTo ErrorValidate
         If boEnProceso Or Not boModificar Then Return
         ' The block layout can only be edited when the last format in the list is selected. Every
         ' other format skips these checks.
@@ -225,7 +225,7 @@ Partial Public Class frmEM_Consulta
         End If
         boEnProceso = False
         Exit Sub
-ErrorErrorValidate:
+ErrorValidate:
         MsgBox("Error al verificar los datos de la cantidad de bloques del número de cuenta" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
         boEnProceso = False
@@ -233,7 +233,7 @@ ErrorErrorValidate:
     End Sub
     '============================================================================================
     Private Sub txCC_CarBloq_Validating(sender As Object, e As CancelEventArgs) Handles txCC_CarBloq.Validating
-        On Error GoTo ErrorErrorValidate
+        On Error GoTo ErrorValidate
         If boEnProceso Or Not boModificar Then Return
         If cbCC_Formato.SelectedIndex <> cbCC_Formato.Items.Count - 1 Then
             Exit Sub
@@ -349,7 +349,7 @@ ErrorErrorValidate:
         txCC_CarTot.Text = lnSuma
         boEnProceso = False
         Exit Sub
-ErrorErrorValidate:
+ErrorValidate:
         MsgBox("Error al verificar los datos de la cantidad de caracteres por bloque del número de cuenta" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
         ' Resume clears the error state before the cleanup cancels validation.
@@ -364,7 +364,7 @@ SalidaErrorValidate:
                 txCC_CarBloq6.Validating, txCC_CarBloq7.Validating, txCC_CarBloq8.Validating, txCC_CarBloq9.Validating, txCC_CarBloq10.Validating,
                 txCC_CarBloq11.Validating, txCC_CarBloq12.Validating, txCC_CarBloq13.Validating, txCC_CarBloq14.Validating, txCC_CarBloq15.Validating,
                 txCC_CarBloq16.Validating, txCC_CarBloq17.Validating, txCC_CarBloq18.Validating, txCC_CarBloq19.Validating, txCC_CarBloq20.Validating
-        On Error GoTo ErrorErrorValidate
+        On Error GoTo ErrorValidate
         If boEnProceso Or Not boModificar Then Return
         If cbCC_Formato.SelectedIndex <> cbCC_Formato.Items.Count - 1 Then
             Exit Sub
@@ -417,7 +417,7 @@ SalidaErrorValidate:
         End If
         boEnProceso = False
         Exit Sub
-ErrorErrorValidate:
+ErrorValidate:
         MsgBox("Error al verificar los datos de la cantidad de caracteres por bloque del número de cuenta" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
         Resume SalidaErrorValidate
