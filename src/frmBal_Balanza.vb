@@ -470,10 +470,10 @@ Public Class frmBal_Balanza
             End If
             '
             '' Init Cta's Niveles
-            Dim iDummy As Integer = 1
+            Dim iNivelMin As Integer = 1
             Dim iNivel As Integer = 3
             '
-            If pfrCC_Niveles(iDummy, iNivel) Then
+            If pfrCC_Niveles(iNivelMin, iNivel) Then
                 Return True
             Else
                 '
@@ -481,14 +481,14 @@ Public Class frmBal_Balanza
                 '
                 If iNivel > 1 Then
                     ' iCta is the upper bound shared by aVal and aDatosMostrar and must match the
-                    ' fill code below. For example, iDummy=1 and iNivel=3 gives 4+2+2=8, which
-                    ' covers slots 5–6 for "Niveles" and 7–8 for "Nivel". iDummy=0 and iNivel=3
+                    ' fill code below. For example, iNivelMin=1 and iNivel=3 gives 4+2+2=8, which
+                    ' covers slots 5–6 for "Niveles" and 7–8 for "Nivel". iNivelMin=0 and iNivel=3
                     ' gives 11.
-                    iCta += iNivel - iDummy
-                    iCta += IIf(iNivel > 2, 2, iNivel) - iDummy + 1
-                    If iDummy = 0 Then iCta += 1
+                    iCta += iNivel - iNivelMin
+                    iCta += IIf(iNivel > 2, 2, iNivel) - iNivelMin + 1
+                    If iNivelMin = 0 Then iCta += 1
                 Else
-                    If iNivel = 1 And iDummy = 0 Then
+                    If iNivel = 1 And iNivelMin = 0 Then
                         iCta += 3
                     Else
                         iCta += 1
@@ -518,7 +518,7 @@ Public Class frmBal_Balanza
                     ' otherwise "Niveles 1 y 2" from the XN2 slot.
                     Dim iCta_Pos As Integer = 4
                     '
-                    If iDummy = 0 Then
+                    If iNivelMin = 0 Then
                         iCta_Pos += 1
                         aVal(iCta_Pos) = "Niveles 1 y 2"
                         aDatosMostrar(iCta_Pos) = "XN2"
@@ -527,17 +527,17 @@ Public Class frmBal_Balanza
                         '
                     End If
                     '
-                    For i = iDummy + 1 To iNivel
+                    For i = iNivelMin + 1 To iNivel
                         iCta_Pos += 1
                         '
-                        aVal(iCta_Pos) = "Niveles " & iDummy & IIf(i = iDummy + 1, " y ", " a ") & i
+                        aVal(iCta_Pos) = "Niveles " & iNivelMin & IIf(i = iNivelMin + 1, " y ", " a ") & i
                         aDatosMostrar(iCta_Pos) = "N" & Format(i, "0")
                         '
-                        If iDummy = 1 And i = 2 Then iOpt = iCta_Pos
+                        If iNivelMin = 1 And i = 2 Then iOpt = iCta_Pos
                         '
                     Next
                     '
-                    For indicevariab = iDummy To IIf(iNivel > 2, 2, iNivel)
+                    For indicevariab = iNivelMin To IIf(iNivel > 2, 2, iNivel)
                         iCta_Pos += 1
                         '
                         aVal(iCta_Pos) = "Nivel " & indicevariab
@@ -546,7 +546,7 @@ Public Class frmBal_Balanza
                     Next
                     '
                 Else
-                    If iNivel = 1 And iDummy = 0 Then
+                    If iNivel = 1 And iNivelMin = 0 Then
                         aVal(5) = "Nivel 0"
                         aDatosMostrar(5) = "SN0"
                         aVal(6) = "Nivel 1"
@@ -554,8 +554,8 @@ Public Class frmBal_Balanza
                         aVal(7) = "Niveles 0 y 1"
                         aDatosMostrar(7) = "N1"
                     Else
-                        aVal(5) = "Nivel " & iDummy
-                        aDatosMostrar(5) = "SN" & Format(iDummy, "0")
+                        aVal(5) = "Nivel " & iNivelMin
+                        aDatosMostrar(5) = "SN" & Format(iNivelMin, "0")
                     End If
                 End If
                 '
