@@ -7,7 +7,7 @@ Partial Public Class frmEM_Consulta
         On Error GoTo ErrorGD
         Dim sError As String = "Error al cargar los datos de la empresa"
 
-        Dim intInt As Long
+        Dim lCantCuentas As Long
         Dim ctlCtl As Control
         Dim LongBloq As Long
 
@@ -95,9 +95,9 @@ Partial Public Class frmEM_Consulta
 
         '*** Si el número de cuentas es 0, obtiene la cantidad de cuentas que tiene la empresa
         If IsDBNull(dtrEMA_EM("CantCuentas")) OrElse dtrEMA_EM("CantCuentas") = 0 Then
-            intInt = pfrCC_Cuentas()
-            If intInt <> 0 Then
-                dtrEMA_EM("CantCuentas") = intInt
+            lCantCuentas = pfrCC_Cuentas()
+            If lCantCuentas <> 0 Then
+                dtrEMA_EM("CantCuentas") = lCantCuentas
             End If
         End If
 
