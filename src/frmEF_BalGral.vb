@@ -351,9 +351,9 @@ Public Class frmEF_BalGral
             '---------------------------------------------------------------------------------
             Dim sFiltro As String = "TipoCuenta = '" & sTipoCuenta & "'"
             '----------------------------------------------------
-            Dim archivos1() As DataRow = dsTipoCta.Tables("Catalogo_Saldo").Select(sFiltro)
+            Dim drOtras() As DataRow = dsTipoCta.Tables("Catalogo_Saldo").Select(sFiltro)
             sFiltro = "IdSubCtaDe = 0"
-            Dim archivos2() As DataRow = dsMovs.Tables("Catalogo_Saldo").Select(sFiltro)
+            Dim drMayor() As DataRow = dsMovs.Tables("Catalogo_Saldo").Select(sFiltro)
             '---------------------------------------------------------------------------------
             Dim sNomCta As String = sNomRenglon
             Dim dAcumulado As Double = 0
@@ -362,17 +362,17 @@ Public Class frmEF_BalGral
             ' With no top-level rows (IdSubCtaDe = 0) among the period's balances, the section
             ' title is taken from the account catalog. The title row is plain underlined when
             ' "Otras" accounts follow and shows a zero amount when none do.
-            If archivos2 Is Nothing OrElse archivos2.Length < 1 Then
+            If drMayor Is Nothing OrElse drMayor.Length < 1 Then
                 sFiltro = sFiltro & " AND TipoCuenta = '" & sTipoCuenta & "'"
-                archivos2 = dsCta.Tables("Catalogo_Cuentas").Select(sFiltro)
-                If archivos2 Is Nothing OrElse archivos2.Length < 1 Then
+                drMayor = dsCta.Tables("Catalogo_Cuentas").Select(sFiltro)
+                If drMayor Is Nothing OrElse drMayor.Length < 1 Then
                     sNomCta = sNomCta
                 Else
-                    sNomCta = archivos2(0).Item("NomCta")
+                    sNomCta = drMayor(0).Item("NomCta")
                 End If
                 sNomRenglon = sNomCta
                 If iTipoCuenta < 3 Then
-                    boConMovs = Not (archivos1 Is Nothing OrElse archivos1.Length < 1)
+                    boConMovs = Not (drOtras Is Nothing OrElse drOtras.Length < 1)
                     Call subCreaRenglon(sNomCta, 0, IIf(boConMovs, 1, -1), iTipoCuenta = 1)
                 Else
                     boConMovs = False
@@ -384,31 +384,31 @@ Public Class frmEF_BalGral
                 If iTipoCuenta = 3 Then
                     Call subCreaRenglon(sNomRenglon, 0, 4, iTipoCuenta = 1)
                 End If
-                For i As Integer = 0 To archivos2.Length - 1
+                For i As Integer = 0 To drMayor.Length - 1
                     dAcumulado = 0
-                    sNomCta = archivos2(i).Item("NomCta")
-                    sFiltro = "IdSubCtaDe = " & archivos2(i).Item("IdCta")
-                    Dim archivos3() As DataRow = dsMovs.Tables("Catalogo_Saldo").Select(sFiltro)
+                    sNomCta = drMayor(i).Item("NomCta")
+                    sFiltro = "IdSubCtaDe = " & drMayor(i).Item("IdCta")
+                    Dim drSubCtas() As DataRow = dsMovs.Tables("Catalogo_Saldo").Select(sFiltro)
                     Dim dSaldoFinal As Double = 0
-                    For ii As Integer = 0 To archivos3.Length - 1
-                        sNomCta = archivos3(ii).Item("NomCta")
-                        sFiltro = "IdSubCtaDe = " & archivos3(ii).Item("IdCta")
-                        Dim archivos4() As DataRow = dsMovs.Tables("Catalogo_Saldo").Select(sFiltro)
+                    For ii As Integer = 0 To drSubCtas.Length - 1
+                        sNomCta = drSubCtas(ii).Item("NomCta")
+                        sFiltro = "IdSubCtaDe = " & drSubCtas(ii).Item("IdCta")
+                        Dim drSubSubCtas() As DataRow = dsMovs.Tables("Catalogo_Saldo").Select(sFiltro)
                         '-------------------------------------------------------------------------------------
                         Call subCreaRenglon(sNomCta, 0, 1, iTipoCuenta = 1)
                         '-------------------------------------------------------------------------------------
-                        If archivos4 Is Nothing OrElse archivos4.Length < 1 Then
-                            dSaldoFinal = archivos3(ii).Item("Saldo_Final")
+                        If drSubSubCtas Is Nothing OrElse drSubSubCtas.Length < 1 Then
+                            dSaldoFinal = drSubCtas(ii).Item("Saldo_Final")
                             Call subCreaRenglon(sNomCta, dSaldoFinal, 5, iTipoCuenta = 1)
                             dAcumulado = dAcumulado + dSaldoFinal
                         End If
-                        For iii As Integer = 0 To archivos4.Length - 1
-                            sNomCta = archivos4(iii).Item("NomCta")
-                            dSaldoFinal = archivos4(iii).Item("Saldo_Final")
-                            Call subCreaRenglon(sNomCta, dSaldoFinal, IIf(iii < archivos4.Length - 1, 0, 5), iTipoCuenta = 1)
+                        For iii As Integer = 0 To drSubSubCtas.Length - 1
+                            sNomCta = drSubSubCtas(iii).Item("NomCta")
+                            dSaldoFinal = drSubSubCtas(iii).Item("Saldo_Final")
+                            Call subCreaRenglon(sNomCta, dSaldoFinal, IIf(iii < drSubSubCtas.Length - 1, 0, 5), iTipoCuenta = 1)
                             dAcumulado = dAcumulado + dSaldoFinal
                         Next
-                        sNomCta = "Total de " & archivos3(ii).Item("NomCta")
+                        sNomCta = "Total de " & drSubCtas(ii).Item("NomCta")
                         Call subCreaRenglon(sNomCta, dAcumulado, 2, iTipoCuenta = 1)
                         ' After each subaccount total the assets side gets an empty row. The right
                         ' side skips a line by moving its cursor instead, because it never appends
@@ -423,18 +423,18 @@ Public Class frmEF_BalGral
                     Next
                 Next
             End If
-            If Not IsNothing(archivos1) AndAlso archivos1.Length >= 1 Then
+            If Not IsNothing(drOtras) AndAlso drOtras.Length >= 1 Then
                 '-----------------------------------------------------------------------------
                 Call subCreaRenglon("Otras", 0, 1, iTipoCuenta = 1)
-                For i As Integer = 0 To archivos1.Length - 1
-                    sFiltro = "IdCta = " & archivos1(i).Item("IdCta")
+                For i As Integer = 0 To drOtras.Length - 1
+                    sFiltro = "IdCta = " & drOtras(i).Item("IdCta")
                     '--------------------------------------------------------------------
-                    Dim archivos5() As DataRow = dsMovs.Tables("Catalogo_Saldo").Select(sFiltro)
+                    Dim drSaldoOtra() As DataRow = dsMovs.Tables("Catalogo_Saldo").Select(sFiltro)
                     '--------------------------------------------------------------------
-                    If Not IsNothing(archivos5) AndAlso archivos5.Length >= 1 Then
+                    If Not IsNothing(drSaldoOtra) AndAlso drSaldoOtra.Length >= 1 Then
                         '--------------------------------------------------------------------------------------
-                        sNomCta = archivos5(0).Item("NomCta")
-                        dAcumulado = archivos5(0).Item("Saldo_Final")
+                        sNomCta = drSaldoOtra(0).Item("NomCta")
+                        dAcumulado = drSaldoOtra(0).Item("Saldo_Final")
                         ' Balances under "Otras" are negated for liabilities and capital so that
                         ' they add as positive amounts to the section total.
                         If iTipoCuenta = 2 Or iTipoCuenta = 3 Then dAcumulado = dAcumulado * -1
