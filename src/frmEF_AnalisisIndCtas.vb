@@ -468,7 +468,7 @@ Public Class frmEF_AnalisisIndCtas
       boEnProceso = True
       If Not AP_Cierre_Ejercicio Then
          If AP_MesRecalculo >= 1 OrElse pfrPol_VerifSaldos(False) Then
-            If pfrPol_RecalcSaldos(CType(AP_MesRecalculo, Integer)) Then
+            If pfrPol_RecalcSaldos(AP_MesRecalculo) Then
                boEnProceso = False
                Return True
             End If

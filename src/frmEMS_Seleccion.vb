@@ -229,7 +229,7 @@ Public Class frmEMS_Seleccion
                 dtaADO.Fill(dstADO, "Empresa")
                 ' AddWithKey loads the table's primary key, which Rows.Find needs. The company
                 ' data is the row whose key is 1.
-                Dim rowBase As DataRow = dstADO.Tables("Empresa").Rows.Find(CInt(1))
+                Dim rowBase As DataRow = dstADO.Tables("Empresa").Rows.Find(1)
                 Dim sEmpresa_Nombre As String = CStr(rowBase.Item("NombreEmp"))
                 Dim sEmpresa_RFC As String = CStr(rowBase.Item("RFC"))
                 Dim iPeriodoActual As Int64 = CType(rowBase.Item("EjercicioAct"), Int64)
@@ -407,7 +407,7 @@ L_ErrCargar:
         ' the period is 2021, the data file is CEeABC_2021.md_ in the same folder.
         sArchEMS = Mid(sArchEMS, "CEse".Length + 1)
         Dim sWorkDir As String = pfwPath_Dir(sEMS_Archivo)
-        Dim sMDB_Archivo As String = sWorkDir & "CEe" & sArchEMS & "_" & CStr(nPeriodo.ToString("0")) & ".md_"
+        Dim sMDB_Archivo As String = sWorkDir & "CEe" & sArchEMS & "_" & nPeriodo.ToString("0") & ".md_"
 
         ' The derived data file must exist before compaction starts.
         If Not My.Computer.FileSystem.FileExists(sMDB_Archivo) Then
@@ -499,7 +499,7 @@ L_ErrCargar:
                 dtaADO.MissingSchemaAction = MissingSchemaAction.AddWithKey
                 Dim dstADO = New DataSet
                 dtaADO.Fill(dstADO, "Empresa")
-                Dim rowBase As DataRow = dstADO.Tables("Empresa").Rows.Find(CInt(1))
+                Dim rowBase As DataRow = dstADO.Tables("Empresa").Rows.Find(1)
                 Dim sEmpresa_Nombre As String = CStr(rowBase.Item("NombreEmp"))
                 Dim sEmpresa_RFC As String = CStr(rowBase.Item("RFC"))
                 Dim iPeriodoActual As Int64 = CType(rowBase.Item("EjercicioAct"), Int64)

@@ -40,7 +40,7 @@ Partial Public Class frmEM_Consulta
                 If i.GetType() Is GetType(TextBox) Then
                     Dim boModificarCCno As Boolean = boModificar
                     With DirectCast(i, TextBox)
-                        Select Case CStr(.Name)
+                        Select Case .Name
                             Case txCC_Formato.Name
                             boModificarCCno = False
                             ' The text box shows the stored format when it cannot be changed. The

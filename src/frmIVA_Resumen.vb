@@ -56,7 +56,7 @@ Public Class frmIVA_Resumen
 		Dim cb As ComboBox = CType(sender, ComboBox)
 		If cb.Items.Count < 0 Then Exit Sub
 		If cb.SelectedIndex < 0 Then Exit Sub
-		Dim iSelect As Integer = CType(cb.SelectedIndex, Integer)
+		Dim iSelect As Integer = cb.SelectedIndex
 		If iSelect >= 0 Then
 			' Blocks re-entry from the grid and combo events raised while subCargarDatos rebinds
 			' the data.
@@ -270,7 +270,7 @@ Public Class frmIVA_Resumen
 					iCB_Formato = Convert.ToInt32(stIVA_ResF)
 				End If
 			End If
-			cbFormato.SelectedValue = CInt(iCB_Formato)
+			cbFormato.SelectedValue = iCB_Formato
 
 		End If
 		If boCB_Periodo Then
