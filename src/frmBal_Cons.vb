@@ -44,7 +44,7 @@ Public Class frmBal_Cons
     Private Sub cb_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbCC_Num.SelectedIndexChanged, cbCC_Nom.SelectedIndexChanged
         ' Runs only in edit modes and outside programmatic fills. Choosing an account copies its
         ' grouping code and text into the read-only fields.
-        If boEnProceso Or iEstado < 1 Then Exit Sub
+        If boEnProceso Or iEstado < eTabla.Modificar Then Exit Sub
 
         Dim cb As ComboBox, iReg As Integer
         cb = sender
@@ -63,7 +63,7 @@ Public Class frmBal_Cons
     Private Sub cb2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbPeriodo.SelectedIndexChanged
         ' Navigation by period runs only in list mode. The combo index equals the Balanza_Datos
         ' row index because the combo is bound to that table.
-        If boEnProceso Or iEstado <> 0 Then Exit Sub
+        If boEnProceso Or iEstado <> eTabla.Listar Then Exit Sub
 
         Dim cb As ComboBox, iReg As Integer
         cb = sender
@@ -79,7 +79,7 @@ Public Class frmBal_Cons
     Private Sub cb_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cbCC_Num.Validating, cbCC_Nom.Validating
         ' Typed text that was not picked from the list must match an item exactly. Empty or
         ' unknown text keeps focus in the combo.
-        If boEnProceso Or iEstado <> 0 Then Exit Sub
+        If boEnProceso Or iEstado <> eTabla.Listar Then Exit Sub
 
         Dim cb As ComboBox, iReg As Integer, sTexto As String
         cb = sender
@@ -102,7 +102,7 @@ Public Class frmBal_Cons
         End If
     End Sub
     Private Sub cb2_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cbPeriodo.Validating
-        If boEnProceso Or iEstado <> 0 Then Exit Sub
+        If boEnProceso Or iEstado <> eTabla.Listar Then Exit Sub
 
         Dim cb As ComboBox, iReg As Integer, sTexto As String
         cb = sender
