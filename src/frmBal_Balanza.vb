@@ -581,7 +581,7 @@ Public Class frmBal_Balanza
                 '
             End If
             '
-            Call modACE_Comun.pfaCB_Periodo(cbPeriodo, iAño, If(AP_Cierre_Ejercicio, 98, 5))
+            Call modACE_Comun.pfaCB_Periodo(cbPeriodo, iAño, If(AP_Cierre_Ejercicio, CB_PeriodoDatos.tiNice_E_AcumCtas, CB_PeriodoDatos.tiNice))
             iCB_Periodo = iPeriodo
             cbPeriodo.SelectedValue = iCB_Periodo
             '

@@ -249,7 +249,7 @@ Public Class frmIVA_Resumen
 			If dtFecha > dtPeriodo.MaxDate Then dtFecha = dtPeriodo.MaxDate
 			dtPeriodo.Value = dtFecha
 
-			pfaCB_Periodo(cbPeriodo, iAño, 5)
+			pfaCB_Periodo(cbPeriodo, iAño, CB_PeriodoDatos.tiNice)
 			iCB_Periodo = AP_Ejercicio_Periodo
 			cbPeriodo.SelectedValue = iCB_Periodo
 
