@@ -27,7 +27,7 @@ Partial Public Class frmCC_Consulta
         If Not boPV_Cost Then boPV_Cost = IIf(pfrEM_Config("EM_PV_Cost") = "Cost", True, False)
         If pfrEM_Config("CC_Niveles") <> "NAct" Then Call pfrCC_NivelesSistema()
         boEnProceso = True
-        iEstado = 0
+        iEstado = Estado.Consulta
         If boRecargar Then
             subCtrIni()
             Return False

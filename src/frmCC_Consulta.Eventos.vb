@@ -25,7 +25,7 @@ Partial Public Class frmCC_Consulta
     Private Sub cbCC_SubCta1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbCC_SubCta1.SelectedIndexChanged, cbCC_SubCta2.SelectedIndexChanged
         ' boEnProceso blocks re-entry while code sets these combos itself. Only states above 0
         ' (editing) act on a user selection.
-        If boEnProceso Or iEstado < 1 Then Exit Sub
+        If boEnProceso Or iEstado < Estado.Modificar Then Exit Sub
 
         boEnProceso = True
 
@@ -39,7 +39,7 @@ Partial Public Class frmCC_Consulta
 
     Private Sub cbISR_Determina_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbISR_Determina.SelectedIndexChanged
         ' Runs only in state 1 (set by cmdModificar), not in state 0 or 2.
-        If boEnProceso Or iEstado <> 1 Then Exit Sub
+        If boEnProceso Or iEstado <> Estado.Modificar Then Exit Sub
 
         Dim cbo As ComboBox = DirectCast(sender, ComboBox)
         If cbo.Items.Count < 0 Then Exit Sub
@@ -108,7 +108,7 @@ Partial Public Class frmCC_Consulta
 
         ' While browsing, the checkbox is forced back to match the stored percentage: "100 %"
         ' means unchecked, anything else checked. A click cannot change it.
-        If iEstado = 0 Then
+        If iEstado = Estado.Consulta Then
             boEnProceso = True
             If txPorcCoprop.Text = "100 %" Then
                 chkCC_Coprop.Checked = False
@@ -128,7 +128,7 @@ Partial Public Class frmCC_Consulta
         If boEnProceso Then Exit Sub
 
         ' Only the supplier checkbox updates boPV, and only while editing.
-        If iEstado > 0 And sender.NAME = "chkCC_CtaEspecial_Prov" Then boPV = chkCC_CtaEspecial_Prov.Checked
+        If iEstado > Estado.Consulta And sender.NAME = "chkCC_CtaEspecial_Prov" Then boPV = chkCC_CtaEspecial_Prov.Checked
 
         subVerificarEstado()
         subResize()
@@ -138,7 +138,7 @@ Partial Public Class frmCC_Consulta
         If boEnProceso Or Not boPV Then Exit Sub
 
         ' While browsing, the checkbox snaps back to the loaded value boEsCombustible.
-        If iEstado = 0 Then
+        If iEstado = Estado.Consulta Then
             boEnProceso = True
             chkCC_EsCombustible.Checked = boEsCombustible
             boEnProceso = False
@@ -152,23 +152,23 @@ Partial Public Class frmCC_Consulta
     Private Sub cmdDeshacer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdDeshacer.Click
         ' Undoing in state 2 closes the form when the catalog is empty or the form was opened to
         ' add an account. Otherwise it returns to the last row of the table.
-        If iEstado = 2 Then
+        If iEstado = Estado.Nuevo Then
             If cbCC_Num.Items.Count < 1 Or boAltaCuenta Then
-                iEstado = 0
+                iEstado = Estado.Consulta
                 Me.Close()
                 Exit Sub
             Else
                 IdCtaAct = dsEMA_CC.Tables("Catalogo_Cuentas").Rows(dsEMA_CC.Tables("Catalogo_Cuentas").Rows.Count - 1)("IdCta")
             End If
         End If
-        iEstado = 0
+        iEstado = Estado.Consulta
 
         subCargarDatos()
         boEnProceso = False
     End Sub
 
     Private Sub cmdEliminar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdEliminar.Click
-        If iEstado > 0 Then Exit Sub
+        If iEstado > Estado.Consulta Then Exit Sub
 
         subEliminarRegistro()
     End Sub
@@ -177,12 +177,12 @@ Partial Public Class frmCC_Consulta
         ' 0 is the placeholder row's IdCta, so there is no real account to modify.
         If IdCtaAct <= 0 Then Exit Sub
 
-        iEstado = 1
+        iEstado = Estado.Modificar
         subVerificarEstado()
     End Sub
 
     Private Sub cmdMov_Anterior_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMov_Anterior.Click
-        If iReg <= 0 Or iEstado <> 0 Then Exit Sub
+        If iReg <= 0 Or iEstado <> Estado.Consulta Then Exit Sub
 
         iReg -= 1
 
@@ -191,7 +191,7 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub cmdMov_Primero_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMov_Primero.Click
-        If iReg <= 0 Or iEstado <> 0 Then Exit Sub
+        If iReg <= 0 Or iEstado <> Estado.Consulta Then Exit Sub
 
         iReg = 0
 
@@ -201,7 +201,7 @@ Partial Public Class frmCC_Consulta
 
     Private Sub cmdMov_Siguiente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMov_Siguiente.Click
         ' The upper bound is the last row index, Rows.Count - 1.
-        If iReg >= dsEMA_CC.Tables("Catalogo_Cuentas").Rows.Count - 1 Or iEstado <> 0 Then Exit Sub
+        If iReg >= dsEMA_CC.Tables("Catalogo_Cuentas").Rows.Count - 1 Or iEstado <> Estado.Consulta Then Exit Sub
 
         iReg += 1
 
@@ -210,7 +210,7 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub cmdMov_Ultimo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMov_Ultimo.Click
-        If iReg >= dsEMA_CC.Tables("Catalogo_Cuentas").Rows.Count Or iEstado <> 0 Then Exit Sub
+        If iReg >= dsEMA_CC.Tables("Catalogo_Cuentas").Rows.Count Or iEstado <> Estado.Consulta Then Exit Sub
 
         ' cbCC_Num is bound to the same table, so its item count matches the row count.
         iReg = cbCC_Num.Items.Count - 1
@@ -246,13 +246,13 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub cmdNuevo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdNuevo.Click
-        If iEstado <> 0 Then Exit Sub
+        If iEstado <> Estado.Consulta Then Exit Sub
 
         subNuevoRegistro(False)
     End Sub
 
     Private Sub cmdNuevo2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdNuevo2.Click
-        If iEstado <> 0 Then Exit Sub
+        If iEstado <> Estado.Consulta Then Exit Sub
 
         subNuevoRegistro(True)
     End Sub
@@ -262,7 +262,7 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub frmCC_Consulta_Close(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
-        If iEstado > 0 Then
+        If iEstado > Estado.Consulta Then
             ' Asks for confirmation only while editing (state above 0). Answering No cancels the
             ' close.
             If MsgBox("No se han guardado las modificaciones realizadas a la pantalla de Catálogo de Cuentas" & vbNewLine & "¿ Desea salir sin guardar las modificaciones realizadas ?", vbYesNo Or vbQuestion, Me.Text) <> vbYes Then
@@ -277,15 +277,15 @@ Partial Public Class frmCC_Consulta
     Private Sub frm_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.GotFocus
         ' boRecargar forces a full reload, while boPendiente only reloads the current account.
         ' Both wait until browsing (state 0).
-        If boRecargar And iEstado = 0 Then
+        If boRecargar And iEstado = Estado.Consulta Then
             subCtrIni()
-        ElseIf boPendiente And iEstado = 0 Then
+        ElseIf boPendiente And iEstado = Estado.Consulta Then
             subCargarDatos()
         End If
     End Sub
 
     Private Sub frmCC_Consulta_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        iEstado = 0
+        iEstado = Estado.Consulta
         boNiveles = False
 
         ' True from subCtrIni means loading failed. State -1 makes VisibleChanged close the form
@@ -320,7 +320,7 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub tvNiveles_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tvNiveles.DoubleClick
-        If iEstado <> 0 Then Exit Sub
+        If iEstado <> Estado.Consulta Then Exit Sub
         If tvNiveles.SelectedNode Is Nothing Then Exit Sub
 
         Dim wsNum As String = tvNiveles.SelectedNode.Text
@@ -352,9 +352,9 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub tx_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txCC_SubCta1.GotFocus, txCC_SubCta2.GotFocus, txCC_CASAT1.GotFocus, txCC_Alta.GotFocus, txCC_AD.GotFocus, txCC_ID.GotFocus, txCC_Nivel.GotFocus, txCC_Nom.GotFocus, txCC_Num.GotFocus, txCC_TipoCta.GotFocus, txCC_CASAT2.GotFocus, txCC_ManejoReportes.GotFocus, txRFC.GotFocus, txBAN_Datos1.GotFocus, txBAN_Datos2.GotFocus, txBAN_Datos3.GotFocus, txBAN_NumCta.GotFocus, txCtaAsoc1.GotFocus, txCtaAsoc2.GotFocus, txPorcCoprop.GotFocus
-        If boRecargar And iEstado = 0 Then
+        If boRecargar And iEstado = Estado.Consulta Then
             subCtrIni()
-        ElseIf boPendiente And iEstado = 0 Then
+        ElseIf boPendiente And iEstado = Estado.Consulta Then
             subCargarDatos()
         End If
 
@@ -367,7 +367,7 @@ Partial Public Class frmCC_Consulta
         Dim lb As Label = DirectCast(tx.Parent.Controls(wsLabel), Label)
         pfcTx_Foco(lb, "Az2", True, tx, False, Nothing, 0, 0)
 
-        If iEstado = 0 Then
+        If iEstado = Estado.Consulta Then
             ' While browsing, the number and name combos are resynced to the current account.
             ' boEnProceso stops their change handlers from reacting.
             If cbCC_Nom.SelectedValue <> IdCtaAct Or cbCC_Num.SelectedValue <> IdCtaAct Then
@@ -432,7 +432,7 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub txCC_Nivel_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txCC_Nivel.Validating
-        If boEnProceso Or iEstado = 0 Or Not txCC_Nivel.Enabled Then Exit Sub
+        If boEnProceso Or iEstado = Estado.Consulta Or Not txCC_Nivel.Enabled Then Exit Sub
 
         boEnProceso = True
 
@@ -457,7 +457,7 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub txRFC_Validating(ByVal sender As Object, ByVal e As ComponentModel.CancelEventArgs) Handles txRFC.Validating
-        If boEnProceso Or iEstado = 0 Or Not txRFC.Enabled Then Exit Sub
+        If boEnProceso Or iEstado = Estado.Consulta Or Not txRFC.Enabled Then Exit Sub
         If Not boCL And Not boPV Then Exit Sub
 
         boEnProceso = True
@@ -485,7 +485,7 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub txCC_Num_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txCC_Num.Validating
-        If boEnProceso Or iEstado = 0 Then Exit Sub
+        If boEnProceso Or iEstado = Estado.Consulta Then Exit Sub
         ' Checking is skipped with no number format configured ("0" or empty) or an empty number.
         If AP_CC_Formato = "0" Or AP_CC_Formato = "" Or txCC_Num.Text = "" Then Exit Sub
 
@@ -508,7 +508,7 @@ Partial Public Class frmCC_Consulta
     End Sub
 
     Private Sub txPorcCoprop_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txPorcCoprop.Validating
-        If boEnProceso Or iEstado = 0 Or Not boCoPropiedad Or Not boCL Then Exit Sub
+        If boEnProceso Or iEstado = Estado.Consulta Or Not boCoPropiedad Or Not boCL Then Exit Sub
 
         Dim tx As TextBox = DirectCast(sender, TextBox)
 

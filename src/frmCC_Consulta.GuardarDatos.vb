@@ -163,7 +163,7 @@ Partial Public Class frmCC_Consulta
         Dim drCta As DataRow
 
         ' iEstado 2 means a new account. Any other value edits the row with id IdCtaAct.
-        If iEstado <> 2 Then    ' Actualiza
+        If iEstado <> Estado.Nuevo Then    ' Actualiza
             drCta = dsEMA_CC.Tables("Catalogo_Cuentas").Rows.Find(IdCtaAct)
             If drCta Is Nothing Then
                 sMsg = "No se puede localizar la cuenta seleccionada"
@@ -212,7 +212,7 @@ Partial Public Class frmCC_Consulta
         End If
         drCta("Naturaleza_Manejo") = 0
 
-        If iEstado = 2 Then     'Alta
+        If iEstado = Estado.Nuevo Then     'Alta
             drCta("F_Alta") = CVFechaF(dtCC_Alta.Value)
             drCta("F_Baja") = Date.MinValue
             drCta("F_Elim") = Date.MinValue
@@ -326,31 +326,31 @@ Partial Public Class frmCC_Consulta
         drCta.EndEdit()
 
         ' A new row is added only after EndEdit, and then sent with Update.
-        If iEstado = 2 Then     'Alta
+        If iEstado = Estado.Nuevo Then     'Alta
             dsEMA_CC.Tables("Catalogo_Cuentas").Rows.Add(drCta)
         End If
         adapterEMA_CC.Update(dsEMA_CC, "Catalogo_Cuentas")
         ' The new id is read from the column whose name is kept in txCC_ID.Tag. This happens after
         ' Update and before the refill replaces the rows.
-        If iEstado = 2 Then IdCtaAct = drCta(txCC_ID.Tag)
+        If iEstado = Estado.Nuevo Then IdCtaAct = drCta(txCC_ID.Tag)
         dsEMA_CC.AcceptChanges()
         adapterEMA_CC.Fill(dsEMA_CC, "Catalogo_Cuentas")
         pfaActualiza("Cuenta", Me.Name)
 
-        If iEstado = 2 Or boAltaNivel Then
+        If iEstado = Estado.Nuevo Or boAltaNivel Then
             lbActualizando.Text = "Actualizando"
             ' When the form was opened to add an account for another form, the new account is
             ' passed back there and the form closes, returning False.
-            If boAltaCuenta And iEstado = 2 Then
+            If boAltaCuenta And iEstado = Estado.Nuevo Then
 
                 frmIMP_Bal_Datos.subAlta_Datos(IdCtaAct, txCC_Num.Text, txCC_Nom.Text, True)
-                iEstado = 0
+                iEstado = Estado.Consulta
                 Me.Close()
                 lbActualizando.Visible = False
                 Return False
 
             Else
-                If iEstado = 2 Then
+                If iEstado = Estado.Nuevo Then
                     ' If the id cannot be found again after the refill, or it points to another
                     ' number, the account is located by its number instead.
                     drCta = dsEMA_CC.Tables("Catalogo_Cuentas").Rows.Find(IdCtaAct)
@@ -368,7 +368,7 @@ Partial Public Class frmCC_Consulta
 
         Else
             ' Nothing that affects the tree changed, so only the form data is reloaded.
-            iEstado = 0
+            iEstado = Estado.Consulta
             pfrEM_Config_Guardar("CC_Niveles", "Act")
             subCargarDatos()
             lbActualizando.Visible = False

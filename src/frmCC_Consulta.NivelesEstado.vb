@@ -145,16 +145,16 @@ Partial Public Class frmCC_Consulta
             ' Number and name text boxes show only when editing. When viewing, the cbCC_Num and
             ' cbCC_Nom combos take their place.
             If ctl.Name = txCC_Num.Name Or ctl.Name = txCC_Nom.Name Then
-                ctl.ReadOnly = iEstado = 0
-                ctl.BackColor = IIf(iEstado > 0, Color.White, Color.AliceBlue)
+                ctl.ReadOnly = iEstado = Estado.Consulta
+                ctl.BackColor = IIf(iEstado > Estado.Consulta, Color.White, Color.AliceBlue)
                 If ctl.Name = txCC_Num.Name Or ctl.Name = txCC_Nom.Name Then
-                    ctl.Visible = iEstado > 0
+                    ctl.Visible = iEstado > Estado.Consulta
                 End If
             ElseIf ctl.Name = txCC_Nivel.Name Then
                 ' The level stays read-only when viewing and also when AP_CCF_ManejoBloques is
                 ' "BM" or "BN", even while editing.
-                ctl.ReadOnly = iEstado = 0 Or (AP_CCF_ManejoBloques = "BM" Or AP_CCF_ManejoBloques = "BN")
-                ctl.BackColor = IIf(iEstado = 0 Or (AP_CCF_ManejoBloques = "BM" Or AP_CCF_ManejoBloques = "BN"), Color.AliceBlue, Color.White)
+                ctl.ReadOnly = iEstado = Estado.Consulta Or (AP_CCF_ManejoBloques = "BM" Or AP_CCF_ManejoBloques = "BN")
+                ctl.BackColor = IIf(iEstado = Estado.Consulta Or (AP_CCF_ManejoBloques = "BM" Or AP_CCF_ManejoBloques = "BN"), Color.AliceBlue, Color.White)
             ElseIf ctl.Name = txCC_ID.Name Or ctl.Name = txCC_ManejoReportes.Name Then
                 If ctl.Name = txCC_ID.Name Then
                     ' The ID field and its label show only when lbCC_Num.Tag holds "ID-Visible".
@@ -174,24 +174,24 @@ Partial Public Class frmCC_Consulta
                 ' The text box shows the stored date in view and edit modes. When creating, the
                 ' dtCC_Alta picker replaces it.
                 If ctl.Name = txCC_Alta.Name Then
-                    ctl.Visible = iEstado < 2
+                    ctl.Visible = iEstado < Estado.Nuevo
                 ElseIf ctl.Name = txCC_CtaEspecial.Name Then
-                    ctl.Visible = iEstado = 0 And chkCC_CtaEspecial.Checked = True And chkCC_CtaEspecial_Prov.Checked = False
+                    ctl.Visible = iEstado = Estado.Consulta And chkCC_CtaEspecial.Checked = True And chkCC_CtaEspecial_Prov.Checked = False
                     ' The label also shows while editing levels 1 and 2, because cbCC_CtaEspecial1
                     ' can appear there.
-                    lbCC_CtaEspecial.Visible = (txCC_Nivel.Text = "1" Or txCC_Nivel.Text = "2" Or iEstado = 0) And chkCC_CtaEspecial.Checked = True And chkCC_CtaEspecial_Prov.Checked = False
+                    lbCC_CtaEspecial.Visible = (txCC_Nivel.Text = "1" Or txCC_Nivel.Text = "2" Or iEstado = Estado.Consulta) And chkCC_CtaEspecial.Checked = True And chkCC_CtaEspecial_Prov.Checked = False
                 ElseIf ctl.Name = txISR_Determina.Name Then
                     ' AndAlso keeps CLng from ever seeing non-numeric text. For example, with
                     ' AP_CC_NivelDetermanaISR = 3 and a level of "2" while editing, the combo
                     ' shows and this text box hides.
-                    Dim DeterminaISR As Boolean = iEstado = 1 AndAlso IsNumeric(txNivelTipoCuenta.Text) AndAlso CLng(txNivelTipoCuenta.Text) <= AP_CC_NivelDetermanaISR AndAlso CLng(txNivelTipoCuenta.Text) > 0
+                    Dim DeterminaISR As Boolean = iEstado = Estado.Modificar AndAlso IsNumeric(txNivelTipoCuenta.Text) AndAlso CLng(txNivelTipoCuenta.Text) <= AP_CC_NivelDetermanaISR AndAlso CLng(txNivelTipoCuenta.Text) > 0
                     ' This is the complement of the cbISR_Determina rule, so exactly one of the
                     ' pair is visible.
-                    ctl.Visible = iEstado = 0 Or DeterminaISR = False
+                    ctl.Visible = iEstado = Estado.Consulta Or DeterminaISR = False
                 ElseIf ctl.Name = txNivelTipoCuenta.Name Then
                     ctl.Visible = True
                 Else
-                    ctl.Visible = iEstado = 0
+                    ctl.Visible = iEstado = Estado.Consulta
                 End If
 
             End If
@@ -201,50 +201,50 @@ Partial Public Class frmCC_Consulta
         For Each ctl As ComboBox In Me.panCC.Controls.OfType(Of ComboBox)()
             ctl.BackColor = Color.White
             If ctl.Name = cbCC_Num.Name Or ctl.Name = cbCC_Nom.Name Then
-                ctl.Visible = iEstado = 0
-                ctl.Enabled = iEstado = 0
+                ctl.Visible = iEstado = Estado.Consulta
+                ctl.Enabled = iEstado = Estado.Consulta
 
             ElseIf ctl.Name = cbCC_CtaEspecial1.Name Then
                 Dim Nivel As Integer = CVDoble(txCC_Nivel.Text)
-                ctl.Visible = iEstado > 0 And (Nivel = 1 Or Nivel = 2) And chkCC_CtaEspecial.Checked = True And boCtaAfectable = False
-                ctl.Enabled = iEstado > 0 And (Nivel = 1 Or Nivel = 2) And chkCC_CtaEspecial.Checked = True And boCtaAfectable = False
+                ctl.Visible = iEstado > Estado.Consulta And (Nivel = 1 Or Nivel = 2) And chkCC_CtaEspecial.Checked = True And boCtaAfectable = False
+                ctl.Enabled = iEstado > Estado.Consulta And (Nivel = 1 Or Nivel = 2) And chkCC_CtaEspecial.Checked = True And boCtaAfectable = False
             ElseIf ctl.Name = cbCC_CtaEspecial2.Name Or ctl.Name = cbCC_ManejoReportes.Name Then
                 ctl.Visible = False
                 ctl.Enabled = False
 
             ElseIf ctl.Name = cbISR_Determina.Name Then
-                Dim DeterminaISR As Boolean = iEstado = 1 AndAlso IsNumeric(txNivelTipoCuenta.Text) AndAlso CLng(txNivelTipoCuenta.Text) <= AP_CC_NivelDetermanaISR AndAlso CLng(txNivelTipoCuenta.Text) > 0
+                Dim DeterminaISR As Boolean = iEstado = Estado.Modificar AndAlso IsNumeric(txNivelTipoCuenta.Text) AndAlso CLng(txNivelTipoCuenta.Text) <= AP_CC_NivelDetermanaISR AndAlso CLng(txNivelTipoCuenta.Text) > 0
                 ctl.Visible = DeterminaISR
                 ctl.Enabled = DeterminaISR
             Else
-                ctl.Visible = iEstado > 0
-                ctl.Enabled = iEstado > 0
+                ctl.Visible = iEstado > Estado.Consulta
+                ctl.Enabled = iEstado > Estado.Consulta
             End If
         Next
 
         For Each ctl As TextBox In Me.panCL_PV.Controls.OfType(Of TextBox)()
             Select Case ctl.Name
                 Case txRFC.Name
-                    ctl.ReadOnly = iEstado = 0
-                    ctl.BackColor = IIf(iEstado > 0, Color.White, Color.AliceBlue)
+                    ctl.ReadOnly = iEstado = Estado.Consulta
+                    ctl.BackColor = IIf(iEstado > Estado.Consulta, Color.White, Color.AliceBlue)
 
                 Case txCtaAsoc1.Name, txCtaAsoc2.Name
                     ctl.ReadOnly = True
                     ctl.BackColor = Color.AliceBlue
                     ' When editing a customer or supplier account, these hide and cbCtaAsoc1 and
                     ' cbCtaAsoc2 show instead.
-                    ctl.Visible = iEstado = 0 Or (boCL = False And boPV = False And chkCC_CtaEspecial_Prov.Checked = False)
+                    ctl.Visible = iEstado = Estado.Consulta Or (boCL = False And boPV = False And chkCC_CtaEspecial_Prov.Checked = False)
 
                 Case txPV_TipoTercero.Name, txPV_TipoOp.Name
                     ctl.ReadOnly = True
                     ctl.BackColor = Color.AliceBlue
-                    ctl.Visible = iEstado = 0 And boPV = True
+                    ctl.Visible = iEstado = Estado.Consulta And boPV = True
 
                 Case txPV_IdFiscal.Name
                     ' The fiscal ID is editable only when editing a supplier whose
                     ' cbPV_TipoTercero value is "PE".
-                    ctl.ReadOnly = (iEstado = 0 Or boPV = False Or cbPV_TipoTercero.SelectedValue <> "PE")
-                    ctl.BackColor = IIf(iEstado = 0 Or boPV = False Or cbPV_TipoTercero.SelectedValue <> "PE", Color.AliceBlue, Color.White)
+                    ctl.ReadOnly = (iEstado = Estado.Consulta Or boPV = False Or cbPV_TipoTercero.SelectedValue <> "PE")
+                    ctl.BackColor = IIf(iEstado = Estado.Consulta Or boPV = False Or cbPV_TipoTercero.SelectedValue <> "PE", Color.AliceBlue, Color.White)
                     ctl.Visible = boPV
 
                 Case txPV_Pais.Name
@@ -252,11 +252,11 @@ Partial Public Class frmCC_Consulta
                     ctl.BackColor = Color.AliceBlue
                     ' This mirrors cbPV_Pais1 and cbPV_Pais2. While editing a "PE" supplier the
                     ' combos show and this text box hides.
-                    ctl.Visible = (iEstado = 0 Or cbPV_TipoTercero.SelectedValue <> "PE") And boPV = True
+                    ctl.Visible = (iEstado = Estado.Consulta Or cbPV_TipoTercero.SelectedValue <> "PE") And boPV = True
 
                 Case txPorcCoprop.Name
-                    ctl.ReadOnly = iEstado = 0 Or boCoPropiedad = False Or chkCC_Coprop.Checked = False Or boCL = False
-                    ctl.BackColor = IIf(iEstado = 0 Or boCoPropiedad = False Or chkCC_Coprop.Checked = False Or boCL = False, Color.AliceBlue, Color.White)
+                    ctl.ReadOnly = iEstado = Estado.Consulta Or boCoPropiedad = False Or chkCC_Coprop.Checked = False Or boCL = False
+                    ctl.BackColor = IIf(iEstado = Estado.Consulta Or boCoPropiedad = False Or chkCC_Coprop.Checked = False Or boCL = False, Color.AliceBlue, Color.White)
                     ctl.Visible = boCoPropiedad = True And boCL = True And chkCC_Coprop.Checked = True
 
                 Case Else
@@ -268,17 +268,17 @@ Partial Public Class frmCC_Consulta
         For Each ctl As ComboBox In Me.panCL_PV.Controls.OfType(Of ComboBox)()
             ctl.BackColor = Color.White
             If ctl.Name = cbCtaAsoc1.Name Or ctl.Name = cbCtaAsoc2.Name Then
-                ctl.Visible = (iEstado > 0 And (boCL = True Or boPV = True))
-                ctl.Enabled = (iEstado > 0 And (boCL = True Or boPV = True))
+                ctl.Visible = (iEstado > Estado.Consulta And (boCL = True Or boPV = True))
+                ctl.Enabled = (iEstado > Estado.Consulta And (boCL = True Or boPV = True))
             ElseIf ctl.Name = cbPV_TipoTercero.Name Or ctl.Name = cbPV_TipoOp.Name Then
-                ctl.Visible = (iEstado > 0 And boPV)
-                ctl.Enabled = (iEstado > 0 And boPV)
+                ctl.Visible = (iEstado > Estado.Consulta And boPV)
+                ctl.Enabled = (iEstado > Estado.Consulta And boPV)
             ElseIf ctl.Name = cbPV_Pais1.Name Or ctl.Name = cbPV_Pais2.Name Then
-                ctl.Visible = (iEstado > 0 And boPV) And cbPV_TipoTercero.SelectedValue = "PE"
-                ctl.Enabled = (iEstado > 0 And boPV) And cbPV_TipoTercero.SelectedValue = "PE"
+                ctl.Visible = (iEstado > Estado.Consulta And boPV) And cbPV_TipoTercero.SelectedValue = "PE"
+                ctl.Enabled = (iEstado > Estado.Consulta And boPV) And cbPV_TipoTercero.SelectedValue = "PE"
             Else
-                ctl.Visible = iEstado > 0
-                ctl.Enabled = iEstado > 0
+                ctl.Visible = iEstado > Estado.Consulta
+                ctl.Enabled = iEstado > Estado.Consulta
             End If
         Next
 
@@ -295,55 +295,55 @@ Partial Public Class frmCC_Consulta
         'Control de los datos Bancarios
         For Each ctl As TextBox In Me.panBAN.Controls.OfType(Of TextBox)()
             If ctl.Name = txBAN_NumCta.Name Then
-                ctl.ReadOnly = iEstado = 0
-                ctl.BackColor = IIf(iEstado > 0, Color.White, Color.AliceBlue)
+                ctl.ReadOnly = iEstado = Estado.Consulta
+                ctl.BackColor = IIf(iEstado > Estado.Consulta, Color.White, Color.AliceBlue)
             Else
                 ctl.ReadOnly = True
                 ctl.BackColor = Color.AliceBlue
                 ' Outside view mode these are replaced by the panBAN combos for bank accounts. The
                 ' account number text box is always shown.
-                ctl.Visible = iEstado = 0 Or boBAN = False
+                ctl.Visible = iEstado = Estado.Consulta Or boBAN = False
             End If
         Next
 
         For Each ctl As ComboBox In Me.panBAN.Controls.OfType(Of ComboBox)()
             ctl.BackColor = Color.White
-            ctl.Visible = iEstado > 0 And boBAN
-            ctl.Enabled = iEstado > 0 And boBAN
+            ctl.Visible = iEstado > Estado.Consulta And boBAN
+            ctl.Enabled = iEstado > Estado.Consulta And boBAN
         Next
 
         ' The box shows only while unchecked, so once it is checked it cannot be cleared from this
         ' screen.
-        chkCC_CtaEspecial.Visible = chkCC_CtaEspecial.Checked = False And iEstado > 0 And boCtaAfectable = False
+        chkCC_CtaEspecial.Visible = chkCC_CtaEspecial.Checked = False And iEstado > Estado.Consulta And boCtaAfectable = False
         ' Once checked, the box stays visible in every mode. The type check compares the displayed
         ' text, so only exactly "Gastos" or "Costos" qualifies.
-        chkCC_CtaEspecial_Prov.Visible = chkCC_CtaEspecial_Prov.Checked = True Or (boCtaAfectable = True And boPV_Cost = True And iEstado > 0 And (cbCC_TipoCta.Text = "Gastos" Or cbCC_TipoCta.Text = "Costos"))
-        dtCC_Alta.Enabled = iEstado > 1
-        dtCC_Alta.Visible = iEstado > 1
+        chkCC_CtaEspecial_Prov.Visible = chkCC_CtaEspecial_Prov.Checked = True Or (boCtaAfectable = True And boPV_Cost = True And iEstado > Estado.Consulta And (cbCC_TipoCta.Text = "Gastos" Or cbCC_TipoCta.Text = "Costos"))
+        dtCC_Alta.Enabled = iEstado > Estado.Modificar
+        dtCC_Alta.Visible = iEstado > Estado.Modificar
         ' The creation date can be picked only when creating a new account.
-        dtCC_Alta.BackColor = IIf(iEstado > 1, Color.White, Color.AliceBlue)
+        dtCC_Alta.BackColor = IIf(iEstado > Estado.Modificar, Color.White, Color.AliceBlue)
 
-        cmdGuardar.Visible = iEstado > 0
-        cmdDeshacer.Visible = iEstado > 0
-        cmdModificar.Visible = iEstado = 0
+        cmdGuardar.Visible = iEstado > Estado.Consulta
+        cmdDeshacer.Visible = iEstado > Estado.Consulta
+        cmdModificar.Visible = iEstado = Estado.Consulta
         ' Exiting is blocked while editing, so the form cannot be left with unsaved changes
         ' through this button.
-        cmdSalir.Enabled = iEstado = 0
+        cmdSalir.Enabled = iEstado = Estado.Consulta
 
         Dim N As Integer
         ' N is the last row index. With 10 rows N is 9, so at iReg = 9 Next and Last are disabled.
         ' With no rows N is -1.
         N = dsEMA_CC.Tables("Catalogo_Cuentas").Rows.Count - 1
 
-        cmdMov_Primero.Enabled = iReg > 0 And iEstado = 0
-        cmdMov_Anterior.Enabled = iReg > 0 And iEstado = 0
-        cmdMov_Siguiente.Enabled = iReg < N And iEstado = 0
-        cmdMov_Ultimo.Enabled = iReg < N And iEstado = 0
-        cmdEliminar.Enabled = iEstado = 0
-        cmdNuevo.Enabled = iEstado = 0
-        cmdNuevo2.Enabled = iEstado = 0
-        cmdNiveles.Enabled = iEstado = 0
-        lbNuevo.Visible = iEstado = 2
+        cmdMov_Primero.Enabled = iReg > 0 And iEstado = Estado.Consulta
+        cmdMov_Anterior.Enabled = iReg > 0 And iEstado = Estado.Consulta
+        cmdMov_Siguiente.Enabled = iReg < N And iEstado = Estado.Consulta
+        cmdMov_Ultimo.Enabled = iReg < N And iEstado = Estado.Consulta
+        cmdEliminar.Enabled = iEstado = Estado.Consulta
+        cmdNuevo.Enabled = iEstado = Estado.Consulta
+        cmdNuevo2.Enabled = iEstado = Estado.Consulta
+        cmdNiveles.Enabled = iEstado = Estado.Consulta
+        lbNuevo.Visible = iEstado = Estado.Nuevo
         panCL_PV.Visible = (boCL = True Or boPV = True)
         ' When both boCL and boPV are False the customer caption is set, but the panel is hidden
         ' anyway.

@@ -9,7 +9,7 @@ Partial Public Class frmCC_Consulta
         On Error GoTo NotificaError
 
         ' State 2 marks an insert in progress. While boEnProceso is set, subResize does nothing.
-        iEstado = 2
+        iEstado = Estado.Nuevo
         boEnProceso = True
 
         If boSubCuenta = False Then
@@ -108,7 +108,7 @@ Salir:
         On Error GoTo NotificaError
 
         ' Deletion is allowed only while no edit or insert is in progress (iEstado 0).
-        If iEstado <> 0 Then
+        If iEstado <> Estado.Consulta Then
             lbActualizando.Visible = False
             Return True
         End If
@@ -603,7 +603,7 @@ Salir:
     Public Sub subSelecciona(IdCtaNueva As Long)
         ' During an edit, only the account being edited may be selected. Selecting it again just
         ' brings the form forward without reloading.
-        If iEstado <> 0 Then
+        If iEstado <> Estado.Consulta Then
             If IdCtaAct <> IdCtaNueva Then
                 MsgBox("La Cuenta actual se encuentra en una modificación y no puede ser cancelada para seleccionar una cuenta diferente", MsgBoxStyle.Critical, Me.Text)
                 Exit Sub
@@ -628,7 +628,7 @@ Salir:
 
         Dim IdCta As Long = dsEMA_CC.Tables("Catalogo_Cuentas").Rows(index).Item(0)
 
-        If iEstado <> 0 Then
+        If iEstado <> Estado.Consulta Then
             If IdCtaAct <> IdCta Then
                 MsgBox("La Cuenta actual se encuentra en una modificación y no puede ser cancelada para seleccionar una cuenta diferente", MsgBoxStyle.Critical, Me.Text)
                 Exit Sub
