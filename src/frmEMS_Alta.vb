@@ -93,7 +93,7 @@ Public Class frmEMS_Alta
             txEM_Carpeta.Select()
             Exit Sub
         End If
-        Dim lSaldoMonedero As Long = 0
+        Dim lIdUsuario As Long = 0
         Dim lIdMateria As Long = 0
         Dim lIdCatalogo as Long = 0
         If AP_EsEducacion Then
@@ -108,7 +108,7 @@ Public Class frmEMS_Alta
                 MsgBox("Debe de seleccionar una materia para la empresa", vbCritical, Me.Text)
                 Exit Sub
             End If
-            lSaldoMonedero = IdUsuarioAct
+            lIdUsuario = IdUsuarioAct
             If lIdMateria > 0 Then
                 lIdCatalogo = pfrUS_MateriaMaestro(lIdMateria)
             End If
@@ -137,7 +137,7 @@ Public Class frmEMS_Alta
         ' The form is disabled during creation so the button cannot be clicked twice.
         Me.Enabled = False
         ' When pfrSEM_Crea returns False, the form closes.
-        If pfrSEM_Crea(txEM_Nom.Text, txEM_Carpeta.Text, txEM_RFC.Text, iEjer, sTmp00, sUbicImp, lSaldoMonedero, lIdMateria, lIdCatalogo) = False Then
+        If pfrSEM_Crea(txEM_Nom.Text, txEM_Carpeta.Text, txEM_RFC.Text, iEjer, sTmp00, sUbicImp, lIdUsuario, lIdMateria, lIdCatalogo) = False Then
             Me.Enabled = True : Me.Close() : Exit Sub
         End If
         Me.Enabled = True
