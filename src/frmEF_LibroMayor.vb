@@ -545,7 +545,7 @@ Public Class frmEF_LibroMayor
         Dim SubNomCta As String
 
         Dim dCol As DataColumn
-        Dim oAccess As Object
+        Dim oColumna As Object
 
         Dim dsCata_Saldo As DataSet
         Dim iAnoEmpresa As Integer
@@ -645,8 +645,8 @@ Public Class frmEF_LibroMayor
         dCol.DataType = System.Type.GetType("System.Int32")
         dtMovC.Columns.Add(dCol)
 
-        For Each oAccess In dsBase.Tables("Poliza").Columns
-            dCol = New DataColumn(oAccess.ColumnName)
+        For Each oColumna In dsBase.Tables("Poliza").Columns
+            dCol = New DataColumn(oColumna.ColumnName)
             dCol.DataType = System.Type.GetType("System.String")
             dtMovC.Columns.Add(dCol)
         Next
