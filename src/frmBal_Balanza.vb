@@ -409,7 +409,7 @@ Public Class frmBal_Balanza
         '
         Dim indicevariab As Object
         '
-        On Error GoTo Mal_Cont1
+        On Error GoTo ErrorHandler
         '
         If Not AP_Cierre_Ejercicio AndAlso (AP_MesRecalculo >= 1 OrElse pfrPol_VerifSaldos(False)) Then
             If pfrPol_RecalcSaldos(AP_MesRecalculo) Then
@@ -783,7 +783,7 @@ Public Class frmBal_Balanza
         '
         Exit Function
         '
-Mal_Cont1:
+ErrorHandler:
         '
         MsgBox("Error al cargar los datos de la Balanza de comprobación" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description,
