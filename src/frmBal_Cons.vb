@@ -26,9 +26,9 @@ Public Class frmBal_Cons
     End Sub
     Private Sub cb_KeyDown(sender As Object, e As KeyEventArgs) Handles cbCC_Num.KeyDown, cbCC_Nom.KeyDown, cbPeriodo.KeyDown
         If Not e.KeyCode = Keys.Enter Then Exit Sub
-        Dim boSigSG As Boolean
-        boSigSG = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
-        SelectNextControl(CType(ActiveControl, ComboBox), Not boSigSG, True, True, True)
+        Dim boShift As Boolean
+        boShift = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+        SelectNextControl(CType(ActiveControl, ComboBox), Not boShift, True, True, True)
         e.Handled = True
         e.SuppressKeyPress = True
     End Sub
@@ -44,7 +44,7 @@ Public Class frmBal_Cons
     Private Sub cb_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbCC_Num.SelectedIndexChanged, cbCC_Nom.SelectedIndexChanged
         ' Runs only in edit modes and outside programmatic fills. Choosing an account copies its
         ' grouping code and text into the read-only fields.
-        If boEnProceso Or iEstado < 1 Then Exit Sub
+        If boEnProceso Or iEstado < eTabla.Modificar Then Exit Sub
 
         Dim cb As ComboBox, iReg As Integer
         cb = sender
@@ -63,7 +63,7 @@ Public Class frmBal_Cons
     Private Sub cb2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbPeriodo.SelectedIndexChanged
         ' Navigation by period runs only in list mode. The combo index equals the Balanza_Datos
         ' row index because the combo is bound to that table.
-        If boEnProceso Or iEstado <> 0 Then Exit Sub
+        If boEnProceso Or iEstado <> eTabla.Listar Then Exit Sub
 
         Dim cb As ComboBox, iReg As Integer
         cb = sender
@@ -79,7 +79,7 @@ Public Class frmBal_Cons
     Private Sub cb_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cbCC_Num.Validating, cbCC_Nom.Validating
         ' Typed text that was not picked from the list must match an item exactly. Empty or
         ' unknown text keeps focus in the combo.
-        If boEnProceso Or iEstado <> 0 Then Exit Sub
+        If boEnProceso Or iEstado <> eTabla.Listar Then Exit Sub
 
         Dim cb As ComboBox, iReg As Integer, sTexto As String
         cb = sender
@@ -102,7 +102,7 @@ Public Class frmBal_Cons
         End If
     End Sub
     Private Sub cb2_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cbPeriodo.Validating
-        If boEnProceso Or iEstado <> 0 Then Exit Sub
+        If boEnProceso Or iEstado <> eTabla.Listar Then Exit Sub
 
         Dim cb As ComboBox, iReg As Integer, sTexto As String
         cb = sender
@@ -209,9 +209,9 @@ Public Class frmBal_Cons
     End Sub
     Private Sub dt_KeyDown(sender As Object, e As KeyEventArgs) Handles dtPeriodo.KeyDown
         If Not e.KeyCode = Keys.Enter Then Exit Sub
-        Dim boSigSG As Boolean
-        boSigSG = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
-        SelectNextControl(CType(ActiveControl, DateTimePicker), Not boSigSG, True, True, True)
+        Dim boShift As Boolean
+        boShift = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+        SelectNextControl(CType(ActiveControl, DateTimePicker), Not boShift, True, True, True)
         e.Handled = True
         e.SuppressKeyPress = True
     End Sub
@@ -314,9 +314,9 @@ L2:
     End Sub
     Private Sub tx_KeyDown(sender As Object, e As KeyEventArgs) Handles txAcredora.KeyDown, txBal_ID.KeyDown, txCC_CASAT1.KeyDown, txCC_CASAT2.KeyDown, txCC_Nom.KeyDown, txCC_Num.KeyDown, txDebe.KeyDown, txHaber.KeyDown, txPeriodo.KeyDown, txSdoFinal.KeyDown, txSdoIni.KeyDown
         If Not e.KeyCode = Keys.Enter Then Exit Sub
-        Dim boSigSG As Boolean
-        boSigSG = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
-        SelectNextControl(CType(ActiveControl, TextBox), Not boSigSG, True, True, True)
+        Dim boShift As Boolean
+        boShift = (e.KeyCode And Keys.KeyCode) = Keys.Enter AndAlso e.Modifiers = Keys.Shift
+        SelectNextControl(CType(ActiveControl, TextBox), Not boShift, True, True, True)
         e.Handled = True
         e.SuppressKeyPress = True
     End Sub
