@@ -1,7 +1,7 @@
 Imports ZenroRel.DescargaCFDI
 
 ''' <summary>
-''' CFDI jobs (J58-J66) through the program's own code, on CFDI 4.0 files made here. The SAT
+''' The CFDI jobs through the program's own code, on CFDI 4.0 files made here. The SAT
 ''' stand-ins read a folder of such files (setting SAT_Carpeta), pointed at a fresh folder per test.
 ''' </summary>
 Public Class CFDITests
@@ -32,7 +32,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
         Return sArchivo
     End Function
 
-    ''' <summary>J59: what cmdCFDI_Agregar does per file. Returns the CFDI's data (pfrCFDI_DatosXML2 layout).</summary>
+    ''' <summary>What cmdCFDI_Agregar does per file. Returns the CFDI's data (pfrCFDI_DatosXML2 layout).</summary>
     Private Shared Function Agregar(sArchivo As String) As String(,)
         Dim aCFDI(14, 0) As String
         pfrCFDI_DatosXML2(sArchivo, aCFDI, 0)
@@ -47,7 +47,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Function
 
     <Fact>
-    Public Sub J59_J58_AgregarYListar_UUIDDuplicadoNoSeCargaDosVeces()
+    Public Sub AgregarYListar_UUIDDuplicadoNoSeCargaDosVeces()
         Dim sVenta = CFDI(RFC, "XAXX010101000", 1000, New Date(2025, 3, 10))
         Agregar(sVenta) : Agregar(CFDI("PRO010101AAA", RFC, 500, New Date(2025, 3, 11)))
         Assert.Equal(1, Listar(0))
@@ -57,7 +57,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Sub
 
     <Fact>
-    Public Sub J60_J61_PolizaDesdeCFDI_CuadraYSeDesvincula()
+    Public Sub PolizaDesdeCFDI_CuadraYSeDesvincula()
         Dim aCFDI = Agregar(CFDI("PRO010101AAA", RFC, 1000, New Date(2025, 3, 11)))
         Dim grd As New DataGridView
         For Each s In {"colIdMovPol", "colIdCta", "colIdXML", "colNumCuenta", "colNomCuenta", "colConcepto", "colDebe", "colHaber"}
@@ -80,7 +80,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Sub
 
     <Fact>
-    Public Sub J62_LectorMuestraElCFDI()
+    Public Sub LectorMuestraElCFDI()
         Dim sUUID = Guid.NewGuid.ToString.ToUpper
         gsTexto = "LeerXML||" & CFDI(RFC, "XAXX010101000", 100, New Date(2025, 3, 10), sUUID)
         Using f As New frmCFDI_Lector
@@ -90,7 +90,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Sub
 
     <Fact>
-    Public Sub J62_LectorNombraElComplementoDeNomina12()
+    Public Sub LectorNombraElComplementoDeNomina12()
         Dim sArchivo = CFDI(RFC, "XAXX010101000", 100, New Date(2025, 3, 10))
         File.WriteAllText(sArchivo, File.ReadAllText(sArchivo).Replace("<cfdi:Complemento>", "<cfdi:Complemento><nomina12:Nomina xmlns:nomina12=""http://www.sat.gob.mx/nomina12"" Version=""1.2""/>"))
         gsTexto = "LeerXML||" & sArchivo
@@ -101,7 +101,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Sub
 
     <Fact>
-    Public Sub J63_EstadoEnElSAT_VigenteCanceladoNoEncontrado()
+    Public Sub EstadoEnElSAT_VigenteCanceladoNoEncontrado()
         Dim aCFDI = Agregar(CFDI(RFC, "XAXX010101000", 1000, New Date(2025, 3, 10)))
         Dim a As New wsSAT_ConsultaCFDI.Acuse
         Assert.False(pfwsSAT_ConsultaCFDI("CFDI_Estado", RFC, "XAXX010101000", "1160.00", aCFDI(1, 0), a))
@@ -115,7 +115,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Sub
 
     <Fact>
-    Public Sub J65_DescargaMasiva_SolicitudVerificacionDescargaYCarga()
+    Public Sub DescargaMasiva_SolicitudVerificacionDescargaYCarga()
         CFDI(RFC, "XAXX010101000", 100, New Date(2025, 4, 2)) : CFDI(RFC, "XAXX010101000", 200, New Date(2025, 4, 20))
         CFDI(RFC, "XAXX010101000", 300, New Date(2025, 5, 1))
         Dim fIni As New Date(2025, 4, 1), fFin As New Date(2025, 4, 30), sUbic = Path.Combine(sSAT, "descargas")
@@ -147,7 +147,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Sub
 
     <Fact>
-    Public Sub J66_DescargaAutomaticaAlAbrirLaEmpresa()
+    Public Sub DescargaAutomaticaAlAbrirLaEmpresa()
         Dim fIni As New Date(AP_Ejercicio, 1, 1), fFin As New Date(AP_Ejercicio, 1, 31), n As Integer
         CFDI(RFC, "XAXX010101000", 100, New Date(AP_Ejercicio, 1, 2))
         Using f As New frmEM_CSD_Nuevo
@@ -165,7 +165,7 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Sub
 
     <Fact>
-    Public Sub J66_CadaCasillaGuardaSuPropiaOpcion()
+    Public Sub CadaCasillaGuardaSuPropiaOpcion()
         pfrEM_Config_Guardar("SATDesAut", "Si") : pfrEM_Config_Guardar("SATSolAut", "Si")
         Using f As New frmCFDI_DescargaSAT_Auto
             f.Show()

@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 Imports System.Security.Cryptography.X509Certificates
 
 ''' <summary>
-''' Certificates (J15, J16) and the seal (J23, J37, J46) through the program's own code, with the
+''' Certificates and the seal of the XML files through the program's own code, with the
 ''' test CSD / e.firma / expired CSD made with openssl in Datos/CFDI (key password 12345678a).
 ''' </summary>
 Public Class CertificadosTests
@@ -36,7 +36,7 @@ Public Class CertificadosTests
     End Function
 
     <Fact>
-    Public Sub J16_CSD_ValidoConNoCertificadoDelSerial()
+    Public Sub CSD_ValidoConNoCertificadoDelSerial()
         Dim sTipo = "", sPass = "", sCorr = "", sNoCert = ""
         Assert.False(Verif("csd.cer", "csd.key", Clave, sTipo, sPass, sCorr, sNoCert))
         Assert.Equal("CSD", sTipo)
@@ -46,14 +46,14 @@ Public Class CertificadosTests
     End Sub
 
     <Fact>
-    Public Sub J16_EFirmaSeDistingueDelCSD()
+    Public Sub EFirmaSeDistingueDelCSD()
         Dim sTipo = "", sPass = "", sCorr = "", sNoCert = ""
         Assert.False(Verif("fiel.cer", "fiel.key", Clave, sTipo, sPass, sCorr, sNoCert))
         Assert.Equal("Fiel", sTipo)
     End Sub
 
     <Fact>
-    Public Sub J16_ContraseñaIncorrectaYLlaveAjenaSeRechazan()
+    Public Sub ContraseñaIncorrectaYLlaveAjenaSeRechazan()
         Dim sTipo = "", sPass = "", sCorr = "", sNoCert = ""
         Assert.True(Verif("csd.cer", "csd.key", "otra", sTipo, sPass, sCorr, sNoCert))
         Assert.Equal("Contraseña Incorrecta", sPass)
@@ -70,7 +70,7 @@ Public Class CertificadosTests
     End Sub
 
     <Fact>
-    Public Sub J16_J15_AltaListaValidaActivaYElimina()
+    Public Sub AltaListaValidaActivaYElimina()
         Entorno.AbrirEmpresaNueva("AAA010101AAA")
         For Each s In {"csd", "fiel"}
             Using f As New frmEM_CSD_Nuevo
@@ -104,7 +104,7 @@ Public Class CertificadosTests
     End Sub
 
     <Fact>
-    Public Sub J23_J37_J46_ElSelloVerificaConElCertificado()
+    Public Sub ElSelloVerificaConElCertificado()
         Entorno.Preparar()
         Dim sXML = Path.Combine(Path.GetTempPath, "zr_" & Guid.NewGuid.ToString("N") & ".xml"), f As New Date(2025, 1, 1)
         Dim aCtas() As String = {"1||101.01||10101000||Caja||||2||D", "2||102.01||10201000||Bancos||||2||D"}

@@ -9,9 +9,9 @@ Public Class DefinicionesTests
         Assert.Equal("GOMA-800101", modACE_Comun.CS_RFC_Empl("GOMA800101"))
     End Sub
 
-    ''' <summary>J48: the concepts show by name, the editor opens on the cell's concept, and one chosen (its edit still open) is saved.</summary>
+    ''' <summary>The concepts show by name, the editor opens on the cell's concept, and one chosen (its edit still open) is saved.</summary>
     <Fact>
-    Public Sub J48_ConceptoElegidoSeVeYSeGuarda()
+    Public Sub ConceptoElegidoSeVeYSeGuarda()
         ReportesTests.Datos(False)
         Dim f As frmISR_Define = ReportesTests.Menu("tsmi_ISR_Define", "frmISR_Define")
         Assert.True(f IsNot Nothing, ReportesTests.sUltimos)

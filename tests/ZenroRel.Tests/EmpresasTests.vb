@@ -1,5 +1,5 @@
 ''' <summary>
-''' The company jobs (J01-J14, J73-J75, J83, J90) through the program's own functions, and the rules
+''' The company jobs through the program's own functions, and the rules
 ''' they rest on: a duplicate company is refused, a year file is created once, a backup brings back
 ''' what it saved. Message boxes are answered by Responder.
 ''' </summary>
@@ -50,7 +50,7 @@ Public Class EmpresasTests
     End Function
 
     <Fact>
-    Public Sub J03_J10_CrearEmpresaLaRegistraYAbreElEjercicio()
+    Public Sub CrearEmpresaLaRegistraYAbreElEjercicio()
         Dim sArchivo As String = Entorno.AbrirEmpresaNueva("CRE010101AAA")
         Assert.NotEqual("", AP_DBg_EMA)
         Assert.True(File.Exists(AP_DB_Ubicacion & "CEems.md_"))
@@ -73,32 +73,32 @@ Public Class EmpresasTests
     End Sub
 
     <Fact>
-    Public Sub J01_J11_J02_SeleccionCierreYApertura()
+    Public Sub SeleccionCierreYApertura()
         Entorno.AbrirEmpresaNueva("SEL010101AAA")
         Dim sGUID As String = AP_DBg_EMA
         Dim sArchivo As String = AP_DBus_EMA
-        ' J11: closing frees the registry row
+        ' Closing frees the registry row
         Assert.False(pfrEMA_Cerrar(True, "-"))
         Assert.Equal("", AP_DBg_EMA)
         Assert.False(CBool(Fila("SEL010101AAA")("EnUso")))
-        ' J01: the selection lists it
+        ' The selection lists it
         Formas.frmEMS_Seleccion.Show()
         Assert.True(Formas.frmEMS_Seleccion.grdEMS.Rows.Count > 0)
         Formas.frmEMS_Seleccion.Close()
-        ' J02: open it again, same GUID, same year
+        ' Open it again, same GUID, same year
         Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "SEL010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
         Assert.Equal(sGUID, AP_DBg_EMA)
         Assert.True(CBool(Fila("SEL010101AAA")("EnUso")))
     End Sub
 
     <Fact>
-    Public Sub J01_J02_LaSeleccionActuaSobreLaFilaElegida()
+    Public Sub LaSeleccionActuaSobreLaFilaElegida()
         Entorno.AbrirEmpresaNueva("SEA010101AAA")
         Assert.False(pfrSEM_Crea("Empresa SEB010101AAA", "SEB010101AAA", "SEB010101AAA", Today.Year, "", "", IdUsuarioAct, 0, 0))
         pfrEMA_Cerrar_Total()
         Dim frm As frmEMS_Seleccion = Formas.frmEMS_Seleccion
         frm.Show()
-        ' J01: the first opening formats the columns
+        ' The first opening formats the columns
         Assert.False(frm.grdEMS.Columns("IdEmp").Visible)
         Assert.Equal("Empresa", frm.grdEMS.Columns("NomEmpresa").HeaderText)
         ' A row picked in the grid stays the current row and the combo follows it; Siguiente moves it
@@ -108,7 +108,7 @@ Public Class EmpresasTests
         frm.cmdMov_Primero.PerformClick()
         frm.cmdMov_Siguiente.PerformClick()
         Assert.Equal(1, frm.grdEMS.CurrentRow.Index)
-        ' J02: Abrir opens that row and the dialog closes
+        ' Abrir opens that row and the dialog closes
         frm.cmdEMS_Abrir.PerformClick()
         Formas.frmAP_Menu.timerDescargasSAT.Enabled = False
         Assert.True(frm.IsDisposed)
@@ -116,7 +116,7 @@ Public Class EmpresasTests
     End Sub
 
     <Fact>
-    Public Sub J13_CargaCatalogosPredefinidos()
+    Public Sub CargaCatalogosPredefinidos()
         Entorno.Preparar()
         Dim da As Object = Nothing, ds As DataSet = Nothing
         Assert.False(pfrEMS_CC_DataSet(da, ds, "CC_F01"))
@@ -125,7 +125,7 @@ Public Class EmpresasTests
         Assert.True(ds.Tables("CC_F04").Select("CtaEspecial = 'BAN.A' AND Afectable = True").Length > 0)
         ' The job itself: load the SAT chart into the new company's empty catalog
         Entorno.AbrirEmpresaNueva("CAT010101AAA")
-        ' J18/J23: every account of both templates carries a code of the company's SAT list
+        ' Every account of both templates carries a code of the company's SAT list
         Dim dsSAT As DataSet = Nothing
         Assert.False(pfrCSAT_DataSet(dsSAT))
         For Each sTabla As String In {"CC_F01", "CC_F04"}
@@ -147,7 +147,7 @@ Public Class EmpresasTests
     End Sub
 
     <Fact>
-    Public Sub J90_J14_CambiarYEliminarEjercicio_ElArchivoSeCreaUnaVez()
+    Public Sub CambiarYEliminarEjercicio_ElArchivoSeCreaUnaVez()
         Entorno.AbrirEmpresaNueva("EJE010101AAA")
         Dim lAnio As Long = Date.Today.Year
         Dim sAnterior As String = AP_DBu_EMA.Replace(lAnio & ".md_", (lAnio - 1) & ".md_")
@@ -161,7 +161,7 @@ Public Class EmpresasTests
         Assert.False(pfrEM_CambiaEjercicio(lAnio - 1, True))
         Assert.Equal(2, pfrSEM_Ejercicios())
         Assert.Equal("1", pfrEM_Config("Marca"))
-        ' J14: delete the current year (lAnio - 1)
+        ' Delete the current year (lAnio - 1)
         Dim sGUID As String = AP_DBg_EMA, sArchivo As String = AP_DBu_EMA
         Assert.False(pfrEMA_Cerrar(False, "-"))
         Assert.False(pfrEMS_Ejercicios_Eliminar(lAnio - 1, sGUID, sArchivo))
@@ -170,13 +170,13 @@ Public Class EmpresasTests
     End Sub
 
     <Fact>
-    Public Sub J12_J83_DatosDeLaEmpresaYConfiguracionAdicional()
+    Public Sub DatosDeLaEmpresaYConfiguracionAdicional()
         Entorno.AbrirEmpresaNueva("DAT010101AAA")
         Assert.Equal("DAT010101AAA", pfrEM_Campo("RFC"))
         Formas.frmEM_Consulta.Show()
         Assert.True(Formas.frmEM_Consulta.Visible)
         Formas.frmEM_Consulta.Close()
-        ' J83: system setting for opening PDFs
+        ' System setting for opening PDFs
         Assert.False(pfrEMS_Config_Guardar("pdfAbrir", "html"))
         Assert.Equal("html", pfrEMS_Config("pdfAbrir"))
         Formas.frmUT_ConfigAdd.Show()
@@ -186,10 +186,10 @@ Public Class EmpresasTests
     End Sub
 
     <Fact>
-    Public Sub J07_J75_CompactarConservaLosDatos()
+    Public Sub CompactarConservaLosDatos()
         Dim sArchivo As String = Entorno.AbrirEmpresaNueva("COM010101AAA")
         Dim sEjercicio As String = AP_DBu_EMA
-        ' J75: Utilerías › Compactar y reparar closes, compacts, reopens and re-runs the updates
+        ' Utilerías › Compactar y reparar closes, compacts, reopens and re-runs the updates
         Responder(DialogResult.Yes, Function()
                                         Formas.frmAP_Menu.tsmi_UT_Compactar.PerformClick()
                                         Return True
@@ -197,7 +197,7 @@ Public Class EmpresasTests
         Formas.frmAP_Menu.timerDescargasSAT.Enabled = False
         Assert.NotEqual("", AP_DBg_EMA)
         Assert.Equal("COM010101AAA", pfrEM_Campo("RFC"))
-        ' J07: the selection's Reparar compacts the year file of a closed company
+        ' The selection's Reparar compacts the year file of a closed company
         pfrEMA_Cerrar_Total()
         Assert.False(pfdDB_Compactar(sEjercicio, "-", "Compactar"))
         Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "COM010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
@@ -205,12 +205,12 @@ Public Class EmpresasTests
     End Sub
 
     <Fact>
-    Public Sub J08_J09_J04_RespaldoRecuperacionEImportacionDevuelvenLoGuardado()
+    Public Sub RespaldoRecuperacionEImportacionDevuelvenLoGuardado()
         Dim sArchivo As String = Entorno.AbrirEmpresaNueva("RES010101AAA")
         Assert.False(pfrEM_Config_Guardar("Marca", "R"))
         Dim sCarpeta As String = pfwPath_Dir(sArchivo)
         pfrEMA_Cerrar_Total()
-        ' J08: the files of the company into a backup folder
+        ' The files of the company into a backup folder
         Dim sResp As String = Path.Combine(Path.GetTempPath(), "zr_resp_" & Guid.NewGuid.ToString("N"))
         pfaUbic("Ubic_Resp", sResp, True)
         Assert.False(pfrSEM_SoloAbrir(sArchivo))
@@ -221,7 +221,7 @@ Public Class EmpresasTests
         Assert.False(Responder(DialogResult.OK, Function() pfrEMA_Respalda_Empresa(sCarpeta, aArch, "RES010101AAA", sCarpetaResp)))
         Dim sRespaldo As String = Path.Combine(sCarpetaResp, "CEseRES010101AAA.md_")
         Assert.True(File.Exists(sRespaldo))
-        ' J09: after a change, restoring the backup brings the saved data back
+        ' After a change, restoring the backup brings the saved data back
         Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "RES010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
         pfrEM_Config_Guardar("Marca", "X")
         pfrEMA_Cerrar_Total()
@@ -229,23 +229,23 @@ Public Class EmpresasTests
         Assert.False(Responder(DialogResult.Yes, Function() pfrSEM_Recuepra("", 0), "CEseRES010101AAA.md_"))
         Assert.Equal("R", pfrEM_Config("Marca"))
         pfrEMA_Cerrar_Total()
-        ' J04: a company imported from the backup holds what was saved
+        ' A company imported from the backup holds what was saved
         Assert.False(pfrSEM_Crea("Importada", "RES2", "RES010101AAA", Date.Today.Year, sRespaldo, "RES010101AAA", 0, 0, 0))
         Assert.Equal("R", pfrEM_Config("Marca"))
         Assert.Equal(2, Registro().Select("RFC = 'RES010101AAA'").Length)
     End Sub
 
     <Fact>
-    Public Sub J06_J05_EliminarDelRegistroYAdjuntar()
+    Public Sub EliminarDelRegistroYAdjuntar()
         Entorno.AbrirEmpresaNueva("ADJ010101AAA")
         Dim sArchivo As String = AP_DBus_EMA
         pfrEMA_Cerrar_Total()
         Dim r As DataRow = Fila("ADJ010101AAA")
-        ' J06: the row goes, the file is kept (answer No)
+        ' The row goes, the file is kept (answer No)
         Assert.False(Responder(DialogResult.No, Function() pfrEMA_Eliminar(r("ArchEmp"), r("NomEmpresa"), r("Carpeta"))))
         Assert.Null(Fila("ADJ010101AAA"))
         Assert.True(File.Exists(sArchivo))
-        ' J05: attach the file in place
+        ' Attach the file in place
         Assert.False(pfrSEM_Abrir(sArchivo, r("NomEmpresa"), "ADJ010101AAA", Date.Today.Year, "ADJ010101AAA", True, False, False, "", "AE|", "", False, 0, 0, 0))
         Assert.Equal("AE|", Fila("ADJ010101AAA")("ManejoEsp"))
         Assert.NotEqual("", AP_DBg_EMA)
@@ -269,10 +269,10 @@ Public Class EmpresasTests
         End Using
     End Sub
 
-    ' Backups, restores and the year box (issue 18, items 5-8)
+    ' Backups, restores and the year box
 
     <Fact>
-    Public Sub J11_CerrarConservaLasDosCopiasPreviasMasRecientes()
+    Public Sub CerrarConservaLasDosCopiasPreviasMasRecientes()
         Entorno.AbrirEmpresaNueva("PRU010101AAA")
         Dim sCarpeta As String = pfwPath_DirFuente(AP_Ubicacion) & "Respaldos\Sistema\"
         pfwPath_DirVerif(sCarpeta)
@@ -303,7 +303,7 @@ Public Class EmpresasTests
     End Function
 
     <Fact>
-    Public Sub J74_RecuperarConLaEmpresaAbiertaLaVuelveAAbrir()
+    Public Sub RecuperarConLaEmpresaAbiertaLaVuelveAAbrir()
         Dim sArchivo As String = EmpresaRespaldada("REC010101AAA")
         Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "REC010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
         Dim sGUID As String = AP_DBg_EMA
@@ -314,7 +314,7 @@ Public Class EmpresasTests
     End Sub
 
     <Fact>
-    Public Sub J09_RespaldoDeEmpresaNoRegistradaQuedaEnSuCarpeta()
+    Public Sub RespaldoDeEmpresaNoRegistradaQuedaEnSuCarpeta()
         EmpresaRespaldada("REN010101AAA")
         Dim r As DataRow = Fila("REN010101AAA")
         Assert.False(Responder(DialogResult.No, Function() pfrEMA_Eliminar(r("ArchEmp"), r("NomEmpresa"), r("Carpeta"))))
@@ -323,7 +323,7 @@ Public Class EmpresasTests
     End Sub
 
     <Fact>
-    Public Sub J90_CambioRechazadoMuestraElEjercicioAbierto()
+    Public Sub CambioRechazadoMuestraElEjercicioAbierto()
         Entorno.AbrirEmpresaNueva("REH010101AAA")
         Dim lAnio As Long = AP_Ejercicio
         Formas.frmEM_Consulta.Show()

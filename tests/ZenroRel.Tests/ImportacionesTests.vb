@@ -1,5 +1,5 @@
 ''' <summary>
-''' Importaciones (J55 catalog, J56 trial balance, J57 pólizas in each text format) through the
+''' Importaciones (catalog, trial balance, pólizas in each text format) through the
 ''' parsers and the preview forms' own Importar buttons, with files written here; parser rules: a
 ''' malformed line refused with its message, an unknown account reported, another year refused.
 ''' </summary>
@@ -21,7 +21,7 @@ Public Class ImportacionesTests
     End Sub
 
     <Fact>
-    Public Sub J55_CatalogoDeTexto_YSuEjemplo()
+    Public Sub CatalogoDeTexto_YSuEjemplo()
         Entorno.AbrirEmpresaNueva("IMC010101AAA")
         Dim sEjemplo As String = Path.Combine(Path.GetTempPath(), "cat" & Guid.NewGuid.ToString("N") & ".txt")
         ReportesTests.Responder(Sub() pfrIMP_TXT_CatCta_Ej(sEjemplo, "|"))
@@ -36,10 +36,10 @@ Public Class ImportacionesTests
         Assert.Equal(CLng(aCtas.Length), pfrCC_Cuentas())
     End Sub
 
-    ''' <summary>J55: a text catalog without account lines is refused with its own message only, not a
+    ''' <summary>A text catalog without account lines is refused with its own message only, not a
     ''' second "Error # 20" box from the handler's Resume.</summary>
     <Fact>
-    Public Sub J55_CatalogoSinCuentas_UnSoloMensaje()
+    Public Sub CatalogoSinCuentas_UnSoloMensaje()
         Entorno.Preparar()
         Dim aCtas() As String = {}, sFormato As String = ""
         Dim sMensajes As String = ReportesTests.Responder(Sub() Assert.True(pfrIMP_TXT_CatCta(Archivo("Catalogo de cuentas", "sin cuentas"), aCtas, "|", sFormato)))
@@ -47,10 +47,10 @@ Public Class ImportacionesTests
         Assert.DoesNotContain("Error #", sMensajes)
     End Sub
 
-    ''' <summary>J55 and J18: an imported account opens in the catalogue, whose combos select the account shown;
+    ''' <summary>An imported account opens in the catalogue, whose combos select the account shown;
     ''' a pick from either combo loads that account, and a delete goes back to the parent.</summary>
     <Fact>
-    Public Sub J55_J18_CuentasImportadasEnElCatalogo()
+    Public Sub CuentasImportadasEnElCatalogo()
         ReportesTests.Datos(False)
         Dim f As frmCC_Consulta = ReportesTests.Menu("tsmi_CC_Cons", "frmCC_Consulta")
         Assert.True(f IsNot Nothing AndAlso Not ReportesTests.sUltimos.Contains("Error"), ReportesTests.sUltimos)
@@ -72,7 +72,7 @@ Public Class ImportacionesTests
     End Sub
 
     <Fact>
-    Public Sub J56_J39_BalanzaDeTexto_YSuCaptura()
+    Public Sub BalanzaDeTexto_YSuCaptura()
         ReportesTests.Datos(False)
         Dim sFecha As String = DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 1).ToString("dd/MM/yyyy")
         Dim aCtas() As String = {}, fPeriodo As Date
@@ -83,7 +83,7 @@ Public Class ImportacionesTests
                                     Formas.frmIMP_Bal_Datos.Show()
                                     Formas.frmIMP_Bal_Datos.cmdImportar.PerformClick()
                                 End Sub)
-        ' J39 straight after the import: a year with a trial balance and no póliza opens the capture
+        ' Straight after the import: a year with a trial balance and no póliza opens the capture
         ' form on the imported figures, and leaving it keeps them
         Dim f As frmBal_Cons = ReportesTests.Menu("tsmi_Bal_Cons", "frmBal_Cons")
         Assert.True(f IsNot Nothing, ReportesTests.sUltimos)
@@ -123,7 +123,7 @@ Public Class ImportacionesTests
     <InlineData("ContpaqDOS")>
     <InlineData("COI")>
     <InlineData("COIDelim")>
-    Public Sub J57_PolizasDeCadaFormato(sFormato As String)
+    Public Sub PolizasDeCadaFormato(sFormato As String)
         ReportesTests.Datos(False)
         Dim fFecha As Date = DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 5)
         Dim aMovs() As String = {"102-01-000", "301-01-000"}
@@ -142,10 +142,10 @@ Public Class ImportacionesTests
         Assert.True(CLng(Split(aMovs(0), "||")(10)) > 0)
     End Sub
 
-    ''' <summary>J57, Contpaqi Excel: a movement with its amount under Cargos and 0 under Abonos stays a
+    ''' <summary>Contpaqi Excel: a movement with its amount under Cargos and 0 under Abonos stays a
     ''' charge of that amount; the amount under Abonos of the next one makes it a credit.</summary>
     <Fact>
-    Public Sub J57_PolizaContpaqiExcel_CargoConAbonoEnCero()
+    Public Sub PolizaContpaqiExcel_CargoConAbonoEnCero()
         Entorno.Preparar()
         Dim sArchivo As String = Path.Combine(Path.GetTempPath(), "zr_pol" & Guid.NewGuid.ToString("N") & ".xlsx")
         Dim xl As Object = New ExcelApplication

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The start of the program (frmAP_Menu's Load) and the main window's own jobs: J17 Salir,
-''' J86 Manual, J89 Acerca de, J91 update banner.
+''' The start of the program (frmAP_Menu's Load) and the main window's own jobs: Salir,
+''' Manual, Acerca de, update banner.
 ''' </summary>
 Public Class InicioTests
 
@@ -64,7 +64,7 @@ Public Class InicioTests
     End Sub
 
     <Fact>
-    Public Sub J17_CerrarMenuSinEmpresa()
+    Public Sub CerrarMenuSinEmpresa()
         Dim frm As frmAP_Menu = AbrirMenu()
         ' Salir closes the window (frmAP_Menu_Close), then ExitD ends the process, which a test can't.
         CerrarMenu(frm)
@@ -73,7 +73,7 @@ Public Class InicioTests
     End Sub
 
     <Fact>
-    Public Sub J89_AcercaDeSinAutorizacion()
+    Public Sub AcercaDeSinAutorizacion()
         Dim frm As frmAP_Menu = AbrirMenu()
         Try
             frm.tsmi_AY_AcercaDe.PerformClick()
@@ -92,7 +92,7 @@ Public Class InicioTests
     End Sub
 
     <Fact>
-    Public Sub J89_AcercaDe_EnlacesAbrenSuPagina()
+    Public Sub AcercaDe_EnlacesAbrenSuPagina()
         Dim frm As frmAP_Menu = AbrirMenu()
         Try
             Dim sLog As String = PDFTests.Abridor()
@@ -112,7 +112,7 @@ Public Class InicioTests
     End Sub
 
     <Fact>
-    Public Sub J86_ManualEntregadoAlAbridorPorSuRutaReal()
+    Public Sub ManualEntregadoAlAbridorPorSuRutaReal()
         Dim frm As frmAP_Menu = AbrirMenu()
         Try
             Dim sLog As String = PDFTests.Abridor()
@@ -127,7 +127,7 @@ Public Class InicioTests
     End Sub
 
     <Fact>
-    Public Sub J91_AvisoDeActualizacionAbreLaPagina()
+    Public Sub AvisoDeActualizacionAbreLaPagina()
         Dim frm As frmAP_Menu = AbrirMenu()
         Try
             Dim sLog As String = PDFTests.Abridor()

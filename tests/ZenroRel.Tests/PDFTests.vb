@@ -1,5 +1,5 @@
 ''' <summary>
-''' The PDF producers of modPDF (J31 póliza, J64 CFDI reader print and save as PDF, J94 registration request) through the
+''' The PDF producers of modPDF (póliza, CFDI reader print and save as PDF, registration request) through the
 ''' program's own code; the text is read back from each PDF with pdftotext, and the opener (ZENROREL_ABRIR) must get the file.
 ''' </summary>
 Public Class PDFTests
@@ -49,7 +49,7 @@ Public Class PDFTests
     End Function
 
     <Fact>
-    Public Sub J31_PolizaPDF_ConMovimientosYSumas()
+    Public Sub PolizaPDF_ConMovimientosYSumas()
         Entorno.AbrirEmpresaNueva("PDF010101AAA")
         Dim sLog As String = Abridor()
         Ejecutar("INSERT INTO Catalogo_Cuentas (NumCta, NomCta, Afectable) VALUES ('901-001', 'Caja de prueba PDF', -1)")
@@ -71,7 +71,7 @@ Public Class PDFTests
     End Sub
 
     <Fact>
-    Public Sub J64_ImpresionDePantalla_YCFDIComoPDF()
+    Public Sub ImpresionDePantalla_YCFDIComoPDF()
         Entorno.Preparar()
         Dim sLog As String = Abridor()
         ' Print: the records pfPDF_Objetos builds from the panels go to a PDF that the viewer opens
@@ -103,7 +103,7 @@ Public Class PDFTests
     End Sub
 
     <Fact>
-    Public Sub J94_SolicitudDeRegistroPDF()
+    Public Sub SolicitudDeRegistroPDF()
         Entorno.Preparar()
         Dim sArchivo As String = ""
         Assert.False(pfPDF_Solicitud(sArchivo, "", "SRV-PRUEBA-01", False))

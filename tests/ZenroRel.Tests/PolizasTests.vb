@@ -1,5 +1,5 @@
 ''' <summary>
-''' The pólizas jobs (J22, J25-J37, J76, J77) through the program's own forms and functions, and the
+''' The pólizas jobs through the program's own forms and functions, and the
 ''' rules: an unbalanced póliza is not saved, numbering goes per type and period, the closing póliza
 ''' zeroes the result accounts, recalculated balances equal the movements.
 ''' </summary>
@@ -73,7 +73,7 @@ Public Class PolizasTests
     End Function
 
     <Fact>
-    Public Sub J25_CuadradaSeGuardaDescuadradaNo_NumeroPorTipoYPeriodo()
+    Public Sub CuadradaSeGuardaDescuadradaNo_NumeroPorTipoYPeriodo()
         Dim c = Empresa("POL010101AAA")
         Formas.frmPol_Alta.Show()
         Formas.frmPol_Alta.cbTipoPoliza.SelectedValue = "DIA"
@@ -107,7 +107,7 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J25_LosBotonesDeMovimientoMuevenLaFilaActual()
+    Public Sub LosBotonesDeMovimientoMuevenLaFilaActual()
         Dim c = Empresa("NAV010101AAA")
         Formas.frmPol_Alta.Show()
         Formas.frmPol_Alta.cbTipoPoliza.SelectedValue = "DIA"
@@ -135,7 +135,7 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J22_SaldosIniciales()
+    Public Sub SaldosIniciales()
         Dim c = Empresa("INI010101AAA")
         Formas.frmPol_SdoIni.Show()
         For Each a In {New Object() {c("Act"), "800.00", ""}, New Object() {c("Cap"), "", "800.00"}}
@@ -148,36 +148,36 @@ Public Class PolizasTests
         Assert.True(Formas.frmPol_SdoIni.cmdModificar.Visible)
         Assert.Equal(800.0, CDbl(Valor("SELECT Sum(Debe) FROM Poliza_Movimiento INNER JOIN Poliza ON Poliza_Movimiento.IdPoliza = Poliza.IdPoliza WHERE (Poliza.TipoPoliza = 'INI' AND Poliza.FechaRegistro > #1/1/1900#)")))
         Formas.frmPol_SdoIni.Close()
-        ' J76: the opening balances reach Catalogo_Saldo after the recalculation
+        ' The opening balances reach Catalogo_Saldo after the recalculation
         Assert.True(pfrPol_VerifSaldos(False))
         Assert.False(pfrPol_RecalcSaldos(AP_MesRecalculo))
         Assert.Equal(800.0, CDbl(Valor("SELECT SaldoInicial FROM Catalogo_Saldo WHERE (Periodo = 1 AND IdCta = " & c("Act") & ")")))
     End Sub
 
     <Fact>
-    Public Sub J76_J77_J32_J34_J29_J28_RecalculoExportacionListadoPagosYCFDIs()
+    Public Sub RecalculoExportacionListadoPagosYCFDIs()
         Dim c = Empresa("REC010101AAA")
         Dim p1 = Pol("ING", 2, c("Act"), c("Ing"), 1000)
         Dim p2 = Pol("EGR", 3, c("Gas"), c("Act"), 250.126)
         Assert.NotNull(p1) : Assert.NotNull(p2)
-        ' J77: no more than two decimals
+        ' No more than two decimals
         pfrPol_RecalcSaldos_QuitaDecimales()
         Assert.Equal(250.13, CDbl(Valor("SELECT Debe FROM Poliza_Movimiento WHERE (IdPoliza = " & p2.IdPoliza & " AND Debe > 0)")), 2)
-        ' J76 rule: recalculated balances equal the movements
+        ' Rule: recalculated balances equal the movements
         Assert.True(pfrPol_VerifSaldos(False))
         Assert.False(pfrPol_RecalcSaldos(-1))
         Assert.False(pfrPol_VerifSaldos(True))
         Assert.Equal(1250.13, CDbl(Valor("SELECT Sum(Debe) FROM Catalogo_Saldo WHERE (Periodo >= 1 AND Periodo <= 12 AND Afectable = -1)")), 2)
-        ' J32: export lines
+        ' Export lines
         Dim aMov() As String = {}, n As Long = 0
         pfrPol_Exporta_Datos(p1.IdPoliza, aMov, n)
         Assert.Equal(3L, n)
         Assert.StartsWith("P|IN|1|", aMov(0))
-        ' J34: the list
+        ' The list
         Dim ds As DataSet = Nothing
         Assert.False(pfrPol_List_DataSet(ds, ""))
         Assert.Equal(2, ds.Tables("Poliza").Rows.Count)
-        ' J29 + J28: a payment and a CFDI linked to the bank line
+        ' A payment and a CFDI linked to the bank line
         Dim p As New modDef.Poliza(-1, pfrPol_Numero("EGR", 4), "EGR", "NOR", New Date(AP_Ejercicio, 4, 1), "Pago", 4, AP_Ejercicio, 4, Now, "-", IdUsuarioAct, 0, #1/1/1900#, "MXP", 1, False, "", 0)
         Dim m() As modDef.Mov_Poliza = {New modDef.Mov_Poliza(0, -1, c("Gas"), "g", 116, 0, "MXP", 1, True, 0, 0, 0), New modDef.Mov_Poliza(0, -1, c("Act"), "b", 0, 116, "MXP", 1, True, 0, 0, 0)}
         Dim aPagos() As modDef.Pol_Compl_Pagos = {New modDef.Pol_Compl_Pagos(-1, c("Act"), "TR", "03", "", "AAA010101AAA", "Proveedor", Date.Today, 116, "MXN", 1, "", "", "", "", "", "")}
@@ -202,9 +202,9 @@ Public Class PolizasTests
         End Using
     End Sub
 
-    ''' <summary>J29: a payment replaced by another one when the póliza's payments are saved again leaves only the new one stored.</summary>
+    ''' <summary>A payment replaced by another one when the póliza's payments are saved again leaves only the new one stored.</summary>
     <Fact>
-    Public Sub J29_PagoSustituidoNoQuedaGuardado()
+    Public Sub PagoSustituidoNoQuedaGuardado()
         Dim c = Empresa("PAG010101AAA")
         Dim p = Pol("EGR", 4, c("Gas"), c("Act"), 116)
         Assert.NotNull(p)
@@ -218,7 +218,7 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J30_ConsultaModificaYElimina()
+    Public Sub ConsultaModificaYElimina()
         Dim c = Empresa("CON010101AAA")
         Dim p1 = Pol("DIA", 5, c("Act"), c("Ing"), 300)
         Pol("DIA", 5, c("Act"), c("Ing"), 10)
@@ -246,7 +246,7 @@ Public Class PolizasTests
         Assert.Equal(3, CInt(Valor("SELECT Count(*) FROM Poliza_Movimiento WHERE (IdPoliza = " & p2.IdPoliza & ")")))
     End Sub
 
-    ''' <summary>J35 from frmPol_Cierre_Ini (result to the U/Cap accounts); frmPol_Cierre opens modally with the closing póliza built: it is saved, then alGuardada runs once on the saved screen.</summary>
+    ''' <summary>The year's closing from frmPol_Cierre_Ini (result to the U/Cap accounts); frmPol_Cierre opens modally with the closing póliza built: it is saved, then alGuardada runs once on the saved screen.</summary>
     Private Shared Sub GuardarCierre(c As Dictionary(Of String, Long), alGuardada As Action)
         pfrEM_Config_Guardar("CIE_PSaldo", "NInc")
         Formas.frmPol_Cierre_Ini.Show()
@@ -271,9 +271,9 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J35_J36_PolizaDeCierreSaldaLasCuentasDeResultadosYPasaSaldos()
+    Public Sub PolizaDeCierreSaldaLasCuentasDeResultadosYPasaSaldos()
         Dim c = Empresa("CIE010101AAA")
-        ' The previous year, so that J36 can carry its balances to this one
+        ' The previous year, so that its balances can be carried to this one
         Assert.False(pfrEM_CambiaEjercicio(Today.Year - 1, True))
         Pol("ING", 6, c("Act"), c("Ing"), 5000)
         Pol("EGR", 7, c("Gas"), c("Act"), 1200)
@@ -287,7 +287,7 @@ Public Class PolizasTests
         Assert.Equal("CIE-13-001", Valor("SELECT NumUnIdenPol FROM Poliza WHERE (TipoPoliza = 'CIE')"))
         ' The period-13 balance carries the profit to the result account
         Assert.Equal(-3800.0, CDbl(Valor("SELECT SaldoFinal FROM Catalogo_Saldo WHERE (Periodo = 13 AND IdCta = " & c("U") & ")")), 2)
-        ' J36: the balances carried to the next year as its opening balances
+        ' The balances carried to the next year as its opening balances
         Formas.frmAP_Menu.tsmi_Pol_Cierre.PerformClick()
         Responder(DialogResult.Yes, Function()
                                         Formas.frmPol_Cierre.cmdPol_Exporta.PerformClick()
@@ -299,12 +299,12 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J26_J33_DiarioAIngreso()
+    Public Sub DiarioAIngreso()
         Dim c = Empresa("DIA010101AAA")
         Dim ds As New DataSet
         Assert.False(pfrCC_DataSet2(ds, "CtaEspecial = 'CL.A'"))
         Dim lCL As Long = ds.Tables("Catalogo_Cuentas").Rows(0)("IdCta")
-        ' J26: Guardar + Ingresos saves the Diario and turns its grid into the Ingreso (customer paid into the bank)
+        ' Guardar + Ingresos saves the Diario and turns its grid into the Ingreso (customer paid into the bank)
         Formas.frmPol_Alta.Show()
         Formas.frmPol_Alta.cbTipoPoliza.SelectedValue = "DIA"
         For Each a In {New Object() {lCL, "1,160.00", ""}, New Object() {c("Ing"), "", "1,160.00"}}
@@ -322,7 +322,7 @@ Public Class PolizasTests
                                         Formas.frmPol_Alta.Close()
                                         Return True
                                     End Function)
-        ' J33: the saved Diario turned into an Ingreso from the consultation
+        ' The saved Diario turned into an Ingreso from the consultation
         Formas.frmPol_Cons.Show()
         Formas.frmPol_Cons.subSelecciona(CLng(Valor("SELECT IdPoliza FROM Poliza WHERE (TipoPoliza = 'DIA')")))
         Responder(DialogResult.OK, Function()
@@ -336,21 +336,21 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J37_XMLDePolizas()
+    Public Sub XMLDePolizas_DevolucionConNumeroDeTramite()
         Dim sArch As String = XMLDePolizas("XML010101AAA", "DE", "txNumTramite", "0123456789")
         Assert.Contains("NumUnIdenPol=""ING-02-001""", File.ReadAllText(sArch))
         File.Delete(sArch)
     End Sub
 
     <Fact>
-    Public Sub J37_NumeroDeOrdenConU_SeExportaSinAviso()
+    Public Sub NumeroDeOrdenConU_SeExportaSinAviso()
         Dim sArch As String = XMLDePolizas("XMU010101AAA", "AF", "txNumOrden", "AUD0112345/26")
         Assert.True(File.Exists(sArch))
         Assert.Contains("NumOrden=""AUD0112345/26""", File.ReadAllText(sArch))
         File.Delete(sArch)
     End Sub
 
-    ''' <summary>J37 as the user runs it: a company with one February income póliza, the request type and its number (control sCampo) filled in, then Generar XML. Returns the file name given to the save dialog.</summary>
+    ''' <summary>The pólizas XML as the user runs it: a company with one February income póliza, the request type and its number (control sCampo) filled in, then Generar XML. Returns the file name given to the save dialog.</summary>
     Private Shared Function XMLDePolizas(sRFC As String, sTipoSol As String, sCampo As String, sDato As String) As String
         Dim c = Empresa(sRFC)
         Pol("ING", 2, c("Act"), c("Ing"), 1000)
@@ -375,7 +375,7 @@ Public Class PolizasTests
         Return sArch
     End Function
 
-#Region "Cuentas tecleadas, columnas de cuentas y tipo vacío bajo Mono (issue 19: 2, 3, 6)"
+#Region "Cuentas tecleadas, columnas de cuentas y tipo vacío bajo Mono"
     ''' <summary>Types sTexto in a grid cell and leaves it as the keyboard does: edit, text, commit; then lets the grid and its timers finish.</summary>
     Private Shared Function Teclear(g As DataGridView, iFila As Integer, sCol As String, sTexto As String) As Boolean
         g.CurrentCell = g.Rows(iFila).Cells(sCol)
@@ -402,7 +402,7 @@ Public Class PolizasTests
     End Function
 
     <Fact>
-    Public Sub J25_SinTipoPredefinido_AbreYCierraSinPedirlo_GuardarLoPide()
+    Public Sub SinTipoPredefinido_AbreYCierraSinPedirlo_GuardarLoPide()
         Empresa("TIP010101AAA")
         pfrEM_Config_Guardar("EM_CP_Pol", "")
         ' Opened from the menu, as an MDI child
@@ -416,7 +416,7 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J25_CuentaTecleadaSeTomaAlDejarLaCelda_TextoQueNoEsCuentaNo()
+    Public Sub CuentaTecleadaSeTomaAlDejarLaCelda_TextoQueNoEsCuentaNo()
         Dim c = Empresa("TEC010101AAA")
         Formas.frmPol_Alta.Show()
         Formas.frmPol_Alta.cbTipoPoliza.SelectedValue = "DIA"
@@ -433,9 +433,9 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J22_J30_ColumnasDelIdMuestranLaCuentaYTomanLaTecleada()
+    Public Sub ColumnasDelIdMuestranLaCuentaYTomanLaTecleada()
         Dim c = Empresa("IDC010101AAA")
-        ' J22: typed by number and by name on new lines, saved as the accounts' ids
+        ' Typed by number and by name on new lines, saved as the accounts' ids
         Formas.frmPol_SdoIni.Show()
         Dim g As DataGridView = Formas.frmPol_SdoIni.grdPoliza
         Assert.True(Teclear(g, 0, "colNumCuenta", Cuenta(c("Act"))))
@@ -454,7 +454,7 @@ Public Class PolizasTests
         Formas.frmPol_SdoIni.cmdGuardar.PerformClick()
         Assert.Equal(c("Act") & "," & c("Pas"), CuentasDe(lIni))
         Formas.frmPol_SdoIni.Close()
-        ' J30: the same in the consultation
+        ' The same in the consultation
         Dim p = Pol("DIA", 3, c("Act"), c("Ing"), 400)
         Formas.frmPol_Cons.Show()
         Formas.frmPol_Cons.subSelecciona(p.IdPoliza)
@@ -469,11 +469,11 @@ Public Class PolizasTests
     End Sub
 #End Region
 
-    ' Issue 19: under Mono a modal dialog that only hides itself leaves its owner disabled, a form
+    ' Under Mono a modal dialog that only hides itself leaves its owner disabled, a form
     ' under another's modal display is not closed, and the grid stays "adding" a row typed earlier.
 
     <Fact>
-    Public Sub J27_ElaborarPolizaDesdeCFDIs_ElDialogoTerminaYDevuelveLaVentanaPrincipal()
+    Public Sub ElaborarPolizaDesdeCFDIs_ElDialogoTerminaYDevuelveLaVentanaPrincipal()
         Empresa("CFD010101AAA")
         Dim f As Date = New Date(AP_Ejercicio, Today.Month, 1)
         Dim sUUID As String = Guid.NewGuid.ToString.ToUpper
@@ -514,7 +514,7 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J33_CrearIngreso_TrasEscribirEnLaFilaNuevaConservaLaLineaDelBanco()
+    Public Sub CrearIngreso_TrasEscribirEnLaFilaNuevaConservaLaLineaDelBanco()
         Dim c = Empresa("DIB010101AAA")
         Dim ds As New DataSet
         Assert.False(pfrCC_DataSet2(ds, "CtaEspecial = 'CL.A'"))
@@ -538,7 +538,7 @@ Public Class PolizasTests
     End Sub
 
     <Fact>
-    Public Sub J35_J36_PasarSaldosDesdeLaPolizaDeCierreRecienGuardada()
+    Public Sub PasarSaldosDesdeLaPolizaDeCierreRecienGuardada()
         Dim c = Empresa("CIS010101AAA")
         Assert.False(pfrEM_CambiaEjercicio(Today.Year - 1, True))
         Pol("ING", 6, c("Act"), c("Ing"), 5000)
@@ -550,9 +550,9 @@ Public Class PolizasTests
         If Formas.frmPol_SdoIni.Visible Then Formas.frmPol_SdoIni.Close()
     End Sub
 
-    ''' <summary>J49 on a company made from the predefined chart: the withheld VAT comes from the chart's own 216.10 account.</summary>
+    ''' <summary>The VAT determination on a company made from the predefined chart: the withheld VAT comes from the chart's own 216.10 account.</summary>
     <Fact>
-    Public Sub J49_DeterminacionIVA_ConElCatalogoPredefinido_TomaElIVARetenido()
+    Public Sub DeterminacionIVA_ConElCatalogoPredefinido_TomaElIVARetenido()
         Dim c = Empresa("IVR010101AAA")
         pfrEM_Campo_Guardar("IdCta_CP_IVA_AP", Valor("SELECT IdCta FROM Catalogo_Cuentas WHERE (CodAgrup = '118.01')"))
         pfrEM_Campo_Guardar("IdCta_CP_IVA_TP", Valor("SELECT IdCta FROM Catalogo_Cuentas WHERE (CodAgrup = '208.01')"))

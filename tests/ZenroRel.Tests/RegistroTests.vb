@@ -4,7 +4,7 @@ Imports System.Text
 Imports Microsoft.Win32
 
 ''' <summary>
-''' Registration (frmREG_Alta: J89 → Registrar, J92-J96), mail to support (J88) and the uninstall hand-over (J84). The licence
+''' Registration (frmREG_Alta, from Acerca de › Registrar), mail to support and the uninstall hand-over. The licence
 ''' stand-in (stubs/Licencias/bin/Licencias.exe, always refuses) and an SMTP server that prints what it receives (python3 -m smtpd)
 ''' are started here on free ports, and the settings are pointed at them in memory. Message boxes are closed and their text kept.
 ''' </summary>
@@ -62,7 +62,7 @@ Public Class RegistroTests
     End Function
 
     <Fact>
-    Public Sub J89_AcercaDe_RegistrarAbreLaSolicitud()
+    Public Sub AcercaDe_RegistrarAbreLaSolicitud()
         Entorno.Preparar()
         Formas.frmAY_AcercaDe.Show()
         Assert.Equal("Programa sin autorización de uso", Formas.frmAY_AcercaDe.lbAutoriza.Text)
@@ -76,7 +76,7 @@ Public Class RegistroTests
     End Sub
 
     <Fact>
-    Public Sub J92_J93_SolicitudRechazadaYCodigoNoOtorgado()
+    Public Sub SolicitudRechazadaYCodigoNoOtorgado()
         Dim log As New StringBuilder, d As String = AppDomain.CurrentDomain.BaseDirectory, iPuerto As Integer
         While Not Directory.Exists(Path.Combine(d, "stubs", "Licencias")) : d = Path.GetDirectoryName(d.TrimEnd("/"c)) : End While
         Dim p As Process = Servidor("mono", """" & Path.Combine(d, "stubs", "Licencias", "bin", "Licencias.exe") & """ {0}", iPuerto, log)
@@ -100,7 +100,7 @@ Public Class RegistroTests
     End Sub
 
     <Fact>
-    Public Sub J94_SolicitudTextoPDFYCorreo()
+    Public Sub SolicitudTextoPDFYCorreo()
         Dim log As New StringBuilder, p As Process = Correo(log), frm As frmREG_Alta = Registro()
         Try
             Assert.Contains("R.F.C.: CPR010101AB1", CStr(GetType(frmREG_Alta).GetMethod("subDatosTexto", NP).Invoke(frm, {vbNewLine})))
@@ -116,9 +116,9 @@ Public Class RegistroTests
         End Try
     End Sub
 
-    ''' <summary>J94 with a deposit image: the mail carries the request PDF and the image once each.</summary>
+    ''' <summary>The registration mail with a deposit image: the mail carries the request PDF and the image once each.</summary>
     <Fact>
-    Public Sub J94_CorreoAdjuntaPDFYDepositoUnaVezCadaUno()
+    Public Sub CorreoAdjuntaPDFYDepositoUnaVezCadaUno()
         Dim log As New StringBuilder, p As Process = Correo(log), frm As frmREG_Alta = Registro()
         Dim sDeposito As String = Path.Combine(Path.GetTempPath(), "deposito_prueba.bmp")
         Using bmp As New System.Drawing.Bitmap(4, 4) : bmp.Save(sDeposito, System.Drawing.Imaging.ImageFormat.Bmp) : End Using
@@ -136,22 +136,22 @@ Public Class RegistroTests
 
     ''' <summary>
     ''' A wrong support code is refused. With the day's code the job runs to its End, so that part runs in a child test
-    ''' process (ZR_J95=1) on the same registry; this process keeps its own copy of the key, so Mono's registry file is read.
+    ''' process (ZR_CODIGO_DEL_DIA=1) on the same registry; this process keeps its own copy of the key, so Mono's registry file is read.
     ''' </summary>
     <Fact>
-    Public Sub J95_TipoInstalacion_CodigoDelDia()
+    Public Sub TipoInstalacion_CodigoDelDia()
         Dim frm As frmREG_Alta = Registro(), sUbic As String = Path.GetTempPath().Replace("/", "\")
         frm.panTipoInstalacion.Visible = True
         frm.cbTipoInstalacion.Text = "TERMINAL"
         frm.txUbicacionAplicacion.Text = sUbic
         Dim f As String = pffFecha(Now, "FLA", True)
-        frm.txVerificacionAcceso.Text = If(Environment.GetEnvironmentVariable("ZR_J95") = "1", "asesor0" & Mid(f, 4, 1) & Mid(f, 5, 1) & Mid(f, 7, 1) & Mid(f, 8, 1) & Mid(f, 6, 1), "asesor0xxxxx")
+        frm.txVerificacionAcceso.Text = If(Environment.GetEnvironmentVariable("ZR_CODIGO_DEL_DIA") = "1", "asesor0" & Mid(f, 4, 1) & Mid(f, 5, 1) & Mid(f, 7, 1) & Mid(f, 8, 1) & Mid(f, 6, 1), "asesor0xxxxx")
         Assert.Contains("La verificación de acceso no es correcta", Mensajes(Sub() frm.cmdModificarTipoInstalacion.PerformClick(), DialogResult.Yes))
         frm.Dispose()
         Assert.Equal("MONOUSUARIO", CStr(Registry.LocalMachine.OpenSubKey("SOFTWARE\DalraVia\ZenroRel_2026").GetValue("TipoSeguridad")))
-        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method {2}.J95_TipoInstalacion_CodigoDelDia -noshadow",
+        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -method {2}.TipoInstalacion_CodigoDelDia -noshadow",
                                         Environment.GetCommandLineArgs()(0), GetType(RegistroTests).Assembly.Location, GetType(RegistroTests).FullName)) With {.UseShellExecute = False}
-        psi.EnvironmentVariables("ZR_J95") = "1"
+        psi.EnvironmentVariables("ZR_CODIGO_DEL_DIA") = "1"
         Assert.True(Process.Start(psi).WaitForExit(120000))
         Dim sValores As String = File.ReadAllText(Path.Combine(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "LocalMachine", "software", "dalravia", "zenrorel_2026", "values.xml"))
         Assert.Contains("<value name=""TipoSeguridad""" & vbLf & "type=""string"">RED</value>", sValores)
@@ -159,7 +159,7 @@ Public Class RegistroTests
     End Sub
 
     <Fact>
-    Public Sub J96_Salir_GuardaElFormulario()
+    Public Sub Salir_GuardaElFormulario()
         Dim frm As frmREG_Alta = Registro()
         Assert.False(CBool(GetType(frmREG_Alta).GetMethod("subGuardarDatos", NP).Invoke(frm, {"", False})))
         frm.Dispose()
@@ -174,7 +174,7 @@ Public Class RegistroTests
     End Sub
 
     <Fact>
-    Public Sub J88_CorreoASoporteConAdjunto()
+    Public Sub CorreoASoporteConAdjunto()
         Dim log As New StringBuilder, p As Process = Correo(log), sAdjunto As String = Path.Combine(Path.GetTempPath(), "adjunto_soporte.txt")
         Entorno.AbrirEmpresaNueva()
         Dim sEmpresa As String = AP_DBu_EMA
@@ -201,7 +201,7 @@ Public Class RegistroTests
     End Sub
 
     <Fact>
-    Public Sub J84_Desinstalacion_EntregaAlDesinstaladorAusente()
+    Public Sub Desinstalacion_EntregaAlDesinstaladorAusente()
         Entorno.Preparar()
         Assert.Contains("No se puede localizar el archivo de la desinstalación del programa", Mensajes(Sub() Formas.frmAP_Menu.tsmi_UT_Desintala.PerformClick()))
     End Sub

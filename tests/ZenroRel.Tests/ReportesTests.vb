@@ -1,5 +1,5 @@
 ''' <summary>
-''' Chart of accounts, financial statements, taxes and investments (J18-J24, J38-J54, J78) on a
+''' Chart of accounts, financial statements, taxes and investments on a
 ''' company with the SAT chart and four pólizas of the current month, opened from the menu as a
 ''' user would. Rules: balances add up per level, the balance sheet balances, VAT by rate,
 ''' depreciation per month.
@@ -58,7 +58,7 @@ Public Class ReportesTests
                                                       Today, "-", IdUsuarioAct, 0, #1/1/1990#, "MXP", 1, False, 0, -1), lMovs.ToArray))
     End Sub
 
-    ''' <summary>Imports a chart of accounts through J55 (text file, frmIMP_CatCtas), codes "mmm[-ss]" on three levels.</summary>
+    ''' <summary>Imports a chart of accounts through the catalog import (text file, frmIMP_CatCtas), codes "mmm[-ss]" on three levels.</summary>
     Friend Shared Sub Catalogo()
         Dim lLineas As New List(Of String)
         For Each sCta As String In {"100|Activo", "101|Caja", "101-01|Caja", "102|Bancos", "102-01|Bancos", "118|IVA", "118-01|IVA acreditable pagado",
@@ -134,7 +134,7 @@ Public Class ReportesTests
     <InlineData("tsmi_ISR_Determina", "frmISR_Determina", 1), InlineData("tsmi_ISR_Define", "frmISR_Define", 1), InlineData("tsmi_IVA_Determina", "frmIVA_Determina", 1)>
     <InlineData("tsmi_OpT_Listado", "frmOpT_Listado", 1), InlineData("tsmi_OpT_Exporta", "frmOpT_Exporta", 1), InlineData("tsmi_IVA_Resumen", "frmIVA_Resumen", 1)>
     <InlineData("tsmi_INV_Captura", "frmINV_Captura", 0)>
-    Public Sub J18_J54_ElMenuAbreElInformeConDatos(sItem As String, sForm As String, iFilas As Integer)
+    Public Sub ElMenuAbreElInformeConDatos(sItem As String, sForm As String, iFilas As Integer)
         Datos()
         Dim f As Form = Menu(sItem, sForm)
         Assert.True(f IsNot Nothing AndAlso f.Visible, sUltimos)
@@ -142,10 +142,10 @@ Public Class ReportesTests
         Responder(Sub() f.Close())
     End Sub
 
-    ''' <summary>J38/J46: a reload that another form left pending, run when the view combo gets the focus, keeps the view the user chose.</summary>
+    ''' <summary>A reload that another form left pending, run when the view combo gets the focus, keeps the view the user chose.</summary>
     <Theory>
     <InlineData("tsmi_Bal_Cons", "frmBal_Balanza"), InlineData("tsmi_Bal_XML", "frmBal_XML")>
-    Public Sub J38_J46_RecargaPendienteConservaLaVistaElegida(sItem As String, sForm As String)
+    Public Sub RecargaPendienteConservaLaVistaElegida(sItem As String, sForm As String)
         Datos()
         Dim f As Form = Menu(sItem, sForm)
         Assert.True(f IsNot Nothing AndAlso f.Visible, sUltimos)
@@ -161,7 +161,7 @@ Public Class ReportesTests
     <Theory>
     <InlineData(True)>
     <InlineData(False)>
-    Public Sub J18_J20_J21_ConMovimientosNoSeEliminaLaCuentaNiElCatalogo(boPolizas As Boolean)
+    Public Sub ConMovimientosNoSeEliminaLaCuentaNiElCatalogo(boPolizas As Boolean)
         Datos(boPolizas)
         Assert.Equal(boPolizas, pfrPolMovCC_VerifExist(Cta("102-01-000"), ""))
         Assert.False(pfrPolMovCC_VerifExist(Cta("101-01-000"), ""))
@@ -207,7 +207,7 @@ Public Class ReportesTests
     End Sub
 
     <Fact>
-    Public Sub J50_J51_Regla_IVAPorTasa()
+    Public Sub Regla_IVAPorTasa()
         Datos()
         Assert.False(pfrSAT_OpTerceros_Crea())
         Dim ad As Object = Nothing, ds As DataSet = Nothing
@@ -221,9 +221,9 @@ Public Class ReportesTests
         Assert.Equal(500.0, CDbl(dsA.Tables(0).Rows(0)("ImporteSIVA")), 2)
     End Sub
 
-    ''' <summary>J46 as the user runs it: frmBal_XML builds the lines and the writer turns them into the file; each account keeps its own number and amounts.</summary>
+    ''' <summary>The trial balance XML as the user runs it: frmBal_XML builds the lines and the writer turns them into the file; each account keeps its own number and amounts.</summary>
     <Fact>
-    Public Sub J46_J23_XMLVersion13_NumCtaYSaldosDeCadaCuenta()
+    Public Sub XMLVersion13_NumCtaYSaldosDeCadaCuenta()
         Datos()
         Dim f As frmBal_XML = Menu("tsmi_Bal_XML", "frmBal_XML")
         f.dtPeriodo.Value = DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 1)
@@ -236,9 +236,9 @@ Public Class ReportesTests
         Assert.Equal("000-00-000", subComparaFormato("102-01-000", "0-0", False))
     End Sub
 
-    ''' <summary>J49 on a new company: without VAT accounts the load's message shows and the form closes, the program goes on; once configured it opens and ticks its own menu item.</summary>
+    ''' <summary>The VAT determination on a new company: without VAT accounts the load's message shows and the form closes, the program goes on; once configured it opens and ticks its own menu item.</summary>
     <Fact>
-    Public Sub J49_DeterminacionIVA_SinCuentasSeCierraConSuMensaje_YMarcaSuMenu()
+    Public Sub DeterminacionIVA_SinCuentasSeCierraConSuMensaje_YMarcaSuMenu()
         Datos(False)
         Assert.Null(Menu("tsmi_IVA_Determina", "frmIVA_Determina"))
         Assert.Contains("No ha sido posible localizar las cuentas de IVA", sUltimos)
@@ -254,9 +254,9 @@ Public Class ReportesTests
         Assert.False(Formas.frmAP_Menu.tsmi_IVA_Determina.Checked)
     End Sub
 
-    ''' <summary>J50: an amount typed in the list and left for the next cell is spread over the row and saved.</summary>
+    ''' <summary>An amount typed in the list and left for the next cell is spread over the row and saved.</summary>
     <Fact>
-    Public Sub J50_EdicionManualSeGuarda()
+    Public Sub EdicionManualSeGuarda()
         Datos()
         Dim f As frmOpT_Listado = Menu("tsmi_OpT_Listado", "frmOpT_Listado")
         Dim g As DataGridView = f.grdOpT
@@ -284,9 +284,9 @@ Public Class ReportesTests
         cmd.ExecuteNonQuery()
     End Sub
 
-    ''' <summary>J39 on trial balance rows that list nothing (their account is gone): the form opens on a new line, and Deshacer closes it alone (the company stays open) and gives the year box back.</summary>
+    ''' <summary>Trial balance rows that list nothing (their account is gone): the form opens on a new line, and Deshacer closes it alone (the company stays open) and gives the year box back.</summary>
     <Fact>
-    Public Sub J39_SinRenglonesQueListar_DeshacerCierra()
+    Public Sub SinRenglonesQueListar_DeshacerCierra()
         Datos(False)
         RenglonDeBalanza(0)
         Dim f As frmBal_Cons = Menu("tsmi_Bal_Cons", "frmBal_Cons")
@@ -299,9 +299,9 @@ Public Class ReportesTests
         Assert.NotEqual("", AP_DBg_EMA)
     End Sub
 
-    ''' <summary>J39: a new line takes the nature of the account chosen and its final balance follows it; a second line for the same account and month is refused with its own message only; closing gives the year box back as it was (J90).</summary>
+    ''' <summary>A new line takes the nature of the account chosen and its final balance follows it; a second line for the same account and month is refused with its own message only; closing gives the year box back as it was.</summary>
     <Fact>
-    Public Sub J39_CapturaDeBalanza_NaturalezaDeLaCuentaElegida_YDuplicadoSoloConSuMensaje()
+    Public Sub CapturaDeBalanza_NaturalezaDeLaCuentaElegida_YDuplicadoSoloConSuMensaje()
         Datos(False)
         RenglonDeBalanza(Cta("102-01-000"))
         Dim boEjercicio As Boolean = Formas.frmAP_Menu.cbEjercicio.Enabled
@@ -330,9 +330,9 @@ Public Class ReportesTests
         Assert.Equal(boEjercicio, Formas.frmAP_Menu.cbEjercicio.Enabled)
     End Sub
 
-    ''' <summary>J39: an amount typed as an operation is worked out from left to right, so an opening balance of "10-3-2" is 5 (not 10-(3-2) = 9), and the final balance follows it.</summary>
+    ''' <summary>An amount typed as an operation is worked out from left to right, so an opening balance of "10-3-2" is 5 (not 10-(3-2) = 9), and the final balance follows it.</summary>
     <Fact>
-    Public Sub J39_ImporteComoOperacion_RestasDeIzquierdaADerecha()
+    Public Sub ImporteComoOperacion_RestasDeIzquierdaADerecha()
         Datos(False)
         RenglonDeBalanza(Cta("102-01-000"))
         Dim f As frmBal_Cons = Menu("tsmi_Bal_Cons", "frmBal_Cons")
@@ -351,7 +351,7 @@ Public Class ReportesTests
     End Sub
 
     <Fact>
-    Public Sub J53_J54_Regla_DepreciacionPorMes_YSuPoliza()
+    Public Sub Regla_DepreciacionPorMes_YSuPoliza()
         Assert.Equal(11, frmINV_Deduccion.fnMesesUso(#1/15/2026#, #1/1/1900#, 0.1, False, 2026, 1, 12))
         Assert.Equal(4, frmINV_Deduccion.fnMesesUso(#1/15/2026#, #6/10/2026#, 0.1, False, 2026, 1, 12))
         Assert.Equal(0, frmINV_Deduccion.fnMesesUso(#1/15/2015#, #1/1/1900#, 0.1, False, 2026, 1, 12))
@@ -377,9 +377,9 @@ Public Class ReportesTests
         Return Menu("tsmi_INV_Deduccion", "frmINV_Deduccion")
     End Function
 
-    ''' <summary>J53: the Póliza box of an asset with both accounts and months of use is left checked, with no message.</summary>
+    ''' <summary>The Póliza box of an asset with both accounts and months of use is left checked, with no message.</summary>
     <Fact>
-    Public Sub J53_RenglonValidoQuedaMarcadoSinMensaje()
+    Public Sub RenglonValidoQuedaMarcadoSinMensaje()
         Datos(False)
         Dim f As frmINV_Deduccion = DeduccionConEquipo()
         Dim g As DataGridView = f.grdINV
@@ -402,7 +402,7 @@ Public Class ReportesTests
     End Sub
 
     <Fact>
-    Public Sub J78_SubcuentasSinMayor()
+    Public Sub SubcuentasSinMayor()
         Datos(False)
         Responder(Sub() Assert.False(pfrCC_VerifSubCtaSinMayor()))
     End Sub

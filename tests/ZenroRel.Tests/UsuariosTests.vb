@@ -1,4 +1,4 @@
-''' <summary>Users, login and education (issue 6): jobs J80-J82, J85, J97-J100 and their rules.</summary>
+''' <summary>Users, login and education, and their rules.</summary>
 Public Class UsuariosTests
 
     ' New user through pfrUS_Alta; its id is read from IdUsuarioAct (boPonerUsAct) and the session restored.
@@ -26,7 +26,7 @@ Public Class UsuariosTests
         Return {lMaestro, lMateria, lAlumno}
     End Function
 
-    <Fact> Public Sub J80_CambiarUsuario_y_ClaveErronea()
+    <Fact> Public Sub CambiarUsuario_y_ClaveErronea()
         Entorno.Preparar()
         Dim lAna As Long = Alta("Ana", "clave1", 0, "")
         Assert.True(pfrUS_VerifPWD(lAna, "mala") < 0)
@@ -43,7 +43,7 @@ Public Class UsuariosTests
         Assert.Equal(lAna, IdUsuarioAct)
     End Sub
 
-    <Fact> Public Sub J81_ModificarDatosPropios()
+    <Fact> Public Sub ModificarDatosPropios()
         Entorno.Preparar()
         IdUsuarioAct = Alta("Beto", "uno", 0, "")
         Assert.False(pfrUS_Modificar("Beto López", "dos", "", False, True))
@@ -54,7 +54,7 @@ Public Class UsuariosTests
         Assert.True(pfrUS_VerifPWD(IdUsuarioAct, "uno") < 0)
     End Sub
 
-    <Fact> Public Sub J82_AltaUsuarios_y_SinUsuariosEntraSinPreguntar()
+    <Fact> Public Sub AltaUsuarios_y_SinUsuariosEntraSinPreguntar()
         Entorno.Preparar()
         Dim lAntes As Long = pfrUS_ExistUS()
         Alta("Carla", "c", 0, "")
@@ -73,7 +73,7 @@ Public Class UsuariosTests
         Assert.False(pfrUS_ManejoUS_Guardar(False, False))
     End Sub
 
-    <Fact> Public Sub J85_ImportarDatosEducacion()
+    <Fact> Public Sub ImportarDatosEducacion()
         Entorno.Preparar()
         Educacion(True)
         Try
@@ -94,7 +94,7 @@ Public Class UsuariosTests
         End Try
     End Sub
 
-    <Fact> Public Sub J97_J98_Maestros_AltaValidarEliminar()
+    <Fact> Public Sub Maestros_AltaValidarEliminar()
         Entorno.Preparar()
         Dim lMaestro As Long = Alta("Maestro Gil", "", -100, "gil@escuela.edu.mx")
         Assert.Equal(100L, pfrUS_TipoUsuario(lMaestro, "", ""))
@@ -105,7 +105,7 @@ Public Class UsuariosTests
         Assert.DoesNotContain(pfrUS_MaestrosListado(), Function(m) m.Id = lMaestro)
     End Sub
 
-    <Fact> Public Sub J98_J99_J100_MateriaAlumnos_ValidarEliminar()
+    <Fact> Public Sub MateriaAlumnos_ValidarEliminar()
         Entorno.Preparar()
         Dim a() As Long = Escuela()
         Assert.Equal(a(0), pfrUS_MateriaMaestro(a(1)))
