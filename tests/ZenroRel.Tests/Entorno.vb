@@ -43,7 +43,7 @@ Public Module Entorno
             Assert.False(pfrUS_Modificar("Administrador", sClaveUsuario, "", True, True))
             Global.ZenroRel.My.MyProject.Forms.frmAP_Menu.Show()
         End If
-        Assert.NotEqual(0L, CLng(IdUsuarioAct))
+        Assert.NotEqual(0L, IdUsuarioAct)
         Return sDatos
     End Function
 

@@ -225,7 +225,7 @@ Public Class PolizasTests
         Formas.frmPol_Cons.Show()
         Formas.frmPol_Cons.subSelecciona(p1.IdPoliza)
         ' The selector shows the póliza on screen
-        Assert.Equal(CLng(p1.IdPoliza), CLng(Formas.frmPol_Cons.cbPoliza.SelectedValue))
+        Assert.Equal(p1.IdPoliza, CLng(Formas.frmPol_Cons.cbPoliza.SelectedValue))
         Formas.frmPol_Cons.cmdModificar.PerformClick()
         Formas.frmPol_Cons.txConceptoPoliza.Text = "Modificada"
         Formas.frmPol_Cons.cmdGuardar.PerformClick()
