@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft Excel (COM automation) over NPOI: CreateObject("Excel.Application") finds ExcelApplication by its
-' ProgId, and the late-bound members the program uses (modExcel, modXML.7-23) do the real work on an NPOI workbook (.xls/.xlsx).
+' ProgId, and the late-bound members the program uses (modExcel and modXML's importers) do the real work on an NPOI workbook (.xls/.xlsx).
 ' A workbook that the caller only shows (Visible = True) is saved in the temp folder and handed to pfw_Archivo_Abrir.
 Imports System.IO
 Imports System.Runtime.InteropServices

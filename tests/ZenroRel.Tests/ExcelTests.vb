@@ -1,5 +1,5 @@
 ''' <summary>
-''' The Excel stand-in (stubs/Excel.vb) through the program's export (modExcel.pfcEX_Excel) and an importer (modXML.7), and
+''' The Excel stand-in (stubs/Excel.vb) through the program's export (modExcel.pfcEX_Excel) and an importer (pfrIMP_PeachTree_CatCta), and
 ''' the rules of the INI replacement through pfwIni_Leer / pfwIni_Guardar / pfwIni_GuardarGrupo.
 ''' </summary>
 Public Class ExcelTests
