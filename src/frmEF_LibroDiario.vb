@@ -413,7 +413,7 @@ Public Class frmEF_LibroDiario
     ''' </summary>
     Private Function subCargarDatos(boInicio As Boolean) As Boolean
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         ' Keeps the change handlers from reloading while the picker and combo values are set
         ' below. On an early Return True during the first load it stays set, so those handlers stay inert.
@@ -778,7 +778,7 @@ Public Class frmEF_LibroDiario
 
         Return False
 
-Err_Renamed:
+ErrorHandler:
 
         ' After the message the load is abandoned and reported as failed.
         MsgBox("Error al cargar los datos de la Balanza de comprobación" & vbCrLf &

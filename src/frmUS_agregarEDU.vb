@@ -132,7 +132,7 @@ Public Class frmUS_agregarEDU
     End Sub
 
     Private Function subCargarDatos(ByVal boInicio As Boolean) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         If boInicio Then
             txUsuario.Text = ""
@@ -171,7 +171,7 @@ Public Class frmUS_agregarEDU
 
         Return False
 
-Err_Renamed:
+ErrorHandler:
         MsgBox("Error al cargar los datos del Alta de Alumnos/Maestros" & vbNewLine &
             "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
         pfcLog_Error("Alta Alumnos: " + Err.Description)
