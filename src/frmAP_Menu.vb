@@ -4,8 +4,8 @@ Partial Public Class frmAP_Menu
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Runs on every text change of the year box, including typing. Text that is empty or not
-    ''' numeric leaves the year unchanged, so nothing happens until a full valid year is entered.
+    ''' Runs on every text change of the year box, including typing. Text that is not one of the
+    ''' listed years leaves the year unchanged, so nothing happens until a full listed year is entered.
     ''' </summary>
     Private Sub cbEjercicio_TextChanged(sender As Object, e As EventArgs) Handles cbEjercicio.TextChanged
         Dim lAPEje As Long
@@ -17,9 +17,7 @@ Partial Public Class frmAP_Menu
         End If
         lAPEje = AP_Ejercicio
         With cbEjercicio
-            If .Text <> "" And IsNumeric(.Text) Then
-                ' Text that passes IsNumeric is converted to Long implicitly, so a decimal entry
-                ' is rounded to a whole number. A value too large for Long throws here.
+            If .Text <> "" And IsNumeric(.Text) And .FindStringExact(.Text) >= 0 Then
                 lAPEje = .Text
             End If
         End With

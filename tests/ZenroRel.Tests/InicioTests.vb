@@ -72,6 +72,16 @@ Public Class InicioTests
         Assert.Equal("", AP_DBg_EMA)
     End Sub
 
+    ''' <summary>The first digit of a year typed in the year box neither changes the company's year nor warns.</summary>
+    <Fact>
+    Public Sub Ejercicio_PrimerDigitoTecleadoNoCambiaDeEjercicio()
+        Entorno.AbrirEmpresaNueva("EJE010101AAA")
+        Dim frm As frmAP_Menu = Formas.frmAP_Menu
+        Assert.Equal("", ReportesTests.Responder(Sub() frm.cbEjercicio.Text = "2"))
+        Assert.Equal(CLng(Today.Year), CLng(AP_Ejercicio))
+        Assert.NotEqual("", AP_DBg_EMA)
+    End Sub
+
     <Fact>
     Public Sub AcercaDeSinAutorizacion()
         Dim frm As frmAP_Menu = AbrirMenu()
