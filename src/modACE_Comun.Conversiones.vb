@@ -50,8 +50,7 @@ End Function
 
 Function CVFecha(ByVal sFecha As String) As Date
     'convierte una fecha en cadena a date
-    On Error Resume Next
-    If Trim(sFecha) = "" Then Return Fix(Now)
+    If Trim(sFecha) = "" Then Return Today
     ' A lone "-" is read as the far date 31/12/2099.
     If Trim(sFecha) = "-" Then Return DateSerial(2099, 12, 31)
     Dim sFechaTxt As String
@@ -151,7 +150,7 @@ Function CVFecha(ByVal sFecha As String) As Date
             nMes = CLng(sFechaTxt)
         End If
     Else
-        If Len(sFechaTxt) < 3 Then Return Fix(Now)
+        If Len(sFechaTxt) < 3 Then Return Today
         nCar = Len(sFechaTxt)
         Select Case nCar
             ' With no separator, an odd length means a one-digit day. "150324" gives 15/03/2024,

@@ -9,6 +9,14 @@ Public Class DefinicionesTests
         Assert.Equal("GOMA-800101", modACE_Comun.CS_RFC_Empl("GOMA800101"))
     End Sub
 
+    ''' <summary>A date text is read whole; one with a piece that is no number (a time part) fails instead of giving another date.</summary>
+    <Fact>
+    Public Sub CVFecha_LeeLaFechaOFalla()
+        Assert.Equal(#3/15/2024#, modACE_Comun.CVFecha("15 de marzo de 2024"))
+        Assert.Equal(Today, modACE_Comun.CVFecha(""))
+        Assert.Throws(Of InvalidCastException)(Sub() modACE_Comun.CVFecha("15/03/2024 10:30"))
+    End Sub
+
     ''' <summary>The concepts show by name, the editor opens on the cell's concept, and one chosen (its edit still open) is saved.</summary>
     <Fact>
     Public Sub ConceptoElegidoSeVeYSeGuarda()
