@@ -222,7 +222,7 @@ Partial Module modACE_Comun
             ' A relative path has an empty root, which is not in the drive list, so it is
             ' rejected.
             If sPath = "" _
-             OrElse Not System.IO.Directory.GetLogicalDrives().Contains(rootPath) Then
+             OrElse Not System.IO.Directory.GetLogicalDrives().Contains(rootPath, StringComparer.OrdinalIgnoreCase) Then
                 Return False
             End If
 
