@@ -42,6 +42,7 @@ Partial Module modCFDIs
         xRootNamespace.AddNamespace("xsi", "http://www.w3.org/2001/XMLSchema-instance")
         xRootNamespace.AddNamespace("tfd", "http://www.sat.gob.mx/TimbreFiscalDigital")
         xRootNamespace.AddNamespace("pago10", "http://www.sat.gob.mx/Pagos")
+        xRootNamespace.AddNamespace("pago20", "http://www.sat.gob.mx/Pagos20")
         nodeDatos = nodeDoc.SelectSingleNode("//cfdi:Comprobante", xRootNamespace)
         If nodeDatos Is Nothing Then
             nodeDatos = nodeDoc.SelectSingleNode("cfdi:Comprobante", xRootNamespace)
@@ -92,6 +93,7 @@ Partial Module modCFDIs
             listNodoReceptor = nodeDoc.GetElementsByTagName("pago10:Pago")
             nodeDatos = listNodoReceptor(0)
         End If
+        If nodeDatos Is Nothing Then nodeDatos = nodeDoc.SelectSingleNode("//pago20:Pago", xRootNamespace)
         If nodeDatos Is Nothing Then Exit Function
         aCFDI_Pago(0) = nodeDatos.Attributes("Monto").Value
         aCFDI_Pago(1) = nodeDatos.Attributes("MonedaP").Value
@@ -104,9 +106,11 @@ Partial Module modCFDIs
         sCad = "Error al verificar el archivo XML del documento CFDI, verificando nodo ImpuestosLocales"
         sCampo = "//cfdi:Comprobante/cfdi:Complemento/pago10:Pagos/pago10:Pago/pago10:DoctoRelacionado"
         listNodoImpuestos = nodeDoc.GetElementsByTagName("//" & sCampo)
-        ' This matches the literal prefix "pago10". A file that binds the Pagos namespace to
-        ' another prefix yields no related documents and keeps the defaults.
+        ' This matches the literal prefix "pago10". A file that binds the Pagos 1.0 namespace to
+        ' another prefix yields no related documents and keeps the defaults. Pagos 2.0 documents
+        ' are found by their namespace.
         If listNodoImpuestos Is Nothing OrElse listNodoImpuestos.Count = 0 Then listNodoImpuestos = nodeDoc.GetElementsByTagName("pago10:DoctoRelacionado")
+        If listNodoImpuestos.Count = 0 Then listNodoImpuestos = nodeDoc.SelectNodes("//pago20:DoctoRelacionado", xRootNamespace)
         'Obtener datos del CFDI del documento XML
         'Pagos10:Pago:DoctoRelacionado
         '<pago10:DoctoRelacionado 

@@ -80,6 +80,27 @@ $"<?xml version=""1.0"" encoding=""UTF-8""?>
     End Sub
 
     <Fact>
+    Public Sub PagoConComplementoPagos20_LigaLaFacturaPagada()
+        Dim aFactura = Agregar(CFDI("PRO010101AAA", RFC, 1000, New Date(2025, 3, 11)))
+        Dim sUUID = Guid.NewGuid.ToString.ToUpper, sPago = Path.Combine(sSAT, sUUID & ".xml")
+        File.WriteAllText(sPago, $"<?xml version=""1.0"" encoding=""UTF-8""?>
+<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/4"" xmlns:pago20=""http://www.sat.gob.mx/Pagos20"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""4.0"" Fecha=""2025-03-20T12:00:00"" SubTotal=""0"" Moneda=""XXX"" Total=""0"" TipoDeComprobante=""P"" Exportacion=""01"" LugarExpedicion=""01000"">
+  <cfdi:Emisor Rfc=""PRO010101AAA"" Nombre=""EMISOR PRO010101AAA"" RegimenFiscal=""601""/>
+  <cfdi:Receptor Rfc=""{RFC}"" Nombre=""RECEPTOR {RFC}"" DomicilioFiscalReceptor=""01000"" RegimenFiscalReceptor=""601"" UsoCFDI=""CP01""/>
+  <cfdi:Conceptos><cfdi:Concepto ClaveProdServ=""84111506"" Cantidad=""1"" ClaveUnidad=""ACT"" Descripcion=""Pago"" ValorUnitario=""0"" Importe=""0"" ObjetoImp=""01""/></cfdi:Conceptos>
+  <cfdi:Complemento><pago20:Pagos Version=""2.0""><pago20:Totales MontoTotalPagos=""1160.00""/>
+    <pago20:Pago FechaPago=""2025-03-20T12:00:00"" FormaDePagoP=""03"" MonedaP=""MXN"" TipoCambioP=""1"" Monto=""1160.00"">
+      <pago20:DoctoRelacionado IdDocumento=""{aFactura(1, 0)}"" MonedaDR=""MXN"" EquivalenciaDR=""1"" NumParcialidad=""1"" ImpSaldoAnt=""1160.00"" ImpPagado=""1160.00"" ImpSaldoInsoluto=""0.00"" ObjetoImpDR=""01""/>
+    </pago20:Pago></pago20:Pagos>
+    <tfd:TimbreFiscalDigital Version=""1.1"" UUID=""{sUUID}"" FechaTimbrado=""2025-03-20T12:00:00"" RfcProvCertif=""SPR190613I52"" SelloCFD=""x"" NoCertificadoSAT=""30001000000500003456"" SelloSAT=""x""/></cfdi:Complemento>
+</cfdi:Comprobante>")
+        Agregar(sPago)
+        Dim a(,) As String = Nothing
+        Assert.Equal(1, pfrCFDI_Pago_CFDIsPagados(sUUID, a))
+        Assert.Equal(aFactura(1, 0), a(1, 0))
+    End Sub
+
+    <Fact>
     Public Sub LectorMuestraElCFDI()
         Dim sUUID = Guid.NewGuid.ToString.ToUpper
         gsTexto = "LeerXML||" & CFDI(RFC, "XAXX010101000", 100, New Date(2025, 3, 10), sUUID)
