@@ -162,18 +162,20 @@ Public Class frmCFDI_DescargaSAT
             dtInicio = Now
             If txLog.Width <> 723 Then txLog.Width = 723
 
-            subSolicitudDescarga()
-
-            cmdDescargar.Enabled = True
-            cbTipoDescarga.Enabled = True
-            cbEjercicio.Enabled = True
-            cbPeriodo.Enabled = True
-            txInicio.ReadOnly = False
-            txFinal.ReadOnly = False
-            txUbicDescarga.ReadOnly = False
-            cmdUbicDescarga.Enabled = True
-            cbTiempoEspera.Enabled = True
-            boDescargadoCFDIs = False
+            Try
+                subSolicitudDescarga()
+            Finally
+                cmdDescargar.Enabled = True
+                cbTipoDescarga.Enabled = True
+                cbEjercicio.Enabled = True
+                cbPeriodo.Enabled = True
+                txInicio.ReadOnly = False
+                txFinal.ReadOnly = False
+                txUbicDescarga.ReadOnly = False
+                cmdUbicDescarga.Enabled = True
+                cbTiempoEspera.Enabled = True
+                boDescargadoCFDIs = False
+            End Try
 
         Catch ex As Exception
             subMensaje(ex.Message)
