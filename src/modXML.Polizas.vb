@@ -274,7 +274,7 @@ Partial Module modXML
                                 sParam &= "|" & aLin(9)
                                 sParam &= "|" & aLin(10)
 
-                                If aLin(11) <> "-" And aLin(11) <> "MXP" Then
+                                If aLin(11) <> "-" And aLin(11) <> "MXP" And aLin(11) <> "MXN" AndAlso aLin(12) <> 1 Then
                                     sParam &= "|" & aLin(11)
                                     sParam &= "|" & aLin(12)
                                 End If
@@ -296,7 +296,7 @@ Partial Module modXML
                                 sParam &= "|" & aLin(4)
                                 sParam &= "|" & aLin(5)
                                 'OM||Depósito||2013-04-17||Clientes||XAXX010101000||4000||MXN||1.00
-                                If aLin(6) <> "-" And aLin(6) <> "MXP" Then
+                                If aLin(6) <> "-" And aLin(6) <> "MXP" And aLin(6) <> "MXN" AndAlso aLin(7) <> 1 Then
                                     sParam &= "|" & aLin(6)
                                     sParam &= "|" & aLin(7)
                                 End If

@@ -219,7 +219,7 @@ Partial Module modXML
                                 sSello = sSello & "|" & aDato(8)
                                 sSello = sSello & "|" & aDato(9)
                                 sSello = sSello & "|" & aDato(10)
-                                If aDato(11) <> "-" And aDato(11) <> "MXP" Then
+                                If aDato(11) <> "-" And aDato(11) <> "MXP" And aDato(11) <> "MXN" AndAlso CDbl(aDato(12)) <> 1 Then
                                     sSello = sSello & "|" & aDato(11)
                                     sSello = sSello & "|" & aDato(12)
                                 End If
@@ -241,7 +241,7 @@ Partial Module modXML
                                 sSello = sSello & "|" & aDato(3)
                                 sSello = sSello & "|" & aDato(4)
                                 sSello = sSello & "|" & aDato(5)
-                                If aDato(6) <> "-" And aDato(6) <> "MXP" Then
+                                If aDato(6) <> "-" And aDato(6) <> "MXP" And aDato(6) <> "MXN" AndAlso CDbl(aDato(7)) <> 1 Then
                                     sSello = sSello & "|" & aDato(6)
                                     sSello = sSello & "|" & aDato(7)
                                 End If

@@ -350,6 +350,26 @@ Public Class PolizasTests
         File.Delete(sArch)
     End Sub
 
+    ''' <summary>A transfer in pesos: its currency and rate stay out of the file, so they stay out of what the seal signs (versions 1.3 and 1.1).</summary>
+    <Fact>
+    Public Sub TransferenciaEnPesos_ElSelloCubreLoQueTieneElArchivo()
+        Entorno.Preparar()
+        Dim sXML = Path.Combine(Path.GetTempPath, "zr_" & Guid.NewGuid.ToString("N") & ".xml"), f As New Date(2025, 1, 1)
+        Dim aPol() As String = {"PO||D-01-1||2025-01-15||Compra", "MP||10201000||Bancos||Pago||0.00||100.00",
+                                "TR||10201000||002||-||20101000||012||-||2025-01-15||Proveedor||XAXX010101000||100.00||MXN||1", "FIN"}
+        Dim sTR = "|10201000|002|20101000|012|2025-01-15|Proveedor|XAXX010101000|100.00||"
+        Dim rsa = CType(New Security.Cryptography.X509Certificates.X509Certificate2(File.ReadAllBytes(CertificadosTests.Dato("csd.cer"))).PublicKey.Key, Security.Cryptography.RSACryptoServiceProvider)
+        For Each v In {"1.3", "1.1"}
+            Assert.False(CertificadosTests.Responder(Function() If(v = "1.3", pfrXML_Polizas("AAA010101AAA", sXML, f, "AF", "ABC1234567/12", "", aPol, CertificadosTests.Dato("csd.cer"), CertificadosTests.Dato("csd.key"), CertificadosTests.Clave, ""),
+                                                                   pfrXML_Polizas_110("AAA010101AAA", sXML, f, "AF", "ABC1234567/12", "", aPol, CertificadosTests.Dato("csd.cer"), CertificadosTests.Dato("csd.key"), CertificadosTests.Clave, ""))))
+            Dim x = Xml.Linq.XDocument.Load(sXML).Root
+            Assert.DoesNotContain("Moneda", x.ToString)
+            Dim sCadena = "||" & v & "|AAA010101AAA|01|2025|AF|ABC1234567/12|D-01-1|2025-01-15|Compra|10201000|" & If(v = "1.3", "Bancos|", "") & "Pago|0.00|100.00" & sTR
+            Assert.True(rsa.VerifyData(Text.Encoding.UTF8.GetBytes(sCadena), "SHA1", Convert.FromBase64String(x.Attribute("Sello").Value)), v)
+            File.Delete(sXML)
+        Next
+    End Sub
+
     ''' <summary>The pólizas XML as the user runs it: a company with one February income póliza, the request type and its number (control sCampo) filled in, then Generar XML. Returns the file name given to the save dialog.</summary>
     Private Shared Function XMLDePolizas(sRFC As String, sTipoSol As String, sCampo As String, sDato As String) As String
         Dim c = Empresa(sRFC)
