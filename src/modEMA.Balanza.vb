@@ -249,6 +249,8 @@ salir:
                     aBalanza(iPos).Haber = pffNum(CVDoble(aBalanza(iPos).Haber) + CVDoble(sHaber), "MilesF2", 0)
                     aBalanza(iPos).SdoFin_Deudor = sSdoFinDebe
                     aBalanza(iPos).SdoFin_Acreed = sSdoFinHaber
+                    ' Its subaccounts were listed with its first month
+                    Continue For
                 End If
 
                 '--- Obteniendo subcuentas
@@ -269,6 +271,7 @@ salir:
                     '----btieneCalculosGenerales----
                     pfrEF_Balanza_OrdSubCta_Sub(rwCtaSub, iNivel, sSdoIniDebe, sSdoIniHaber, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber, _
                                  dSumaDebe, dSumaHaber, dSumaSdoIniDebe, dSumaSdoFinDebe, dSumaSdoIniHaber, dSumaSdoFinHaber)
+                    If pfrEF_Balanza_OrdSubCta_Repetida(aBalanza, aCtasEmp, rwCtaSub, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber) Then Continue For
                     aBalanza(iCantCtas) = New Bal_Movimientos(rwCtaSub("IdCta"), iNivel, rwCtaSub("NumCta"), "  " & rwCtaSub("NomCta"), sSdoIniDebe, sSdoIniHaber, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber)
                     iCantCtas = iCantCtas + 1
                     '--- Segunda subcuenta
@@ -289,6 +292,7 @@ salir:
                         '----btieneCalculosGenerales----
                         pfrEF_Balanza_OrdSubCta_Sub(rwCtaSub2, iNivel, sSdoIniDebe, sSdoIniHaber, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber, _
                                      dSumaDebe, dSumaHaber, dSumaSdoIniDebe, dSumaSdoFinDebe, dSumaSdoIniHaber, dSumaSdoFinHaber)
+                        If pfrEF_Balanza_OrdSubCta_Repetida(aBalanza, aCtasEmp, rwCtaSub2, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber) Then Continue For
                         aBalanza(iCantCtas) = New Bal_Movimientos(rwCtaSub2("IdCta"), iNivel, rwCtaSub2("NumCta"), "   " & rwCtaSub2("NomCta"), sSdoIniDebe, sSdoIniHaber, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber)
                         iCantCtas = iCantCtas + 1
                         '--- Tercera subcuenta
@@ -309,6 +313,7 @@ salir:
                             '----btieneCalculosGenerales----
                             pfrEF_Balanza_OrdSubCta_Sub(rwCtaSub3, iNivel, sSdoIniDebe, sSdoIniHaber, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber, _
                                          dSumaDebe, dSumaHaber, dSumaSdoIniDebe, dSumaSdoFinDebe, dSumaSdoIniHaber, dSumaSdoFinHaber)
+                            If pfrEF_Balanza_OrdSubCta_Repetida(aBalanza, aCtasEmp, rwCtaSub3, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber) Then Continue For
                             aBalanza(iCantCtas) = New Bal_Movimientos(rwCtaSub3("IdCta"), iNivel, rwCtaSub3("NumCta"), "    " & rwCtaSub3("NomCta"), sSdoIniDebe, sSdoIniHaber, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber)
                             iCantCtas = iCantCtas + 1
                             '--- Cuarta subcuenta
@@ -329,6 +334,7 @@ salir:
                                 '----btieneCalculosGenerales----
                                 pfrEF_Balanza_OrdSubCta_Sub(rwCtaSub4, iNivel, sSdoIniDebe, sSdoIniHaber, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber, _
                                              dSumaDebe, dSumaHaber, dSumaSdoIniDebe, dSumaSdoFinDebe, dSumaSdoIniHaber, dSumaSdoFinHaber)
+                                If pfrEF_Balanza_OrdSubCta_Repetida(aBalanza, aCtasEmp, rwCtaSub4, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber) Then Continue For
                                 aBalanza(iCantCtas) = New Bal_Movimientos(rwCtaSub4("IdCta"), iNivel, rwCtaSub4("NumCta"), "     " & rwCtaSub4("NomCta"), sSdoIniDebe, sSdoIniHaber, sDebe, sHaber, sSdoFinDebe, sSdoFinHaber)
                                 iCantCtas = iCantCtas + 1
                             Next
@@ -367,6 +373,24 @@ local_error:
         MsgBox(sMsgErr, vbInformation, "Datos de la Balanza de Comprobación")
         Resume salir
 salir:
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' With several months a subaccount comes once per month. True when rwCta's account is already
+    ''' listed: its debit and credit are added and its final balance replaced, as for a repeated
+    ''' major account. Otherwise the account is noted in aCtasEmp, whose positions follow aBalanza.
+    ''' </summary>
+    Private Function pfrEF_Balanza_OrdSubCta_Repetida(aBalanza() As Bal_Movimientos, aCtasEmp As ArrayList, rwCta As DataRow,
+                                                      sDebe As String, sHaber As String, sSdoFinDebe As String, sSdoFinHaber As String) As Boolean
+        Dim iPos As Integer = aCtasEmp.IndexOf(rwCta("IdCta"))
+        If iPos = -1 Then aCtasEmp.Add(rwCta("IdCta")) : Return False
+        With aBalanza(iPos)
+            .Debe = pffNum(CVDoble(.Debe) + CVDoble(sDebe), "MilesF2", 0)
+            .Haber = pffNum(CVDoble(.Haber) + CVDoble(sHaber), "MilesF2", 0)
+            .SdoFin_Deudor = sSdoFinDebe
+            .SdoFin_Acreed = sSdoFinHaber
+        End With
         Return True
     End Function
 #End Region

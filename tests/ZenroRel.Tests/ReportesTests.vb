@@ -204,6 +204,10 @@ Public Class ReportesTests
         Assert.Equal("SUMAN", aBal(n).NomCta)
         Assert.Equal(11260.0, dLineas, 2)
         Assert.Equal(dLineas, CVDoble(aBal(n).SdoFin_Deudor), 2)
+        ' Ordered with subaccounts: each account once, its debits added over both months
+        Assert.False(pfrEF_Balanza_OrdSubCta(aBal, iPer, "", n, 2))
+        Assert.Equal(n, aBal.Take(n).Select(Function(b) b.IdCta).Distinct().Count())
+        Assert.Equal(11260.0, CVDoble(aBal.Take(n).Single(Function(b) b.NumCta = "102-01-000").Debe), 2)
     End Sub
 
     <Fact>
