@@ -816,6 +816,8 @@ L0:
         End If
 
         ' Shows what was the second-to-last row before the delete; with 5 rows that is index 3.
+        ' When that row is the one deleted, the last row is shown instead.
+        If dsEMA_Bal.Tables("Balanza_Datos").Rows(iTo - 2).Item("IdMovBalanza") = IdMovBal Then iTo += 1
         IdMovBal = dsEMA_Bal.Tables("Balanza_Datos").Rows(iTo - 2).Item("IdMovBalanza")
         Call pfaActualiza("Balanza_Cuenta", Me.Name)
         Call subCtrIni()
