@@ -535,7 +535,6 @@ vbError:
         MsgBox("Error al cargar los datos de las empresas" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
         Dim boError As Boolean = False
-        Resume
         Return True
     End Function
 
