@@ -262,7 +262,7 @@ vbError:
 
         If grdIMP.Rows(iRow).Cells(iCol).Value = True Then
             If aIMP_BalanzaMov(iRow).Id = 0 Then
-                If Not aCuentas.Contains(aIMP_BalanzaMov(iRow).NumCta) Then
+                If Not aCuentas.Contains(aIMP_BalanzaMov(iRow).NumCta.Replace("-", "")) Then
                     Dim vbResp As MsgBoxResult = MsgBox(
                         "No es posible importar el movimiento seleccionado debido a que la cuenta: " & aIMP_BalanzaMov(iRow).NumCta & "  " &
                         aIMP_BalanzaMov(iRow).NomCta & " NO EXISTE EN EL CATÁLOGO DE CUENTAS" & vbCrLf &

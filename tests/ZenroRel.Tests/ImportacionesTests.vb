@@ -34,6 +34,22 @@ Public Class ImportacionesTests
                                     Formas.frmIMP_CatCtas.cmdImportar.PerformClick()
                                 End Sub)
         Assert.Equal(CLng(aCtas.Length), pfrCC_Cuentas())
+        ' A trial balance line on it shows its number as "102-001": ticked again after unticking, it stays ticked
+        Dim aBal() As String = {}, fPeriodo As Date
+        Assert.False(pfrIMP_TXT_Balanza(Archivo("Balanza de comprobacion," & DateSerial(AP_Ejercicio, 1, 1).ToString("dd/MM/yyyy"), "102-001,Bancomer,0,500,0,500"), aBal, ",", fPeriodo))
+        Privado(Formas.frmIMP_Balanza, "aCuentas", aBal)
+        Privado(Formas.frmIMP_Balanza, "fPeriodo", fPeriodo)
+        Dim f As frmIMP_Bal_Datos = Formas.frmIMP_Bal_Datos
+        Dim sMensajes As String = ReportesTests.Responder(Sub()
+                                                              f.Show()
+                                                              f.grdIMP.CurrentCell = f.grdIMP(1, 0)
+                                                              f.grdIMP(1, 0).Value = False
+                                                              f.grdIMP(1, 0).Value = True
+                                                          End Sub, DialogResult.No)
+        Dim boMarcada As Boolean = f.grdIMP(1, 0).Value
+        ReportesTests.Responder(Sub() f.Close())
+        Assert.DoesNotContain("NO EXISTE", sMensajes)
+        Assert.True(boMarcada, sMensajes)
     End Sub
 
     ''' <summary>A text catalog without account lines is refused with its own message only, not a
