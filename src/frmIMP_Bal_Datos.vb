@@ -565,7 +565,7 @@ vbError:
     Public Sub subAlta_Datos(ByRef IdCtaAct As Long, ByRef sCC_Num As String, ByRef sCC_Nom As String, boCargar As Boolean)
         Dim iRow As Integer = grdIMP.CurrentCell.RowIndex
         If boCargar Then
-            aIMP_BalanzaMov(iRow).Id = IdCtaAct
+            aIMP_BalanzaMov(iRow).IdCta = IdCtaAct
             aIMP_BalanzaMov(iRow).importar = True
             aIMP_BalanzaMov(iRow).NumCta = sCC_Num
             aIMP_BalanzaMov(iRow).NomCta = sCC_Nom

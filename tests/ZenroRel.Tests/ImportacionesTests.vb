@@ -92,11 +92,14 @@ Public Class ImportacionesTests
         ReportesTests.Datos(False)
         Dim sFecha As String = DateSerial(AP_Ejercicio, AP_Ejercicio_Periodo, 1).ToString("dd/MM/yyyy")
         Dim aCtas() As String = {}, fPeriodo As Date
-        Assert.False(pfrIMP_TXT_Balanza(Archivo("Balanza de comprobacion," & sFecha, "102-01-000,Bancos,0,500,0,500", "301-01-000,Capital,0,0,500,-500"), aCtas, ",", fPeriodo))
+        Assert.False(pfrIMP_TXT_Balanza(Archivo("Balanza de comprobacion," & sFecha, "102-01-000,Bancos,0,500,0,500", "301-01-000,Capital,0,0,500,-500", "105-01-000,Clientes,0,300,0,300"), aCtas, ",", fPeriodo))
         Privado(Formas.frmIMP_Balanza, "aCuentas", aCtas)
         Privado(Formas.frmIMP_Balanza, "fPeriodo", fPeriodo)
+        ' The third account is missing from the catalogue; the account the catalogue form adds for it is passed back
         ReportesTests.Responder(Sub()
                                     Formas.frmIMP_Bal_Datos.Show()
+                                    Formas.frmIMP_Bal_Datos.grdIMP.CurrentCell = Formas.frmIMP_Bal_Datos.grdIMP(1, 2)
+                                    Formas.frmIMP_Bal_Datos.subAlta_Datos(ReportesTests.Cta("601-84-000"), "601-84-000", "Otros gastos", True)
                                     Formas.frmIMP_Bal_Datos.cmdImportar.PerformClick()
                                 End Sub)
         ' Straight after the import: a year with a trial balance and no póliza opens the capture
@@ -109,6 +112,8 @@ Public Class ImportacionesTests
         Dim ad As Object = Nothing, ds As DataSet = Nothing
         Assert.False(pfrBal_Mov_DataSet(ad, ds, "SELECT * FROM Balanza_Movimientos WHERE (IdCta = " & ReportesTests.Cta("102-01-000") & ")"))
         Assert.Equal(500.0, CDbl(ds.Tables("Balanza_Movimientos").Rows(0)("SaldoFin")), 2)
+        Assert.False(pfrBal_Mov_DataSet(ad, ds, "SELECT * FROM Balanza_Movimientos WHERE (IdCta = " & ReportesTests.Cta("601-84-000") & ")"))
+        Assert.Equal(300.0, CDbl(ds.Tables("Balanza_Movimientos").Rows(0)("SaldoFin")), 2)
     End Sub
 
     ''' <summary>The same two pólizas (number 7, a 100.00 charge to Bancos against Capital) in each format.</summary>
