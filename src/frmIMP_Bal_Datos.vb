@@ -262,7 +262,7 @@ vbError:
 
         If grdIMP.Rows(iRow).Cells(iCol).Value = True Then
             If aIMP_BalanzaMov(iRow).Id = 0 Then
-                If Not aCuentas.Contains(aIMP_BalanzaMov(iRow).NumCta) Then
+                If Not aCuentas.Contains(aIMP_BalanzaMov(iRow).NumCta.Replace("-", "")) Then
                     Dim vbResp As MsgBoxResult = MsgBox(
                         "No es posible importar el movimiento seleccionado debido a que la cuenta: " & aIMP_BalanzaMov(iRow).NumCta & "  " &
                         aIMP_BalanzaMov(iRow).NomCta & " NO EXISTE EN EL CATÁLOGO DE CUENTAS" & vbCrLf &
@@ -535,7 +535,6 @@ vbError:
         MsgBox("Error al cargar los datos de las empresas" & vbCrLf &
                "Error # " & Err.Number & "; " & Err.Description, MsgBoxStyle.Critical, Me.Text)
         Dim boError As Boolean = False
-        Resume
         Return True
     End Function
 
@@ -566,7 +565,7 @@ vbError:
     Public Sub subAlta_Datos(ByRef IdCtaAct As Long, ByRef sCC_Num As String, ByRef sCC_Nom As String, boCargar As Boolean)
         Dim iRow As Integer = grdIMP.CurrentCell.RowIndex
         If boCargar Then
-            aIMP_BalanzaMov(iRow).Id = IdCtaAct
+            aIMP_BalanzaMov(iRow).IdCta = IdCtaAct
             aIMP_BalanzaMov(iRow).importar = True
             aIMP_BalanzaMov(iRow).NumCta = sCC_Num
             aIMP_BalanzaMov(iRow).NomCta = sCC_Nom
