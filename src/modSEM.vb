@@ -2359,12 +2359,12 @@ L0:
         End If
 
         For i As Integer = 0 To sOtrosArch.Length - 1
-            Dim sPahFin As String = IO.Path.Combine(sPathEmp, sArchivos(i))
-            Dim sPahOrg As String = IO.Path.Combine(sDir, sArchivos(i))
+            Dim sPahFin As String = IO.Path.Combine(sPathEmp, sOtrosArch(i))
+            Dim sPahOrg As String = IO.Path.Combine(sDir, sOtrosArch(i))
             ' IO.File.Copy does not overwrite, so a file still in the way is first moved to the
             ' backup folder.
             If IO.File.Exists(sPahFin) Then
-                Dim sPahBck = IO.Path.Combine(sPahResp, sArchivos(i))
+                Dim sPahBck = IO.Path.Combine(sPahResp, sOtrosArch(i))
                 IO.File.Move(sPahFin, sPahBck)
                 lCounBack += 1
             End If

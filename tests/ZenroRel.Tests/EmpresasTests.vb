@@ -307,8 +307,11 @@ Public Class EmpresasTests
         Dim sArchivo As String = EmpresaRespaldada("REC010101AAA")
         Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "REC010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
         Dim sGUID As String = AP_DBg_EMA
+        ' A year added after the backup: the company lists more files than the backup holds
+        Assert.False(pfrEM_CambiaEjercicio(Date.Today.Year - 1, True))
         pfrEM_Config_Guardar("Marca", "X")
         Assert.False(Responder(DialogResult.Yes, Function() pfrSEM_Recuepra("", 0), "CEseREC010101AAA.md_"))
+        Assert.Equal(CLng(Date.Today.Year), AP_Ejercicio)
         Assert.Equal(sGUID, AP_DBg_EMA)
         Assert.Equal("R", pfrEM_Config("Marca"))
     End Sub
