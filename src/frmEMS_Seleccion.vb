@@ -148,14 +148,14 @@ Public Class frmEMS_Seleccion
         ' FindString matches by prefix. Among the grid rows, the first name that sorts after the
         ' typed text, ignoring case, is picked.
         IdEmp = cbEMS.FindString(sEmpSel)
-        If IdEmp > 0 Then
+        If IdEmp >= 0 Then
             For RowNum As Integer = 0 To grdEMS.Rows.Count - 1
                 Dim ValCampo As Object = grdEMS.Rows(RowNum).Cells("NomEmpresa").Value
                 If StrComp(ValCampo, sEmpSel, CompareMethod.Text) > 0 Then
                     IdEmp = cbEMS.FindStringExact(CStr(ValCampo))
                     cbEMS.SelectedIndex = IdEmp
                     grdEMS.Rows(IdEmp).Selected = True
-                    Exit For
+                    Exit Sub
                 End If
             Next
         End If

@@ -101,6 +101,16 @@ Public Class EmpresasTests
         ' The first opening formats the columns
         Assert.False(frm.grdEMS.Columns("IdEmp").Visible)
         Assert.Equal("Empresa", frm.grdEMS.Columns("NomEmpresa").HeaderText)
+        ' The start of a name typed in the combo selects that company, with no error, and the combo can be left
+        For Each sTexto As String In {"empresa sea", "empresa seb"}
+            frm.cbEMS.SelectedIndex = -1
+            frm.cbEMS.Text = sTexto
+            Dim boValida As Boolean = Responder(DialogResult.OK, Function() frm.ValidateChildren())
+            Dim sElegida As String = frm.cbEMS.Text
+            frm.cbEMS.SelectedIndex = 0
+            Assert.True(boValida, sTexto)
+            Assert.StartsWith(sTexto, sElegida, StringComparison.OrdinalIgnoreCase)
+        Next
         ' A row picked in the grid stays the current row and the combo follows it; Siguiente moves it
         frm.grdEMS.CurrentCell = frm.grdEMS.Rows(1).Cells("NomEmpresa")
         Assert.Equal(1, frm.grdEMS.CurrentRow.Index)
