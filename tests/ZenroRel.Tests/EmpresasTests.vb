@@ -101,6 +101,16 @@ Public Class EmpresasTests
         ' The first opening formats the columns
         Assert.False(frm.grdEMS.Columns("IdEmp").Visible)
         Assert.Equal("Empresa", frm.grdEMS.Columns("NomEmpresa").HeaderText)
+        ' The start of a name typed in the combo selects that company, with no error, and the combo can be left
+        For Each sTexto As String In {"empresa sea", "empresa seb"}
+            frm.cbEMS.SelectedIndex = -1
+            frm.cbEMS.Text = sTexto
+            Dim boValida As Boolean = Responder(DialogResult.OK, Function() frm.ValidateChildren())
+            Dim sElegida As String = frm.cbEMS.Text
+            frm.cbEMS.SelectedIndex = 0
+            Assert.True(boValida, sTexto)
+            Assert.StartsWith(sTexto, sElegida, StringComparison.OrdinalIgnoreCase)
+        Next
         ' A row picked in the grid stays the current row and the combo follows it; Siguiente moves it
         frm.grdEMS.CurrentCell = frm.grdEMS.Rows(1).Cells("NomEmpresa")
         Assert.Equal(1, frm.grdEMS.CurrentRow.Index)
@@ -307,8 +317,11 @@ Public Class EmpresasTests
         Dim sArchivo As String = EmpresaRespaldada("REC010101AAA")
         Assert.False(pfrSEM_Abrir(sArchivo, "", "", Date.Today.Year, "REC010101AAA", False, False, False, "", "", "", False, 0, 0, 0))
         Dim sGUID As String = AP_DBg_EMA
+        ' A year added after the backup: the company lists more files than the backup holds
+        Assert.False(pfrEM_CambiaEjercicio(Date.Today.Year - 1, True))
         pfrEM_Config_Guardar("Marca", "X")
         Assert.False(Responder(DialogResult.Yes, Function() pfrSEM_Recuepra("", 0), "CEseREC010101AAA.md_"))
+        Assert.Equal(CLng(Date.Today.Year), AP_Ejercicio)
         Assert.Equal(sGUID, AP_DBg_EMA)
         Assert.Equal("R", pfrEM_Config("Marca"))
     End Sub
