@@ -954,7 +954,7 @@ L0:
                                 ' IdCtaAsoc start at 0 because the source ids need not exist in
                                 ' this file. CIEC and the temp columns are not copied.
                                 .Item("IdTemp1") = rCta("IdCta")
-                                .Item("IdTemp2") = rCta("IdSubCtaDe")
+                                .Item("IdTemp2") = If(IsDBNull(rCta("IdSubCtaDe")), 0, rCta("IdSubCtaDe"))
                                 If IsDBNull(rCta("IdCtaAsoc")) Then
                                     .Item("IdTemp3") = 0
                                 Else
@@ -2207,7 +2207,7 @@ L0:
             cnnEmpRec.Close()
             GoTo L1
         End If
-        If RGenerales("Actualiza") > 1.82 Then
+        If RGenerales("Actualiza") > 1.1 Then
             sMsg = "La base de datos de la Empresa tiene una actualización mayor que la existente en esta versión, deberá bajar una nueva actualización del programa ZenroRel para poder abrir este archivo"
             adapterGenerales.Dispose()
             adapterSEM_EM.Dispose()

@@ -161,8 +161,14 @@ Public Class EmpresasTests
         Entorno.AbrirEmpresaNueva("EJE010101AAA")
         Dim lAnio As Long = Date.Today.Year
         Dim sAnterior As String = AP_DBu_EMA.Replace(lAnio & ".md_", (lAnio - 1) & ".md_")
-        Assert.False(pfrEM_CambiaEjercicio(lAnio - 1, True))
+        ' Accounts with no parent, one associated with the other, are copied into the new year with the association
+        PDFTests.Jet("OleDbCommand", "INSERT INTO Catalogo_Cuentas (NumCta, NomCta, Afectable) VALUES ('901-001', 'Caja', -1)").ExecuteNonQuery()
+        PDFTests.Jet("OleDbCommand", "INSERT INTO Catalogo_Cuentas (NumCta, NomCta, Afectable, IdCtaAsoc) SELECT '902-001', 'Asociada', -1, IdCta FROM Catalogo_Cuentas WHERE NumCta = '901-001'").ExecuteNonQuery()
+        Assert.False(Responder(DialogResult.OK, Function() pfrEM_CambiaEjercicio(lAnio - 1, True)))
         Assert.Equal(lAnio - 1, AP_Ejercicio)
+        Dim dsCtas As New DataSet
+        PDFTests.Jet("OleDbDataAdapter", "SELECT a.IdCta, b.IdCtaAsoc FROM Catalogo_Cuentas a, Catalogo_Cuentas b WHERE a.NumCta = '901-001' AND b.NumCta = '902-001'").Fill(dsCtas, "T")
+        Assert.Equal(dsCtas.Tables("T").Rows(0)(0), dsCtas.Tables("T").Rows(0)(1))
         Assert.True(File.Exists(sAnterior))
         Assert.Equal(2, pfrSEM_Ejercicios())
         Assert.False(pfrEM_Config_Guardar("Marca", "1"))
@@ -320,6 +326,15 @@ Public Class EmpresasTests
         ' A year added after the backup: the company lists more files than the backup holds
         Assert.False(pfrEM_CambiaEjercicio(Date.Today.Year - 1, True))
         pfrEM_Config_Guardar("Marca", "X")
+        ' A backup the open would refuse as too new (Actualiza above 1.1) is refused before the company's files are replaced
+        Dim sResp As String = "" : pfaUbic("Ubic_Resp", sResp)
+        Dim cnnResp As Object = Activator.CreateInstance(cnnSEM.GetType(), "Data Source=" & Path.Combine(sResp, "CEseREC010101AAA.md_"))
+        Dim cmdResp As Object = Activator.CreateInstance(cnnSEM.GetType().Assembly.GetType("System.Data.OleDb.OleDbCommand"), "UPDATE DatosGenerales SET Actualiza = 1.5", cnnResp)
+        cnnResp.Open() : cmdResp.ExecuteNonQuery() : cnnResp.Close()
+        Assert.True(Responder(DialogResult.Yes, Function() pfrSEM_Recuepra("", 0), "CEseREC010101AAA.md_"))
+        Assert.Equal("X", pfrEM_Config("Marca"))
+        cmdResp.CommandText = "UPDATE DatosGenerales SET Actualiza = 1.1"
+        cnnResp.Open() : cmdResp.ExecuteNonQuery() : cnnResp.Close()
         Assert.False(Responder(DialogResult.Yes, Function() pfrSEM_Recuepra("", 0), "CEseREC010101AAA.md_"))
         Assert.Equal(CLng(Date.Today.Year), AP_Ejercicio)
         Assert.Equal(sGUID, AP_DBg_EMA)
