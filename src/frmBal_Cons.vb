@@ -553,6 +553,14 @@ L2:
         Dim sMsg As String = "Error al guardar los datos del Balanza de comprobación"
 
         dsEMA_Bal.RejectChanges()
+        ' Typing in an account box leaves it with no selected item, and Guardar on the toolbar
+        ' leaves the focus there. The typed account is picked here, so its nature and final
+        ' balance follow it before they are read.
+        If iEstado = eTabla.Nuevo Then
+            For Each cb As ComboBox In {cbCC_Num, cbCC_Nom}
+                If cb.SelectedIndex < 0 Then cb.SelectedIndex = cb.FindStringExact(cb.Text)
+            Next
+        End If
         Dim dbSdoIni, dbDebe, dbHaber, dbSdoFin As Double
         For iItem = 1 To 4
             sAux = Choose(iItem, txSdoIni.Text, txDebe.Text, txHaber.Text, txSdoFinal.Text)

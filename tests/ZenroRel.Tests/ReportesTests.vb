@@ -303,7 +303,7 @@ Public Class ReportesTests
         Assert.NotEqual("", AP_DBg_EMA)
     End Sub
 
-    ''' <summary>A new line takes the nature of the account chosen and its final balance follows it; a second line for the same account and month is refused with its own message only; closing gives the year box back as it was.</summary>
+    ''' <summary>A new line takes the nature of the account chosen (also one typed and saved from the toolbar) and its final balance follows it; a second line for the same account and month is refused with its own message only; closing gives the year box back as it was.</summary>
     <Fact>
     Public Sub CapturaDeBalanza_NaturalezaDeLaCuentaElegida_YDuplicadoSoloConSuMensaje()
         Datos(False)
@@ -317,6 +317,14 @@ Public Class ReportesTests
             f.cbCC_Num.SelectedIndex = f.cbCC_Num.FindStringExact("201-01-000")
             sNaturaleza = f.txAcredora.Text
             Responder(Sub() f.cmdGuardar.PerformClick())
+            ' A creditor account number typed over a debtor one, and Guardar clicked with the focus still in the box
+            f.cmdNuevo.PerformClick()
+            f.txHaber.Text = "$ 4,000.00"
+            f.cbCC_Num.SelectedIndex = f.cbCC_Num.FindStringExact("101-01-000")
+            Dim tbCta As TextBox = GetType(ComboBox).GetField("textbox_ctrl", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f.cbCC_Num)
+            GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tbCta, {New KeyPressEventArgs("2"c)})
+            tbCta.Text = "208-01-000"
+            Responder(Sub() f.cmdGuardar.PerformClick())
             f.cmdNuevo.PerformClick()
             f.cbCC_Num.SelectedIndex = f.cbCC_Num.FindStringExact("201-01-000")
             sMensajes = Responder(Sub() f.cmdGuardar.PerformClick())
@@ -327,6 +335,8 @@ Public Class ReportesTests
         Dim ad As Object = Nothing, ds As DataSet = Nothing
         Assert.False(pfrBal_Mov_DataSet(ad, ds, "SELECT * FROM Balanza_Movimientos WHERE (IdCta = " & Cta("201-01-000") & ")"))
         Assert.Equal(1, ds.Tables("Balanza_Movimientos").Rows.Count)
+        Assert.Equal(4000.0, CDbl(ds.Tables("Balanza_Movimientos").Rows(0)("SaldoFin")), 2)
+        Assert.False(pfrBal_Mov_DataSet(ad, ds, "SELECT * FROM Balanza_Movimientos WHERE (IdCta = " & Cta("208-01-000") & ")"))
         Assert.Equal(4000.0, CDbl(ds.Tables("Balanza_Movimientos").Rows(0)("SaldoFin")), 2)
         Assert.Contains("ya ha sido asignada", sMensajes)
         Assert.DoesNotContain("Error #", sMensajes)
