@@ -3,16 +3,13 @@ Imports System.Data.OleDb
 Partial Module modEMA
 
     ''' <summary>
-    ''' Syncs the stored payment rows of one journal entry with aPagos(0..iPagos): changed rows are
+    ''' Syncs the stored payment rows of one journal entry with aPagos(0..iPagos): rows no entry
+    ''' carries are deleted (all of them when iPagos is -1, an empty list), changed rows are
     ''' rewritten, and entries with IdCompl &lt;= 0 and a nonzero IdCtaBan are inserted. ByRef
     ''' because IdCompl is rewritten here.
     ''' </summary>
     Public Function pfrPol_Compl_Pagos_Guardar(ByRef aPagos() As Pol_Compl_Pagos, ByVal iPagos As Integer, ByVal IdPolizaAct As Long) As Boolean
         On Error GoTo ErrHand
-        ' iPagos is the last index, not a count, so -1 means an empty list; that returns before
-        ' any table access and leaves stored rows untouched.
-        If iPagos < 0 Then Return False
-
         Dim strSql As String
         strSql = "Select Poliza_Complemento_Pago.* FROM Poliza_Complemento_Pago"
         strSql = strSql & " WHERE (Poliza_Complemento_Pago.IdPoliza = " & IdPolizaAct & ")"

@@ -87,7 +87,7 @@ Partial Module modEMA
         If iCFDI >= 0 Then
             If pfrCFDI_Guardar(pol.IdPoliza, iCFDI, aCFDIs, pol.TipoPoliza, False) Then Return True
         End If
-        If iPagos >= 0 Then pfrPol_Compl_Pagos_Guardar(aPagos, iPagos, pol.IdPoliza)
+        pfrPol_Compl_Pagos_Guardar(aPagos, iPagos, pol.IdPoliza)
 
         Try
             For i As Integer = 0 To mpol.Length - 1

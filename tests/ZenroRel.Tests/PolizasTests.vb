@@ -202,7 +202,7 @@ Public Class PolizasTests
         End Using
     End Sub
 
-    ''' <summary>A payment replaced by another one when the póliza's payments are saved again leaves only the new one stored.</summary>
+    ''' <summary>A payment replaced by another one when the póliza's payments are saved again leaves only the new one stored; with every payment removed none is left.</summary>
     <Fact>
     Public Sub PagoSustituidoNoQuedaGuardado()
         Dim c = Empresa("PAG010101AAA")
@@ -215,6 +215,10 @@ Public Class PolizasTests
         Assert.False(pfrPol_Compl_Pagos_Guardar(aPagos, 0, p.IdPoliza))
         Assert.Equal(1, CInt(Valor("SELECT Count(*) FROM Poliza_Complemento_Pago WHERE (IdPoliza = " & p.IdPoliza & ")")))
         Assert.Equal("2", Valor("SELECT NumDoc FROM Poliza_Complemento_Pago WHERE (IdPoliza = " & p.IdPoliza & ")"))
+        ' Every payment removed: saving the póliza again leaves none stored
+        Dim m() As modDef.Mov_Poliza = {New modDef.Mov_Poliza(0, 0, c("Gas"), "g", 116, 0, "MXP", 1, True, 0, 0, 0), New modDef.Mov_Poliza(0, 0, c("Act"), "b", 0, 116, "MXP", 1, True, 0, 0, 0)}
+        Assert.False(pfrPol_GuardarCaptura(p, m, {"", ""}, {-1, -1}, -1, New String(14, 0) {}, New modDef.Pol_Compl_Pagos(0) {}, -1, "Prueba"))
+        Assert.Equal(0, CInt(Valor("SELECT Count(*) FROM Poliza_Complemento_Pago WHERE (IdPoliza = " & p.IdPoliza & ")")))
     End Sub
 
     <Fact>
