@@ -321,12 +321,11 @@ L0:
 
 
         ' The literal "" is passed for the ByRef usage argument, so nothing assigned to it is
-        ' kept. The return values of this call and the next are not used; once the number is
-        ' valid, this function returns False.
-        pfCSD_ArchivoCer(sArchivo_Certificado, sArchivo_Certificado_PEM, sOpenSSL, "", sError)
+        ' kept. A failed conversion returns True with sError set by the call that failed.
+        If pfCSD_ArchivoCer(sArchivo_Certificado, sArchivo_Certificado_PEM, sOpenSSL, "", sError) Then Return True
 
 
-        pfCSD_ArchivoKey(sArchivo_Key, sClave, sArchivoKey_PEM, sUbic_CSD, sNoCertificado, sOpenSSL, sError)
+        If pfCSD_ArchivoKey(sArchivo_Key, sClave, sArchivoKey_PEM, sUbic_CSD, sNoCertificado, sOpenSSL, sError) Then Return True
         Return False
 
     End Function

@@ -57,6 +57,11 @@ Public Class CertificadosTests
         Dim sTipo = "", sPass = "", sCorr = "", sNoCert = ""
         Assert.True(Verif("csd.cer", "csd.key", "otra", sTipo, sPass, sCorr, sNoCert))
         Assert.Equal("Contraseña Incorrecta", sPass)
+        ' Nor are the PEM files for the seal made with it
+        Dim sDir = Path.Combine(Path.GetTempPath, "zr_" & Guid.NewGuid.ToString("N")) & "/", sCerPEM = "", sKeyPEM = "", sError = ""
+        Directory.CreateDirectory(sDir)
+        Assert.True(pfCSD_CreaPEM(Dato("csd.cer"), Dato("csd.key"), "otra", sNoCert, sDir, sCerPEM, sKeyPEM, "", sError))
+        Assert.Contains("Contraseña Incorrecta", sError)
         Assert.True(Verif("csd.cer", "fiel.key", Clave, sTipo, sPass, sCorr, sNoCert))
         Assert.Equal("Contraseña Correcta", sPass)
         Assert.StartsWith("NO existe correspondencia", sCorr)
