@@ -436,7 +436,7 @@ vbError:
         If pfrBal_Mov_DataSet2(dsEMS, fPeriodo) Then Return True
 
         ' An account not found in the catalog (IdCta 0) is not imported; the others are unless the
-        ' period already holds them.
+        ' period already holds them. A held one keeps its movement's id, which locks its tick.
         For iCont As Integer = 0 To aIMP_BalanzaMov.Length - 1
             If aIMP_BalanzaMov(iCont).IdCta = 0 Then
                 aIMP_BalanzaMov(iCont).Existente = False
@@ -446,6 +446,7 @@ vbError:
                     dsEMS.Tables("Balanza_Movimientos").Select("IdCta = " & aIMP_BalanzaMov(iCont).IdCta)
                 aIMP_BalanzaMov(iCont).Existente = (drSelect.Length > 0)
                 aIMP_BalanzaMov(iCont).importar = (drSelect.Length = 0)
+                aIMP_BalanzaMov(iCont).Id = If(drSelect.Length > 0, drSelect(0)("IdMovBalanza"), 0)
                 If aIMP_BalanzaMov(iCont).importar Then iCtasImp += 1
             End If
         Next

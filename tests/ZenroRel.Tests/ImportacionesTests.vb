@@ -114,6 +114,15 @@ Public Class ImportacionesTests
         Assert.Equal(500.0, CDbl(ds.Tables("Balanza_Movimientos").Rows(0)("SaldoFin")), 2)
         Assert.False(pfrBal_Mov_DataSet(ad, ds, "SELECT * FROM Balanza_Movimientos WHERE (IdCta = " & ReportesTests.Cta("601-84-000") & ")"))
         Assert.Equal(300.0, CDbl(ds.Tables("Balanza_Movimientos").Rows(0)("SaldoFin")), 2)
+        ' Imported again, a line the period already holds cannot be ticked, so it is not added a second time
+        ReportesTests.Responder(Sub()
+                                    Formas.frmIMP_Bal_Datos.Show()
+                                    Formas.frmIMP_Bal_Datos.grdIMP.CurrentCell = Formas.frmIMP_Bal_Datos.grdIMP(1, 0)
+                                    Formas.frmIMP_Bal_Datos.grdIMP(1, 0).Value = True
+                                    Formas.frmIMP_Bal_Datos.cmdImportar.PerformClick()
+                                End Sub)
+        Assert.False(pfrBal_Mov_DataSet(ad, ds, "SELECT * FROM Balanza_Movimientos WHERE (IdCta = " & ReportesTests.Cta("102-01-000") & ")"))
+        Assert.Equal(1, ds.Tables("Balanza_Movimientos").Rows.Count)
     End Sub
 
     ''' <summary>The same two pólizas (number 7, a 100.00 charge to Bancos against Capital) in each format.</summary>
