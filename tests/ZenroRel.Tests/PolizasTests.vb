@@ -514,10 +514,10 @@ Public Class PolizasTests
         pfrCFDI_DatosXML2(sArch, aCFDI, 0)
         pfrCFDI_GuardarXML(aCFDI, 0, "", True, New String() {})
         File.Delete(sArch)
-        ' "Elaborar Póliza y Cargar Datos CFDIs" is clicked once the dialog is up
+        ' "Elaborar Póliza y Cargar Datos CFDIs" is clicked once the dialog has loaded its CFDIs (the grid is hidden while they load)
         Dim tm As New Timer With {.Interval = 200}
         AddHandler tm.Tick, Sub()
-                                For Each d In Application.OpenForms.OfType(Of frmCFDI_CargarDatos_Poliza)().Where(Function(x) x.Visible).ToList()
+                                For Each d In Application.OpenForms.OfType(Of frmCFDI_CargarDatos_Poliza)().Where(Function(x) x.Visible AndAlso x.grdCFDIs.Visible).ToList()
                                     d.cmdXML.PerformClick()
                                 Next
                             End Sub
